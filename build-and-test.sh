@@ -1,0 +1,16 @@
+#!/usr/bin/env bash
+# Builds every part of the solution and runs all tests under Mono and Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build GarraRio.slnx -c Release -nologo -v q -clp:ErrorsOnly
+packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
+runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+status=0
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Release/GarraRio.Tests.dll -parallel none -noshadow -xml tests/bin/results.xml || status=$?
+python3 - <<'PY'
+import xml.etree.ElementTree as ET
+a = ET.parse("tests/bin/results.xml").getroot().find("assembly")
+print(f"tests: {a.get('passed')} passed, {int(a.get('failed')) + int(a.get('errors', 0))} failed, {a.get('skipped')} skipped")
+PY
+exit $status

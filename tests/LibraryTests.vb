@@ -1,0 +1,71 @@
+Imports System.IO
+Imports System.Runtime.Serialization.Formatters.Binary
+Imports Xunit
+
+' Tests of the parts that the program does not call yet: 004, 005 and the remote contract of 006.
+Public Class LibraryTests
+
+    <Fact>
+    Public Sub Obfuscator_EncryptsAndDecryptsWithVectorAndKey()
+        Dim oCrypt As New MELLETIA.Security.Cryptography.Obfuscator("Vect", "KeyString")
+        Dim sHidden As String = oCrypt.Encrypt("secret value")
+        Assert.NotEqual("secret value", sHidden)
+        Assert.Equal("secret value", New MELLETIA.Security.Cryptography.Obfuscator("Vect", "KeyString").Decrypt(sHidden))
+        Assert.Equal("", oCrypt.Encrypt(""))
+        Assert.Equal("", oCrypt.Decrypt(""))
+    End Sub
+
+    <Fact>
+    Public Sub Settings_SaveSettingIsReadBack()
+        LANLAREL.UITools.Common.Settings.SaveSetting("tester", "App", "frmTest", "Width", 640)
+        LANLAREL.UITools.Common.Settings.SaveSetting("tester", "App", "frmTest", "Caption", "Hello")
+        Dim iWidth As Integer
+        Dim sCaption As String = ""
+        Dim sMissing As String = ""
+        LANLAREL.UITools.Common.Settings.GetSetting("tester", "App", "frmTest", "Width", iWidth)
+        LANLAREL.UITools.Common.Settings.GetSetting("tester", "App", "frmTest", "Caption", sCaption)
+        LANLAREL.UITools.Common.Settings.GetSetting("tester", "App", "frmTest", "Missing", sMissing, "fallback")
+        Assert.Equal(640, iWidth)
+        Assert.Equal("Hello", sCaption)
+        Assert.Equal("fallback", sMissing)
+    End Sub
+
+    <Fact>
+    Public Sub URL_PDM_BuildsLinkFromIds()
+        Dim oURL As New LANLAREL.UITools.Common.URL_PDM
+        oURL.PortalID = "P1"
+        oURL.ProjectID = "J2"
+        oURL.ItemID = "I4"
+        Assert.Equal("PDM://?portalid=P1?projectid=J2", oURL.GetPDM_URL())
+        oURL.FolderID = "F3"
+        oURL.ViewItem = True
+        Assert.Equal("PDM://?portalid=P1?projectid=J2?folderid=F3?itemid=I4?viewitem=1", oURL.GetPDM_URL())
+    End Sub
+
+    <Fact>
+    Public Sub WorkSpace_ClientGivesItsFolders()
+        Dim sRoot As String = LANLAREL.UITools.Common.WorkSpace.GetRootMyDirectory()
+        Assert.Equal(Path.Combine(sRoot, "Settings.xml"), LANLAREL.UITools.Common.WorkSpace.Client.GetSettingsFile())
+        Assert.True(Directory.Exists(LANLAREL.UITools.Common.WorkSpace.Client.GetUploadDirectory()))
+        Assert.Equal(Path.Combine(sRoot, "Temp"), LANLAREL.UITools.Common.WorkSpace.Client.GetTempDirectory())
+    End Sub
+
+    <Fact>
+    Public Sub FolderItem3_SurvivesBinaryRoundTrip()
+        Dim oItem As New PelnoRa.DORVODOR_LANLAREL_FolderItem3
+        oItem.ID = "ITEM-1"
+        oItem.DisplayName = "Plan A.pdf"
+        oItem.HasLinks = True
+        oItem.ParentInfo.Product_ID = "PROJ-1"
+        Dim oStream As New MemoryStream
+        Dim oFormatter As New BinaryFormatter
+        oFormatter.Serialize(oStream, oItem)
+        oStream.Position = 0
+        Dim oCopy As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = CType(oFormatter.Deserialize(oStream), PelnoRa.DORVODOR_LANLAREL_FolderItem3)
+        Assert.Equal("ITEM-1", oCopy.ID)
+        Assert.Equal("Plan A.pdf", oCopy.DisplayName)
+        Assert.True(oCopy.HasLinks)
+        Assert.Equal("PROJ-1", oCopy.ParentInfo.Product_ID)
+    End Sub
+
+End Class
