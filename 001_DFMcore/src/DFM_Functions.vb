@@ -9,33 +9,33 @@ Imports Xceed.FileSystem
 
 Public Class DFM_Functions
 
-    Private DFMex As New DFM_Exception
-    Private sKey As String = ""
+    Private Shared DFMex As New DFM_Exception
+    Private Shared sKey As String = ""
 
 #Region "Public Function Collections"
 
-    Public Database As New DFM_Functions_DB
+    Public Shared Database As New DFM_Functions_DB
 
-    Public Imaging As New DFM_Functions_Imaging
+    Public Shared Imaging As New DFM_Functions_Imaging
 
-    Public Portal As New DFM_Functions_Portal
+    Public Shared Portal As New DFM_Functions_Portal
 
-    Public Serialization As New DFM_Functions_Serialization
+    Public Shared Serialization As New DFM_Functions_Serialization
 
-    Public UI As New DFM_Functions_UI
+    Public Shared UI As New DFM_Functions_UI
 
-    Public vb5 As New DFM_Functions_VB5
+    Public Shared vb5 As New DFM_Functions_VB5
 
 #End Region
 
-    Friend WriteOnly Property Key() As String
+    Friend Shared WriteOnly Property Key() As String
         Set(ByVal value As String)
             sKey = value
         End Set
     End Property
 
 #Region "FileSystem Methods"
-    Private Function ByteHashToString(ByVal bytHash() As Byte) As String
+    Private Shared Function ByteHashToString(ByVal bytHash() As Byte) As String
         Dim ByteHash As Byte
         Dim stbHash As System.Text.StringBuilder
 
@@ -53,7 +53,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function ClearReadOnlyAttributes(ByVal sDirectoryPath As String, _
+    Public Shared Function ClearReadOnlyAttributes(ByVal sDirectoryPath As String, _
                                             ByVal bRecursiveClearing As Boolean) As Boolean
 
         Dim diCurrentDirectory As System.IO.DirectoryInfo = Nothing
@@ -91,7 +91,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function CombinePath(ByVal sPath1 As String, ByVal sPath2 As String, Optional ByVal sPath3 As String = "", Optional ByVal sPath4 As String = "", Optional ByVal sPath5 As String = "", Optional ByVal sPath6 As String = "", Optional ByVal sPath7 As String = "", Optional ByVal sPath8 As String = "") As String
+    Public Shared Function CombinePath(ByVal sPath1 As String, ByVal sPath2 As String, Optional ByVal sPath3 As String = "", Optional ByVal sPath4 As String = "", Optional ByVal sPath5 As String = "", Optional ByVal sPath6 As String = "", Optional ByVal sPath7 As String = "", Optional ByVal sPath8 As String = "") As String
         Dim sCombinedPath As String = ""
 
         sCombinedPath = sPath1
@@ -107,7 +107,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function DeleteDirectory(ByVal sDirectoryPath As String, ByVal bRecursiveDelete As Boolean) As Boolean
+    Public Shared Function DeleteDirectory(ByVal sDirectoryPath As String, ByVal bRecursiveDelete As Boolean) As Boolean
 
 
         sDirectoryPath = sDirectoryPath.ToUpper
@@ -135,7 +135,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function DirectoryFilesLocked(ByVal sDirectoryPath As String, Optional ByVal bExcludeTempFiles As Boolean = False, Optional ByVal aExcludedFiles As ArrayList = Nothing, Optional ByVal aExcludedDirectories As ArrayList = Nothing) As Boolean
+    Public Shared Function DirectoryFilesLocked(ByVal sDirectoryPath As String, Optional ByVal bExcludeTempFiles As Boolean = False, Optional ByVal aExcludedFiles As ArrayList = Nothing, Optional ByVal aExcludedDirectories As ArrayList = Nothing) As Boolean
         Dim aDirFiles As New ArrayList
         Dim sCurrentFilename As String
 
@@ -148,7 +148,7 @@ Public Class DFM_Functions
         Return False
     End Function
 
-    Public Function GetDirectory(Optional ByVal sDescription As String = "Select a Directory", Optional ByVal sDefaultSelectedPath As String = "", Optional ByVal bShowNewFolderButton As Boolean = True) As String
+    Public Shared Function GetDirectory(Optional ByVal sDescription As String = "Select a Directory", Optional ByVal sDefaultSelectedPath As String = "", Optional ByVal bShowNewFolderButton As Boolean = True) As String
         Dim dlgDirectory As New FolderBrowserDialog
 
         dlgDirectory.RootFolder = Environment.SpecialFolder.Desktop
@@ -166,7 +166,7 @@ Public Class DFM_Functions
         Return ""
     End Function
 
-    Public Function GetFile(Optional ByVal sInitialDir As String = "", Optional ByVal sTitle As String = "Select a File", Optional ByVal sFilter As String = "File (*.*)|*.*", Optional ByVal bMultiSelect As Boolean = False) As String
+    Public Shared Function GetFile(Optional ByVal sInitialDir As String = "", Optional ByVal sTitle As String = "Select a File", Optional ByVal sFilter As String = "File (*.*)|*.*", Optional ByVal bMultiSelect As Boolean = False) As String
         Dim dlgFileOpen As New OpenFileDialog()
 
         If sInitialDir = "" Then
@@ -195,7 +195,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function FileLocked(ByVal sFileName As String) As Boolean
+    Public Shared Function FileLocked(ByVal sFileName As String) As Boolean
         On Error Resume Next
         Dim Stream As Stream = File.Open(sFileName, FileMode.Open, FileAccess.Write, FileShare.None)
         Stream.Close()
@@ -205,7 +205,7 @@ Public Class DFM_Functions
         End If
     End Function
 
-    Public Function FormatFileLen(ByVal Bytes As Long) As String
+    Public Shared Function FormatFileLen(ByVal Bytes As Long) As String
         If Bytes > 1073741824 Then
             FormatFileLen = FormatNumber(Bytes / 1073741824, 1, TriState.True) & " GB"
         ElseIf Bytes > 1048576 Then
@@ -217,7 +217,7 @@ Public Class DFM_Functions
         End If
     End Function
 
-    Public Function GetFileHash(ByVal vstrFileName As String) As String
+    Public Shared Function GetFileHash(ByVal vstrFileName As String) As String
         Dim stmFile As Stream = Nothing
         Dim shmHash As SHA1Managed = Nothing
 
@@ -236,7 +236,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function GetFileHashMD5(ByVal vstrFileName As String) As String
+    Public Shared Function GetFileHashMD5(ByVal vstrFileName As String) As String
         Dim stmFile As Stream = Nothing
         Dim md5 As New MD5CryptoServiceProvider
 
@@ -254,7 +254,7 @@ Public Class DFM_Functions
         End Try
     End Function
 
-    Public Function GetFileSize(ByVal vstrFileInfo As String) As Long
+    Public Shared Function GetFileSize(ByVal vstrFileInfo As String) As Long
         Dim fInfo As FileInfo
 
         fInfo = New FileInfo(vstrFileInfo)
@@ -264,7 +264,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function GetFreeSpaceAvailable(ByVal SourceFile As FileInfo, ByVal TargetDrive As DriveInfo) As Boolean
+    Public Shared Function GetFreeSpaceAvailable(ByVal SourceFile As FileInfo, ByVal TargetDrive As DriveInfo) As Boolean
         If SourceFile Is Nothing Then Throw New ArgumentNullException("SourceFile")
         If TargetDrive Is Nothing Then Throw New ArgumentNullException("TargetDrive")
 
@@ -291,7 +291,7 @@ Public Class DFM_Functions
 
     End Function
 
-    Public Function GetFreeSpaceAvailable(ByVal SourceSize As Long, ByVal TargetDrive As DriveInfo) As Boolean
+    Public Shared Function GetFreeSpaceAvailable(ByVal SourceSize As Long, ByVal TargetDrive As DriveInfo) As Boolean
         If SourceSize <= 0 Then Throw New ArgumentException("The size of the source file must be specified", "SourceSize")
         If TargetDrive Is Nothing Then Throw New ArgumentNullException("TargetDrive")
 
@@ -317,7 +317,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Function GetFreeSpaceAvailable(ByVal TargetDrive As String) As Long
+    Public Shared Function GetFreeSpaceAvailable(ByVal TargetDrive As String) As Long
         Dim diTarget As DriveInfo
 
         diTarget = New DriveInfo(TargetDrive)
@@ -329,7 +329,7 @@ Public Class DFM_Functions
 
     End Function
 
-    Public Function GetFreeSpacePercentageAvailable(ByVal TargetDrive As String) As Integer
+    Public Shared Function GetFreeSpacePercentageAvailable(ByVal TargetDrive As String) As Integer
         Dim diTarget As DriveInfo
 
         diTarget = New DriveInfo(TargetDrive)
@@ -342,11 +342,11 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Sub MakeDirectory(ByVal sDirectoryPath As String)
+    Public Shared Sub MakeDirectory(ByVal sDirectoryPath As String)
         Directory.CreateDirectory(sDirectoryPath)
     End Sub
 
-    Public Function CaseInsensitiveArrayListStringContains(ByVal aList As ArrayList, ByVal sString As String) As Boolean
+    Public Shared Function CaseInsensitiveArrayListStringContains(ByVal aList As ArrayList, ByVal sString As String) As Boolean
         Dim bRetVal As Boolean = False
         Dim sThisItem As String
 
@@ -366,7 +366,7 @@ Public Class DFM_Functions
     End Function
 
 
-    Public Sub CheckFileDatesForZip(ByVal aFilenames As ArrayList)
+    Public Shared Sub CheckFileDatesForZip(ByVal aFilenames As ArrayList)
         Dim sFilename As String
         Dim fiFileInfo As FileInfo = Nothing
         Dim dteNewFileDate As DateTime = New DateTime(1980, 1, 1, 12, 0, 0)
@@ -389,7 +389,7 @@ Public Class DFM_Functions
         Next
     End Sub
     'DIM: This method recursively checks the directory tree for all of the files and directories.
-    Public Sub GetDirFiles(ByVal sRootPath As String, ByVal bIncludeSubDirectories As Boolean, ByRef aDirFiles As ArrayList, Optional ByVal bExcludeTempFiles As Boolean = False, Optional ByVal aExcludedFiles As ArrayList = Nothing, Optional ByVal aExcludedDirectories As ArrayList = Nothing)
+    Public Shared Sub GetDirFiles(ByVal sRootPath As String, ByVal bIncludeSubDirectories As Boolean, ByRef aDirFiles As ArrayList, Optional ByVal bExcludeTempFiles As Boolean = False, Optional ByVal aExcludedFiles As ArrayList = Nothing, Optional ByVal aExcludedDirectories As ArrayList = Nothing)
         Dim sFilename As String
         Dim sDirectoryName As String
 
@@ -417,7 +417,7 @@ Public Class DFM_Functions
         End If
     End Sub
 
-    Public Sub UnZip(ByVal sZipFileFullPath As String, ByVal sTargetDir As String, ByVal sPassword As String)
+    Public Shared Sub UnZip(ByVal sZipFileFullPath As String, ByVal sTargetDir As String, ByVal sPassword As String)
         Dim objZip As ZipArchive
         Dim objFolder As DiskFolder
 
@@ -431,7 +431,7 @@ Public Class DFM_Functions
         objZip.CopyFilesTo(objFolder, True, True)
     End Sub
 
-    Public Sub ZipDirectory(ByVal sZipFileFullPath As String, ByVal sSourceDirPath As String, ByVal bIncludeSubDirectories As Boolean, ByVal sPassword As String, Optional ByVal bUseStoreCompression As Boolean = False, Optional ByVal bExcludeTempFiles As Boolean = False, Optional ByVal aExcludedFiles As ArrayList = Nothing, Optional ByVal aExcludedDirectories As ArrayList = Nothing)
+    Public Shared Sub ZipDirectory(ByVal sZipFileFullPath As String, ByVal sSourceDirPath As String, ByVal bIncludeSubDirectories As Boolean, ByVal sPassword As String, Optional ByVal bUseStoreCompression As Boolean = False, Optional ByVal bExcludeTempFiles As Boolean = False, Optional ByVal aExcludedFiles As ArrayList = Nothing, Optional ByVal aExcludedDirectories As ArrayList = Nothing)
         Dim aFilenames As New ArrayList
 
         ' Beginning at the top source directory (for recursive builds), 
@@ -450,7 +450,7 @@ Public Class DFM_Functions
         ZipFiles(aFilenames, sSourceDirPath, sZipFileFullPath, sPassword, bUseStoreCompression)
 
     End Sub
-    Public Sub ZipFiles(ByVal aFilenames As ArrayList, ByVal sSourceRootPath As String, ByVal sZipFileFullPath As String, ByVal sPassword As String, Optional ByVal bUseStoreCompression As Boolean = False)
+    Public Shared Sub ZipFiles(ByVal aFilenames As ArrayList, ByVal sSourceRootPath As String, ByVal sZipFileFullPath As String, ByVal sPassword As String, Optional ByVal bUseStoreCompression As Boolean = False)
         Dim sFilename As String
         Dim sZipFileSubPath As String = ""
         Dim sZipFileName As String
@@ -519,7 +519,7 @@ Public Class DFM_Functions
 
 #Region "Encoding Functions"
 
-    Public Function EncryptText(ByVal strText As String, ByVal strEncrKey As String) As String
+    Public Shared Function EncryptText(ByVal strText As String, ByVal strEncrKey As String) As String
         Dim byKey() As Byte = {}
         Dim IV() As Byte = {&H12, &H34, &H56, &H78, &H90, &HAB, &HCD, &HEF}
         Dim inputByteArray() As Byte
@@ -547,7 +547,7 @@ Public Class DFM_Functions
 
     End Function
 
-    Public Function DecryptText(ByVal strText As String, ByVal strDecrKey As String) As String
+    Public Shared Function DecryptText(ByVal strText As String, ByVal strDecrKey As String) As String
 
         Dim byKey() As Byte = {}
         Dim IV() As Byte = {&H12, &H34, &H56, &H78, &H90, &HAB, &HCD, &HEF}
@@ -577,7 +577,7 @@ Public Class DFM_Functions
 
 #Region "UI Methods"
 
-    Public Sub ShowAbout(ByVal sApplication As String, ByVal sVersion As String, Optional ByVal sLegal As String = "")
+    Public Shared Sub ShowAbout(ByVal sApplication As String, ByVal sVersion As String, Optional ByVal sLegal As String = "")
         Dim frmAbout As New frmShowAbout
 
         If sLegal.Trim = "" Then
@@ -608,7 +608,7 @@ Public Class DFM_Functions
     End Sub
 
 
-    Public Function ShowInputBox(ByVal sPrompt As String, Optional ByVal sTitle As String = "", Optional ByVal sDefaultResponse As String = "", Optional ByVal bLowTextAlignment As Boolean = False, Optional ByVal bEnterTextAsPassword As Boolean = False) As String
+    Public Shared Function ShowInputBox(ByVal sPrompt As String, Optional ByVal sTitle As String = "", Optional ByVal sDefaultResponse As String = "", Optional ByVal bLowTextAlignment As Boolean = False, Optional ByVal bEnterTextAsPassword As Boolean = False) As String
         Dim frmInputBx As New frmInputBox
 
         frmInputBx.Text = sTitle
@@ -624,7 +624,7 @@ Public Class DFM_Functions
 
     End Function
 
-    Public Function ShowAlert(ByVal sPrompt As String, ByVal sTitle As String, Optional ByVal sButton1 As String = "OK", Optional ByVal sButton2 As String = "", Optional ByVal sButton3 As String = "", Optional ByVal iDefaultButton As Integer = 1, Optional ByVal iFormPixelWidth As Integer = 0, Optional ByVal bAlwaysOnTop As Boolean = False) As String
+    Public Shared Function ShowAlert(ByVal sPrompt As String, ByVal sTitle As String, Optional ByVal sButton1 As String = "OK", Optional ByVal sButton2 As String = "", Optional ByVal sButton3 As String = "", Optional ByVal iDefaultButton As Integer = 1, Optional ByVal iFormPixelWidth As Integer = 0, Optional ByVal bAlwaysOnTop As Boolean = False) As String
         Dim frmAlert As New frmShowAlert
 
         frmAlert.txtPrompt.Text = sPrompt
@@ -646,7 +646,7 @@ Public Class DFM_Functions
 
     End Function
 
-    Public Sub ShowMessage(ByVal sTitle As String, ByVal sHeader As String, ByVal sPrompt As String, Optional ByVal sDetails As String = "", Optional ByVal bModal As Boolean = True, Optional ByVal iFormPixelWidth As Integer = 0, Optional ByVal bAlwaysOnTop As Boolean = False)
+    Public Shared Sub ShowMessage(ByVal sTitle As String, ByVal sHeader As String, ByVal sPrompt As String, Optional ByVal sDetails As String = "", Optional ByVal bModal As Boolean = True, Optional ByVal iFormPixelWidth As Integer = 0, Optional ByVal bAlwaysOnTop As Boolean = False)
         Dim frmMessage As New frmShowMessage
 
         frmMessage.Text = sTitle
@@ -675,7 +675,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Handle Recursive Nested Exception Loading to fill a string 
     '   *****************************************************************
-    Public Function BuildExceptionMessage(ByVal exOuter As Exception, Optional ByVal sDelimiter As String = "  <--  ") As String
+    Public Shared Function BuildExceptionMessage(ByVal exOuter As Exception, Optional ByVal sDelimiter As String = "  <--  ") As String
         Dim exInner As Exception = Nothing
         Dim sResults As String = ""
 
@@ -695,14 +695,14 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Calculate a Assemblt Hash Value
     '   *****************************************************************
-    Public Function CalculateAssemblyHash(ByVal sAssemblySignature As String) As String
+    Public Shared Function CalculateAssemblyHash(ByVal sAssemblySignature As String) As String
         Return EncryptText(sAssemblySignature, sKey)
     End Function
 
     '   *****************************************************************
     ' Date Function to handle multi-cultural string to Date
     '   *****************************************************************
-    Public Function DateFromString(ByVal DateString As String) As Date
+    Public Shared Function DateFromString(ByVal DateString As String) As Date
         Dim DateValue As Date
 
         DateValue = Nothing
@@ -734,7 +734,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Format Constant Values into Text for display in interactive environments
     '   *****************************************************************
-    Public Function FormatConstant(ByVal sConstantValue As String) As String
+    Public Shared Function FormatConstant(ByVal sConstantValue As String) As String
         Select Case sConstantValue
             Case "Active" : Return "Active"
             Case "Deleted" : Return "Deleted"
@@ -753,7 +753,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Format Constant Status Values into Text for display in interactive environments
     '   *****************************************************************
-    Public Function FormatConstantStatus(ByVal sConstantValue As String) As String
+    Public Shared Function FormatConstantStatus(ByVal sConstantValue As String) As String
         Dim sTranslatedValue As String = ""
 
         Select Case sConstantValue
@@ -774,7 +774,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Returns a formatted string from an elapsed seconds input
     '   *****************************************************************
-    Public Function FormatSeconds(ByVal lTotalSeconds As Long, Optional ByVal TimeFormat As Integer = 3) As String
+    Public Shared Function FormatSeconds(ByVal lTotalSeconds As Long, Optional ByVal TimeFormat As Integer = 3) As String
         Dim Sec As Integer = 0
         Dim Min As Integer = 0
         Dim Hr As Integer = 0
@@ -893,7 +893,7 @@ Public Class DFM_Functions
     '   ******************************************************************
     ' Returns date formatted properly for use in file version properties
     '   ******************************************************************
-    Public Function FormatTimeForVersion() As String
+    Public Shared Function FormatTimeForVersion() As String
         Dim sDateTime As String
         Dim sTimeZone As String
         Dim myTZ As TimeZone = TimeZone.CurrentTimeZone
@@ -958,11 +958,11 @@ Public Class DFM_Functions
         FormatTimeForVersion = sDateTime & " " & sTimeZone
     End Function
 
-    Public Function GetGUID() As String
+    Public Shared Function GetGUID() As String
         GetGUID = Guid.NewGuid().ToString().ToUpper()
     End Function
 
-    Public Sub GetPropertiesFromConstants(ByVal sSourceFileName As String, ByVal sTargetFileName As String, Optional ByVal bLegacyGets As Boolean = False)
+    Public Shared Sub GetPropertiesFromConstants(ByVal sSourceFileName As String, ByVal sTargetFileName As String, Optional ByVal bLegacyGets As Boolean = False)
         'SCOPE: Will take a class file with Scope Function and Constants and create get
         '   property members for the application.
         If (File.Exists(sSourceFileName)) Then
@@ -1035,7 +1035,7 @@ Public Class DFM_Functions
         End If
     End Sub
 
-    Public Function IsFileSharingDate(ByVal sStringValue As String) As Boolean
+    Public Shared Function IsFileSharingDate(ByVal sStringValue As String) As Boolean
         'FUN: IsFileSharingDate(string)
         'VER: DFM/CMS
         'DTE: 09/23/2005
@@ -1056,7 +1056,7 @@ Public Class DFM_Functions
         End Try
     End Function
 
-    Public Function NextVersion(ByVal OldVersion As String) As String
+    Public Shared Function NextVersion(ByVal OldVersion As String) As String
         'Func: NextVerson()
         'desc: Handles Revision Numbering as well as preserves the revision
         'scope: Public
@@ -1104,7 +1104,7 @@ Public Class DFM_Functions
         End With
     End Function
 
-    Public Function ParseUserName(ByVal sUserName As String) As String
+    Public Shared Function ParseUserName(ByVal sUserName As String) As String
         Try
             If sUserName.Contains("[Prompt]") Then
                 ParseUserName = sUserName.Substring(sUserName.IndexOf("[Prompt]") + "[Prompt]".Length)
@@ -1120,7 +1120,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Return a standard relative path for Design DesignDirectory
     '   *****************************************************************
-    Public Function RelativeDesignPath(ByVal sDesignID As String) As String
+    Public Shared Function RelativeDesignPath(ByVal sDesignID As String) As String
         If sDesignID.Trim = "" Then
             DFMex.ThrowEx(New ArgumentException("Invalid input to function : DesignID can not be empty"))
         ElseIf sDesignID.Length < 3 Then
@@ -1138,7 +1138,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Utility function to convert windows illegal characters 
     ' to a readable name suitable for the library.
-    Public Sub RemoveIllegalCharacters(ByRef Value As String)
+    Public Shared Sub RemoveIllegalCharacters(ByRef Value As String)
         If Value Is Nothing Then Exit Sub
 
         Value = Value.Replace("\", "")
@@ -1157,7 +1157,7 @@ Public Class DFM_Functions
     ' Returns an Integer representing the scope Level of the current 
     ' Design given the result of a query
     '   *****************************************************************
-    Private Function ScopeLevel(ByVal sScopeResult As String) As Integer
+    Private Shared Function ScopeLevel(ByVal sScopeResult As String) As Integer
         Select Case sScopeResult
             Case "Library"  ' Lowest Level
                 Return 1
@@ -1177,7 +1177,7 @@ Public Class DFM_Functions
     '   *****************************************************************
     ' Returns a Formatted Version Number
     '   *****************************************************************
-    Public Function VersionNumberForCompare(ByVal VersionNumber As String) As String
+    Public Shared Function VersionNumberForCompare(ByVal VersionNumber As String) As String
         Dim sOutput As String = ""
         Dim Array() As String
 

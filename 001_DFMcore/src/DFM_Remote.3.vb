@@ -92,7 +92,7 @@ Partial Public Class DFM_Remote
                                        Optional ByVal sProductID As String = "", _
                                        Optional ByVal sFolderID As String = "") As String
 
-        Dim oLANLAREL As New DFM_RemoteDORVODORClient
+        Dim oLANLAREL As DFM_RemoteDORVODORClient = Nothing
         Dim oDefaultList As New DFM_List
         Dim sDefault As String = ""
         Dim sResult As String = ""
@@ -196,7 +196,7 @@ Partial Public Class DFM_Remote
         'Function should only return YES or NO.  Check default type in switchboard to determine combobox values.
 
 
-        Dim oLANLAREL As New DFM_RemoteDORVODORClient
+        Dim oLANLAREL As DFM_RemoteDORVODORClient = Nothing
         Dim sDefault As String = ""
         Dim oFoundDefault As DORVODOR_LANLAREL_NameValueCollection = Nothing
         Dim oRoleList As DORVODOR_LANLAREL_EntityRoleCollection = Nothing

@@ -5,7 +5,7 @@ Imports System.IO
 Imports PelnoRa.CoreRemoteCalls
 Imports PelnoRa
 Imports System.Net
-Imports DFMcore.DFM_Core
+Imports DFMcore.DFM_Core.Functions
 
 Partial Public Class DFM_Remote
 

@@ -1,4 +1,4 @@
-Imports DFM_Core.Functions
+Imports DFMcore.DFM_Core.Functions
 Imports PelnoRa
 
 Partial Public Class DFM_Remote
@@ -125,7 +125,7 @@ Public Function FileUpload(ByVal sFullPath As String, ByVal sTitle As String, By
 
 End Function
 
-Public Function PromptLogin(ByVal bPromptUser As Boolean, ByVal bPromptPassword As Boolean, ByRef sUserName As String, ByRef sUserPassword As String, Optional ByVal sCopyright As String = "", Optional ByVal sApplication As String = "") As Boolean
+Public Function PromptLogin(ByVal bPromptUser As Boolean, ByVal bPromptPassword As Boolean, Optional ByRef sUserName As String = "", Optional ByRef sUserPassword As String = "", Optional ByVal sCopyright As String = "", Optional ByVal sApplication As String = "") As Boolean
 
 	Dim dlgGetLoginCredentials As New DFMcore.dlgLogin
 	Dim fviAppInfo As FileVersionInfo = Nothing

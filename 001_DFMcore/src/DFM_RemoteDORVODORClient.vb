@@ -97,6 +97,7 @@ Public Class DFM_RemoteDORVODORClient
 			Else ' BINARY
 				objFormatter = New BinaryClientFormatterSinkProvider(objFormatterProperties, New Hashtable)
 			End If
+			objFormatter.Next = New DFM_RemoteResponseDrainProvider ' close each response, or Mono keeps the connection
 
 			If objChannelProperties Is Nothing Then objChannelProperties = New Hashtable
 			objChannelProperties.Item("name") = String.Empty

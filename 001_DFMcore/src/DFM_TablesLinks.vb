@@ -205,13 +205,13 @@ Public Class DFM_TablesLinks
     Friend Function GetClassFromDataRow(ByVal oDataRow As System.Data.DataRow) As DFM_TablesLinksRow
         Dim oClass As DFM_TablesLinksRow = New DFM_TablesLinksRow
 
-        oClass.ExtendedInformation = GetStringFieldFromRow(oDataRow, "ExtendedInformation")
-        oClass.ID = GetStringFieldFromRow(oDataRow, "ID")
-        oClass.LinkType = GetStringFieldFromRow(oDataRow, "LinkType")
-        oClass.LoadingObjectID = GetStringFieldFromRow(oDataRow, "LoadingObjectID")
-        oClass.ObjectId = GetStringFieldFromRow(oDataRow, "ObjectId")
-        oClass.ObjectType = GetStringFieldFromRow(oDataRow, "ObjectType")
-        oClass.RelationShip = GetStringFieldFromRow(oDataRow, "RelationShip")
+        oClass.ExtendedInformation = Database.GetStringFieldFromRow(oDataRow, "ExtendedInformation")
+        oClass.ID = Database.GetStringFieldFromRow(oDataRow, "ID")
+        oClass.LinkType = Database.GetStringFieldFromRow(oDataRow, "LinkType")
+        oClass.LoadingObjectID = Database.GetStringFieldFromRow(oDataRow, "LoadingObjectID")
+        oClass.ObjectId = Database.GetStringFieldFromRow(oDataRow, "ObjectId")
+        oClass.ObjectType = Database.GetStringFieldFromRow(oDataRow, "ObjectType")
+        oClass.RelationShip = Database.GetStringFieldFromRow(oDataRow, "RelationShip")
         ' ParentCollection is assigned last. While it is Nothing, the setters above do not
         ' call UpdateRow, so the stored row is never rewritten from a half-filled copy.
         oClass.ParentCollection = Me

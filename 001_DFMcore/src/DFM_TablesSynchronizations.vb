@@ -160,13 +160,13 @@ Public Class DFM_TablesSynchronizations
     Friend Function GetClassFromDataRow(ByVal oDataRow As System.Data.DataRow) As DFM_TablesSynchronizationsRow
         Dim oClass As DFM_TablesSynchronizationsRow = New DFM_TablesSynchronizationsRow
 
-        oClass.LANLAREL_ID = GetStringFieldFromRow(oDataRow, "LANLAREL_ID")
-        oClass.ObjectID = GetStringFieldFromRow(oDataRow, "ObjectID")
-        oClass.ObjectDisplayName = GetStringFieldFromRow(oDataRow, "ObjectDisplayName")
-        oClass.ObjectType = GetStringFieldFromRow(oDataRow, "ObjectType")
-        oClass.ProjectID = GetStringFieldFromRow(oDataRow, "ProjectID")
-        oClass.ProjectDisplayName = GetStringFieldFromRow(oDataRow, "ProjectDisplayName")
-        oClass.SyncType = GetStringFieldFromRow(oDataRow, "SyncType")
+        oClass.LANLAREL_ID = Database.GetStringFieldFromRow(oDataRow, "LANLAREL_ID")
+        oClass.ObjectID = Database.GetStringFieldFromRow(oDataRow, "ObjectID")
+        oClass.ObjectDisplayName = Database.GetStringFieldFromRow(oDataRow, "ObjectDisplayName")
+        oClass.ObjectType = Database.GetStringFieldFromRow(oDataRow, "ObjectType")
+        oClass.ProjectID = Database.GetStringFieldFromRow(oDataRow, "ProjectID")
+        oClass.ProjectDisplayName = Database.GetStringFieldFromRow(oDataRow, "ProjectDisplayName")
+        oClass.SyncType = Database.GetStringFieldFromRow(oDataRow, "SyncType")
         ' ParentCollection is set last, so the setters above do not call UpdateRow while the
         ' copy is only partly filled.
         oClass.ParentCollection = Me

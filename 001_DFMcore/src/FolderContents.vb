@@ -1,5 +1,5 @@
 Imports System.Data.SqlServerCe
-Imports DFM_Core.Functions
+Imports DFMcore.DFM_Core.Functions
 Imports System.Collections.Generic
 
 #Region "FolderContents Collection object"
@@ -225,10 +225,10 @@ Public Class DFM_TablesFolderContents
 	Friend Function GetClassFromDataRow(ByVal oDataRow As DataRow) As DFM_TablesFolderContentsRow
 		Dim oReturnRow As New DFM_TablesFolderContentsRow
 
-		oReturnRow.DisplayOrder = GetStringFieldFromRow(oDataRow, "DisplayOrder")
-		oReturnRow.FolderID = GetStringFieldFromRow(oDataRow, "FolderID")
-		oReturnRow.ItemID = GetStringFieldFromRow(oDataRow, "ItemID")
-		oReturnRow.ProductID = GetStringFieldFromRow(oDataRow, "ProductID")
+		oReturnRow.DisplayOrder = Database.GetStringFieldFromRow(oDataRow, "DisplayOrder")
+		oReturnRow.FolderID = Database.GetStringFieldFromRow(oDataRow, "FolderID")
+		oReturnRow.ItemID = Database.GetStringFieldFromRow(oDataRow, "ItemID")
+		oReturnRow.ProductID = Database.GetStringFieldFromRow(oDataRow, "ProductID")
 
 		oReturnRow.ParentCollection = Me
 		Return oReturnRow

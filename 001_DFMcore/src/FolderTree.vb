@@ -1,5 +1,5 @@
 Imports System.Data.SqlServerCe
-Imports DFM_Core.Functions
+Imports DFMcore.DFM_Core.Functions
 Imports System.Collections.Generic
 
 #Region " DFM FolderTree Collection object"
@@ -190,17 +190,17 @@ Public Class DFM_TablesFolderTree
 	Friend Function GetClassFromDataRow(ByVal oDataRow As DataRow) As DFM_TablesFolderTreeRow
 		Dim oReturnRow As New DFM_TablesFolderTreeRow
 
-		oReturnRow.ChildFolderDisplayName = GetStringFieldFromRow(oDataRow, "ChildFolderDisplayName")
-		oReturnRow.ChildFolderID = GetStringFieldFromRow(oDataRow, "ChildFolderID")
-		oReturnRow.ChildFolderStatus = GetStringFieldFromRow(oDataRow, "ChildFolderStatus")
-		oReturnRow.ChildFolderReleaseDate = GetStringFieldFromRow(oDataRow, "ChildFolderReleaseDate")
-		oReturnRow.ChildFolderExpireDate = GetStringFieldFromRow(oDataRow, "ChildFolderExpireDate")
+		oReturnRow.ChildFolderDisplayName = Database.GetStringFieldFromRow(oDataRow, "ChildFolderDisplayName")
+		oReturnRow.ChildFolderID = Database.GetStringFieldFromRow(oDataRow, "ChildFolderID")
+		oReturnRow.ChildFolderStatus = Database.GetStringFieldFromRow(oDataRow, "ChildFolderStatus")
+		oReturnRow.ChildFolderReleaseDate = Database.GetStringFieldFromRow(oDataRow, "ChildFolderReleaseDate")
+		oReturnRow.ChildFolderExpireDate = Database.GetStringFieldFromRow(oDataRow, "ChildFolderExpireDate")
 
 		' DisplayOrder is Decimal in the table, and CType rounds halves to even, so 2.5 becomes 2
 		' and 3.5 becomes 4.
-		oReturnRow.DisplayOrder = CType(GetDecimalFieldFromRow(oDataRow, "DisplayOrder"), Integer)
-		oReturnRow.ParentFolderID = GetStringFieldFromRow(oDataRow, "ParentFolderID")
-		oReturnRow.ProductID = GetStringFieldFromRow(oDataRow, "ProductID")
+		oReturnRow.DisplayOrder = CType(Database.GetDecimalFieldFromRow(oDataRow, "DisplayOrder"), Integer)
+		oReturnRow.ParentFolderID = Database.GetStringFieldFromRow(oDataRow, "ParentFolderID")
+		oReturnRow.ProductID = Database.GetStringFieldFromRow(oDataRow, "ProductID")
 
 		oReturnRow.ParentCollection = Me
 		Return oReturnRow

@@ -201,7 +201,7 @@ Partial Public Class dlgAttributes
             'Load the items into the combo
             '------------------------------------------------------
             Dim items As DORVODOR_LANLAREL_ListItem
-            For Each items In oList(oAttrib.ListID)
+            For Each items In oList.Item(oAttrib.ListID)
               cboField.Items.Add(items)
               ' If several items are marked default, the last one wins.
               If items.DefaultItem Then

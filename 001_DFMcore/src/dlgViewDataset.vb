@@ -24,6 +24,8 @@ Public Class dlgViewDataset
     Public Enum DatasetType
         Standard = 0
         LANLAREL_Exception
+        ' The gateway logs have no server details to fetch.
+        DORVODOR_Exception = Standard
     End Enum
 
     Private oSourceDataset As DataSet

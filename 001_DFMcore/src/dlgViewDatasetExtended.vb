@@ -3,7 +3,7 @@
 Imports DevExpress.XtraTreeList
 Imports DevExpress.Data
 Imports System.Windows.Forms
-Imports DFM_Core.Functions
+Imports DFMcore.DFM_Core.Functions
 Imports DFM_Core.Functions.UI
 
 #End Region
@@ -750,7 +750,7 @@ Partial Public Class dlgViewDatasetExtended
 
         Dim tlcMessage As DevExpress.XtraTreeList.Columns.TreeListColumn = tvwDataset.Columns.Add
 
-        InitializeTreeListColumn_Shared(tlcMessage, False)
+        UI.InitializeTreeListColumn_Shared(tlcMessage, False)
         With tlcMessage
             .Caption = "Message"
             .VisibleIndex = 0

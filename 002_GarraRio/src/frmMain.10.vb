@@ -383,7 +383,7 @@ Partial Public Class frmMain
                                 ' matches the server's SYS_ATTR202 attribute of the default design
                                 ' format. Any mismatch or missing file triggers a fresh download.
                                 ' DefaultDesignFormatId was already checked as non-empty above.
-                                keepDownloaded = vItem.Formats(vItem.DefaultDesignFormatId).Attributes("SYS_ATTR202").Value
+                                keepDownloaded = vItem.Formats.Item(vItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value
                                 Dim oFile As New FileInfo(ChooseComponent(oDFM.Tables.Design.DesignFormatFullPath))
                                 If oFile.Exists AndAlso keepDownloaded = DFMcore.DFM_Core.Functions.GetFileHash(oFile.FullName) Then
                                     FilePath = oFile.FullName
@@ -579,8 +579,8 @@ Partial Public Class frmMain
                             ' Documents(mItem.ID) expects the source item to be in the design
                             ' index. Its entry is marked with the new under-change status and
                             ' linked forward to the new version through Next_Version_ID.
-                            oDFM.Tables.DesignIndex.Documents(mItem.ID).UnderChangeStatus = mItem.UnderChangeStatus
-                            oDFM.Tables.DesignIndex.Documents(mItem.ID).Next_Version_ID = newGUID
+                            oDFM.Tables.DesignIndex.Documents.Item(mItem.ID).UnderChangeStatus = mItem.UnderChangeStatus
+                            oDFM.Tables.DesignIndex.Documents.Item(mItem.ID).Next_Version_ID = newGUID
                             ' Update folder contents if the new version of this document is not in the index
                             If oDFM.Tables.DesignIndex.FolderContents.Contains(oDFM.Tables.Design.Design_ID, oDFM.Tables.Design.ParentInfo.Folder_ID, oDFM.Tables.Design.ParentInfo.Product_ID) = False Then
                                 Dim contents As New DFM_TablesFolderContentsRow

@@ -50,8 +50,8 @@ Partial Public Class frmMain
             End If
             ' The index entry for this design is kept in step with the design's new name and
             ' Active status.
-            oDFM.Tables.DesignIndex.Documents(oDFM.Tables.Design.Design_ID).Design_Status = oDFM.Tables.Design.Design_Status
-            oDFM.Tables.DesignIndex.Documents(oDFM.Tables.Design.Design_ID).Design_Name = oDFM.Tables.Design.Design_Name
+            oDFM.Tables.DesignIndex.Documents.Item(oDFM.Tables.Design.Design_ID).Design_Status = oDFM.Tables.Design.Design_Status
+            oDFM.Tables.DesignIndex.Documents.Item(oDFM.Tables.Design.Design_ID).Design_Name = oDFM.Tables.Design.Design_Name
             oDFM.FileOps.SaveDesignIndexXML()
 
             oDFM.DeleteROFile(Functions.CombinePath(oDFM.Tables.Design.DesignPath, "dfmFSShare_Submit_Complete.txt", "", "", "", "", "", ""))

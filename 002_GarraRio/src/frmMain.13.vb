@@ -327,8 +327,8 @@ Partial Public Class frmMain
                         ' The root folder has no parent node. It cannot be renamed, and it has no
                         ' parent to check for duplicate names.
                         If oSendingHitInfo.ParentNode Is Nothing Then
-                            Functions.ShowAlert("This is the root folder.  The root folder can not be renamed." & ControlChars.NewLine() & _
-                                       ControlChars.NewLine() & "Please select a sub-folder and try again.", oDFM.ApplicationName, "OK", "", "")
+                            Functions.ShowAlert("This is the root folder.  The root folder can not be renamed." & ControlChars.NewLine & _
+                                       ControlChars.NewLine & "Please select a sub-folder and try again.", oDFM.ApplicationName, "OK", "", "")
                             Exit Sub
                         Else
                             Try

@@ -136,7 +136,7 @@ Partial Public Class frmMain
                 ' The default format's SYS_ATTR202 attribute is compared with this file's hash. A
                 ' match means the working file equals the previous version, so the user is warned
                 ' before a duplicate version is created.
-                If PreviousItem.Formats(PreviousItem.DefaultDesignFormatId).Attributes("SYS_ATTR202").Value = Core.Functions.GetFileHash(oTempFile.FullName) Then
+                If PreviousItem.Formats.Item(PreviousItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value = Core.Functions.GetFileHash(oTempFile.FullName) Then
                     If Core.Functions.ShowAlert("No changes have been made to this document." & ControlChars.NewLine & _
                                        "If you continue, a new version will be created that is identical to the previous version." & ControlChars.NewLine & _
                                        "You can also choose Cancel then Undo Checkout.", _
@@ -162,7 +162,7 @@ Partial Public Class frmMain
             End If
 
             ' Layer 1: Live Server
-            Dim oItemType As DORVODOR_LANLAREL_ItemTypeList = oDFM.Remote.GetItemTypes(oDFM.Tables.Design.ParentInfo.Owner_ID)
+            Dim oItemType As DORVODOR_LANLAREL_ItemTypeList = oDFM.Remote.GetItemTypes(oDFM.Tables.Design.ParentInfo.Owner_ID, 4, 2)
             ' The type list is saved locally only when Best_Functionality is set, keyed by library
             ' rather than by owner.
             If oDFM.Best_Functionality Then

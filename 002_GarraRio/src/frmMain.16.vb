@@ -96,7 +96,7 @@ Partial Public Class frmMain
         Try
             ' bCheckOnly is read as the edit-permission result. It starts False, so if it is not
             ' set, the undo is refused.
-            oDFM.Remote.GetFolderPermissions(oItem.ParentInfo.Folder_ID, Nothing, bCheckOnly)
+            oDFM.Remote.GetFolderPermissions(oItem.ParentInfo.Folder_ID, Nothing, bCheckOnly, Nothing)
         Catch ex As Exception
             DFMcore.DFM_Core.Functions.ShowMessage("Server Error", "Cannot Retrieve the Folder Permissions", oDFM.DFMex.FormatMessage(ex.Message), Now.ToString & vbCrLf & ex.ToString, True)
             Exit Sub
@@ -160,7 +160,7 @@ Partial Public Class frmMain
                         ' A hash equal to the server's SYS_ATTR202 value for the default design
                         ' format counts as an untouched edit file, so no prompt is shown. An empty
                         ' hash also skips the prompt, and the undo then goes ahead as "no edit".
-                        If oHeavyItem.Formats(oHeavyItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value = sHash Then
+                        If oHeavyItem.Formats.Item(oHeavyItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value = sHash Then
                             'no edit exists
                         Else
                             If sHash <> "" Then
@@ -236,8 +236,8 @@ Partial Public Class frmMain
 
             ' The server has already been updated by this point. A failure here, such as no index
             ' entry for oItem.ID, is reported but leaves the local index unsaved.
-            oDFM.Tables.DesignIndex.Documents(oItem.ID).UnderChangeStatus = oItem.UnderChangeStatus
-            oDFM.Tables.DesignIndex.Documents(oItem.ID).Next_Version_ID = ""
+            oDFM.Tables.DesignIndex.Documents.Item(oItem.ID).UnderChangeStatus = oItem.UnderChangeStatus
+            oDFM.Tables.DesignIndex.Documents.Item(oItem.ID).Next_Version_ID = ""
             If oPreviousItem Is Nothing = False Then
                 oDFM.Tables.DesignIndex.DeleteDocumentFromDatabase(oPreviousItem.ID)
             End If

@@ -135,7 +135,7 @@ Partial Public Class frmMain
                         If oDFM.OwnerCache Is Nothing = False Then
                             ' A cache entry whose ID is blank is treated as no permission for this
                             ' owner.
-                            Dim oldOwner As PelnoRa.DORVODOR_LANLAREL_OwnerInfo = oDFM.OwnerCache(DirParent.ParentInfo.Owner_ID)
+                            Dim oldOwner As PelnoRa.DORVODOR_LANLAREL_OwnerInfo = oDFM.OwnerCache.Item(DirParent.ParentInfo.Owner_ID)
                             If oldOwner.ID = "" Then
                                 Dim strOwner As String
                                 If DirParent.ParentInfo.Owner_DisplayName = "" Then

@@ -299,7 +299,7 @@ Partial Public Class frmMain
                                         sFullPath = ChooseComponent(oDFM.Tables.Design.ViewableFormat)
                                     Else
                                         'see if there is an attribute
-                                        Dim sHash As String = itm.Formats.Item(itm.DefaultViewableFormatId).Components.Row(1).Attributes("DFM_ATTR002").Value
+                                        Dim sHash As String = itm.Formats.Item(itm.DefaultViewableFormatId).Components.Row(1).Attributes.Item("DFM_ATTR002").Value
 
                                         'get the file 
                                         Dim fi As FileInfo = New FileInfo(ChooseComponent(oDFM.Tables.Design.ViewableFormat))
@@ -332,7 +332,7 @@ Partial Public Class frmMain
                                         sFullPath = ChooseComponent(oDFM.Tables.Design.DesignFormatFullPath)
                                     Else
                                         'see if there is an attribute
-                                        Dim sHash As String = itm.Formats.Item(itm.DefaultDesignFormatId).Attributes("SYS_ATTR202").Value
+                                        Dim sHash As String = itm.Formats.Item(itm.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value
 
                                         'get the file 
                                         Dim fi As FileInfo = New FileInfo(ChooseComponent(oDFM.Tables.Design.DesignFormatFullPath))
@@ -395,7 +395,7 @@ Partial Public Class frmMain
                                 sFullPath = ChooseComponent(oDFM.Tables.Design.DesignFormatFullPath)
                             Else
                                 'see if there is an attribute
-                                Dim sHash As String = itm.Formats.Item(itm.DefaultDesignFormatId).Attributes("SYS_ATTR202").Value
+                                Dim sHash As String = itm.Formats.Item(itm.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value
 
                                 'get the file 
                                 Dim fi As FileInfo = New FileInfo(ChooseComponent(oDFM.Tables.Design.DesignFormatFullPath))
@@ -435,7 +435,7 @@ Partial Public Class frmMain
                                 sFullPath = ChooseComponent(oDFM.Tables.Design.PrintableFormat)
                             Else
                                 'see if there is an attribute
-                                Dim sHash As String = itm.Formats.Item(itm.DefaultPrintableFormatId).Components.Row(1).Attributes("DFM_ATTR002").Value
+                                Dim sHash As String = itm.Formats.Item(itm.DefaultPrintableFormatId).Components.Row(1).Attributes.Item("DFM_ATTR002").Value
 
                                 'get the file 
                                 Dim fi As FileInfo = New FileInfo(ChooseComponent(oDFM.Tables.Design.PrintableFormat))

@@ -225,7 +225,7 @@ Partial Public Class frmMain
             Return True
         Catch ex As Exception
             Try
-                oDFM.Remote.CreateExceptionLogEntry(DFMcore.DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, "Unhandled exception in ModifyItemStatus", Application.ProductName, Application.ProductVersion, "", "")
+                oDFM.Remote.CreateExceptionLogEntry(DFMcore.DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, "Unhandled exception in ModifyItemStatus", System.Windows.Forms.Application.ProductName, System.Windows.Forms.Application.ProductVersion, "", "")
             Catch ex2 As Exception
 
             End Try

@@ -126,7 +126,7 @@ Partial Public Class frmMain
 
                             ' The cache returns an entry with a blank ID when the user has no
                             ' access to this owner.
-                            Dim OwnInfo As DORVODOR_LANLAREL_OwnerInfo = oDFM.OwnerCache(oFolder.ParentInfo.Owner_ID)
+                            Dim OwnInfo As DORVODOR_LANLAREL_OwnerInfo = oDFM.OwnerCache.Item(oFolder.ParentInfo.Owner_ID)
 
                             If OwnInfo.ID = "" Then
                                 ' no permission

@@ -89,7 +89,7 @@ Partial Public Class frmMain
                                     Catch ex As UnauthorizedAccessException
                                         DFMcore.DFM_Core.Functions.ShowAlert("Unable to copy the file to the target location specified.  Make sure there is not directory with this filename and also make sure the directory is not read only." & vbNewLine & vbNewLine & DFMcore.DFM_Core.Functions.BuildExceptionMessage(ex, vbNewLine) & vbNewLine & vbNewLine & "No futher extracts will be attempted.", oDFM.ApplicationName, "OK")
                                         Return False
-                                    Catch ex As Security.SecurityException
+                                    Catch ex As System.Security.SecurityException
                                         DFMcore.DFM_Core.Functions.ShowAlert("Unable to copy the file to the target location specified.  Make sure you have permission to write files in this directory." & vbNewLine & vbNewLine & DFMcore.DFM_Core.Functions.BuildExceptionMessage(ex, vbNewLine) & vbNewLine & vbNewLine & "No futher extracts will be attempted.", oDFM.ApplicationName, "OK")
                                         Return False
                                     Catch ex As Exception

@@ -349,6 +349,74 @@ Partial Public Class frmMain
 
     End Sub
 
+#Region " Mouse Down Event - Item Select, menu display "
+    Private Sub tvwItems_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvwItems.MouseDown
+
+        ' HitInfo used by all the item menu handlers
+        oHitInfoItem = Me.tvwItems.CalcHitInfo(New Point(e.X, e.Y))
+
+        ' A drag starts once the pointer, left button held, leaves this box (tvwItems_MouseMove)
+        If e.Button = MouseButtons.Left AndAlso Not oHitInfoItem.Node Is Nothing Then
+            Dim oDragSize As Size = SystemInformation.DragSize
+            dragBoxFromMouseDown = New Rectangle(New Point(e.X - (oDragSize.Width \ 2), e.Y - (oDragSize.Height \ 2)), oDragSize)
+        Else
+            dragBoxFromMouseDown = Rectangle.Empty
+        End If
+
+        If e.Button = MouseButtons.Right AndAlso (oHitInfoItem.HitInfoType = HitInfoType.RowIndicator Or oHitInfoItem.HitInfoType = HitInfoType.Cell) Then
+            ' Display the Right Click CONTEXT MENU for an ITEMS node
+            Dim oItemObject As Object = oHitInfoItem.Node.GetValue("Item_Object")
+            Dim oMenuItem As MenuItem
+            For Each oMenuItem In Me.cmnuItems.MenuItems
+                ' Commands the licence or the server turned off (disabled) stay hidden.
+                oMenuItem.Visible = oMenuItem.Enabled
+            Next
+            cmnuAddMarkup.Visible = cmnuAddMarkup.Enabled
+            ' Commands the Options (or the server settings) leave off the menu
+            cmnuOpen.Visible = cmnuOpen.Visible AndAlso DFM_Settings.cMenuShowOpen
+            cmnuViewInLANLAREL.Visible = cmnuViewInLANLAREL.Visible AndAlso DFM_Settings.cMenuShowView
+            cmnuEdit.Visible = cmnuEdit.Visible AndAlso DFM_Settings.cMenuShowEdit
+            cmnuSubmit.Visible = cmnuSubmit.Visible AndAlso DFM_Settings.cMenuShowSubmitChanges
+            cmnuUndoCheckOut.Visible = cmnuUndoCheckOut.Visible AndAlso DFM_Settings.cMenuShowUndoCheckOut
+            cmnuReplace.Visible = cmnuReplace.Visible AndAlso DFM_Settings.cMenuShowRevise
+            cmnuExtract.Visible = cmnuExtract.Visible AndAlso DFM_Settings.cMenuShowExtract
+            If TypeOf oItemObject Is DFM_TablesDocumentsRow Then
+                ' An offline document: the commands that need the server are hidden.
+                cmnuSubmit.Visible = False
+                cmnuUndoCheckOut.Visible = False
+                cmnuReplace.Visible = False
+                cmnuAddViewableFormat.Visible = False
+                cmnuLink.Visible = False
+                cmnuModifyStatus.Visible = False
+                cmnuAddMarkup.Visible = False
+                cmnuRFI.Visible = False
+                cmnuURLItem.Visible = False
+                cmnuRemove.Visible = False
+            ElseIf Not TypeOf oItemObject Is DORVODOR_LANLAREL_FolderItem3 Then
+                ' A link not yet expanded: only the list commands apply.
+                For Each oMenuItem In Me.cmnuItems.MenuItems
+                    oMenuItem.Visible = oMenuItem.Visible AndAlso (oMenuItem Is cmnuPaste OrElse oMenuItem Is cmnuRefreshItems OrElse oMenuItem Is cmnuClearSort OrElse oMenuItem.Text = "-")
+                Next
+            End If
+            HideSeperators(Me.cmnuItems.MenuItems)
+            Me.tvwItems.ContextMenu = Me.cmnuItems
+        ElseIf e.Button = MouseButtons.Right Then
+            ' Right click beside the nodes: only the list commands.
+            Dim oMenuItem As MenuItem
+            For Each oMenuItem In Me.cmnuItems.MenuItems
+                oMenuItem.Visible = oMenuItem.Enabled AndAlso (oMenuItem Is cmnuPaste OrElse oMenuItem Is cmnuRefreshItems OrElse oMenuItem Is cmnuClearSort OrElse oMenuItem.Text = "-")
+            Next
+            HideSeperators(Me.cmnuItems.MenuItems)
+            Me.tvwItems.ContextMenu = Me.cmnuItems
+        Else
+            ' Other clicks detach the menu, so it cannot open for a spot that no longer applies.
+            Me.tvwItems.ContextMenu = Nothing
+        End If
+
+    End Sub
+
+#End Region
+
 #Region " Mouse Up event - show that single items selected is cool "
 
     Private Sub tvwItems_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvwItems.MouseUp

@@ -305,7 +305,7 @@ Partial Public Class frmMain
 
                 If oItemHeavy.TypeID = "SYS_ITEMTYPE_RFI" Then 'hmmm.. this is pretty shakey
                     'Ensure the RFI is not closed yet
-                    If oItemHeavy.Attributes("SYS_ATTR182").Value = "-1" Then
+                    If oItemHeavy.Attributes.Item("SYS_ATTR182").Value = "-1" Then
                         '182 Is "Is Closed" 
                         '183 Is "Closed Date"
                         DFMcore.DFM_Core.Functions.ShowAlert("This RFI is already closed.", oDFM.ApplicationName, "OK", "", "", 1, 0, False)
@@ -468,7 +468,7 @@ Partial Public Class frmMain
 
                 If oItemHeavy.TypeID = "SYS_ITEMTYPE_RFI" Then 'hmmm.. this is pretty shakey
                     'Ensure the RFI is not closed yet
-                    If oItemHeavy.Attributes("SYS_ATTR182").Value = "-1" Then
+                    If oItemHeavy.Attributes.Item("SYS_ATTR182").Value = "-1" Then
                         '182 Is "Is Closed" 
                         '183 Is "Closed Date"
                         DFMcore.DFM_Core.Functions.ShowAlert("This RFI is already closed.", oDFM.ApplicationName, "OK", "", "", 1, 0, False)

@@ -297,25 +297,7 @@ Partial Public Class frmMain
 
 #End Region
 
-    Private Enum ProgramState As Integer
-        Idle = 0
-        WaitingForTimer = 1
-        ProcessingDragDrop = 2
-        WaitingPendingToActive = 3
-        ProcessingBatchUpload = 4
-        ProcessingDownload = 5
-        StartingUp = 6
-        FollowingLink = 7
-    End Enum
-
     Public Delegate Sub SetTextCallback(ByVal text As String)
-
-    Private Enum StatusMenu As Integer
-        Items = 0
-        Folders = 1
-        Projects = 2
-        Portals = 3
-    End Enum
 
     Public Delegate Sub SubmitEditCallback(ByVal text As String)
 

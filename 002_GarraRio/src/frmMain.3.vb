@@ -200,6 +200,59 @@ Partial Public Class frmMain
 
 #End Region 'New
 
+#Region " Form Load "
+
+    ''' <summary>
+    ''' Sets up what the designer leaves bare, reads back what Closing and the menus saved, then
+    ''' follows the command line and connects. Start-up ends here, so the form goes Idle.
+    ''' </summary>
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        'Folder tree columns, portal and project combos, the project menu and the new-items timer
+        DFMcore.DFM_Core.Functions.UI.InitializeTreeList_Folder(tvwFolders, False, False, False)
+        DFMcore.DFM_Core.Functions.UI.InitializeImageComboBoxEdit_Portals(cboPortals)
+        DFMcore.DFM_Core.Functions.UI.InitializeImageComboBoxEdit_Products(cboProjects)
+        cboProjects.ContextMenu = cmnuProjects
+        pnlMyPC.Visible = False
+        AddHandler tmrNewItems.Tick, AddressOf tmrNewItems_Tick
+
+        'Thumbnail size from the Options, e.g. "100%" of the 225 x 150 thumbnail images
+        Dim dScale As Double = Val(GarviTo.DFM_Settings.ThumbnailSize) / 100
+        oThumbnailSize = New Size(CInt(DFMcore.DFM_Core.Functions.UI.ThumbnailImages.ImageSize.Width * dScale), _
+                                  CInt(DFMcore.DFM_Core.Functions.UI.ThumbnailImages.ImageSize.Height * dScale))
+
+        'Window position, splitter and status filters as Closing and mnuStatusToggle saved them
+        Dim m_RegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\VB and VBA Program Settings\\Garvador DFM\\DFM_LooseFileClient")
+        If m_RegKey IsNot Nothing Then
+            If m_RegKey.GetValue("MainWidth") IsNot Nothing Then
+                Me.SetBounds(CInt(m_RegKey.GetValue("MainLeft", iNormalLeft)), CInt(m_RegKey.GetValue("MainTop", iNormalTop)), _
+                             CInt(m_RegKey.GetValue("MainWidth")), CInt(m_RegKey.GetValue("MainHeight", iNormalHeight)))
+                iNormalSplit = CInt(m_RegKey.GetValue("MainSplit", iNormalSplit))
+                tvwFolders.Width = iNormalSplit
+            End If
+            For Each oStatusItem As ToolStripItem In mnuStatus.DropDownItems
+                If TypeOf oStatusItem Is ToolStripMenuItem AndAlso m_RegKey.GetValue(oStatusItem.Text) IsNot Nothing Then
+                    CType(oStatusItem, ToolStripMenuItem).Checked = CBool(m_RegKey.GetValue(oStatusItem.Text))
+                End If
+            Next
+            m_RegKey.Close()
+        End If
+        mnuObserveReleaseExpireDate.Checked = CBool(GetSetting("Garvador DFM", "DFM_LooseFileClient", mnuObserveReleaseExpireDate.Text, CStr(mnuObserveReleaseExpireDate.Checked)))
+
+        'List or Thumbnail view as last chosen
+        If GetSetting("Garvador DFM", "DFM_LooseFileClient", mnuThumbnailView.Text, "False") = "True" Then
+            mnuViewMode(mnuThumbnailView, Nothing)
+        Else
+            mnuViewMode(mnuListView, Nothing)
+        End If
+
+        CommandLineCheck(Environment.GetCommandLineArgs(), False)
+        AdjustFunctionality()
+        bRunOnce = True
+        TimerState = ProgramState.Idle
+    End Sub
+
+#End Region 'Load
+
 #Region " Public Sub AdjustFunctionality() "
 
     ''' <summary>
@@ -546,6 +599,16 @@ Partial Public Class frmMain
         If oDFM.ManageSettings(False, "", "", "", "", "") Then
             mnuRemote_Click(Nothing, Nothing)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Manage File Sharing Preferences: every DFM_Settings value.
+    ''' </summary>
+    Private Sub mnuOptions_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuOptions.Click
+        Dim dlgOptions As New GarviTo.dlgManageDefaults(oDFM)
+        dlgOptions.Icon = Me.Icon
+        dlgOptions.ShowDialog(Me)
+        dlgOptions.Dispose()
     End Sub
 
     ''' <summary>

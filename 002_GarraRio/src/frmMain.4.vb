@@ -126,7 +126,7 @@ Partial Public Class frmMain
                         ' read only after this point, so they reflect the logged-in user.
                         If Not oDFM.Remote.PromptLogin( _
                                 bCustomerLogin, _
-                                bUserLogin, , , _
+                                bUserLogin, "", "", _
                                 oVersion.LegalCopyright & vbCrLf & "All rights reserved.", _
                                 oDFM.ApplicationName) Then
                             bAdministrator = False
@@ -160,7 +160,7 @@ Partial Public Class frmMain
                 bAdminNeeded = True
             Else
                 If sLibraryID.Trim <> "" Then
-                    If oDFM.GetFileShareDefaultYesNo("SUPPORTALLSTATUSOPTIONS", , , sLibraryID, "", "", "", "") Then
+                    If oDFM.GetFileShareDefaultYesNo("SUPPORTALLSTATUSOPTIONS", "", "", sLibraryID, "", "", "", "") Then
                         bAdminNeeded = True
                     Else
                         bAdminNeeded = False
@@ -341,7 +341,7 @@ Partial Public Class frmMain
                 omyDefault = oDFM.Remote.GetDefaults(sLibraryID, "Library", "DFM_FILESHARING")
 
                 '   about this file
-                sValue = omyDefault.NameValues("CMENU_EDIT").Value
+                sValue = omyDefault.NameValues.Item("CMENU_EDIT").Value
                 ' Only YES or NO, in any case, changes a setting; blank or other values leave the
                 ' current state. The menu item and the stored setting are always changed together.
                 If sValue <> "" Then
@@ -354,7 +354,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.cMenuShowEdit = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("CMENU_EXTRACT").Value
+                sValue = omyDefault.NameValues.Item("CMENU_EXTRACT").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -365,7 +365,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.cMenuShowExtract = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("CMENU_OPEN").Value
+                sValue = omyDefault.NameValues.Item("CMENU_OPEN").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -376,7 +376,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.cMenuShowOpen = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("CMENU_REVISE").Value
+                sValue = omyDefault.NameValues.Item("CMENU_REVISE").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -387,7 +387,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.cMenuShowRevise = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("CMENU_SUBMIT").Value
+                sValue = omyDefault.NameValues.Item("CMENU_SUBMIT").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -398,7 +398,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.cMenuShowSubmitChanges = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("CMENU_UNDOCHECKOUT").Value
+                sValue = omyDefault.NameValues.Item("CMENU_UNDOCHECKOUT").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -409,7 +409,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.cMenuShowUndoCheckOut = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("CMENU_VIEW").Value
+                sValue = omyDefault.NameValues.Item("CMENU_VIEW").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -422,7 +422,7 @@ Partial Public Class frmMain
                 End If
 
                 '   extra settings that are not exposed to customers
-                sValue = omyDefault.NameValues("AUTOEXPANDFOLDERS").Value
+                sValue = omyDefault.NameValues.Item("AUTOEXPANDFOLDERS").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"
@@ -431,7 +431,7 @@ Partial Public Class frmMain
                             GarviTo.DFM_Settings.AutoExpandFolders = True
                     End Select
                 End If
-                sValue = omyDefault.NameValues("SHOWALLDOCUMENTS").Value
+                sValue = omyDefault.NameValues.Item("SHOWALLDOCUMENTS").Value
                 If sValue <> "" Then
                     Select Case sValue.ToUpper
                         Case "NO"

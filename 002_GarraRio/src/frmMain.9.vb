@@ -292,7 +292,7 @@ Partial Public Class frmMain
                         ' refused if there is no default design format, or if DFM_ATTR002 on the
                         ' first component row of the viewable format differs from SYS_ATTR202 on
                         ' the design format. It goes on only when those two values are equal.
-                        If oLANLAREL_Item_Heavy.DefaultDesignFormatId = "" OrElse oLANLAREL_Item_Heavy.Formats(oLANLAREL_Item.DefaultViewableFormatID).Components.Row(1).Attributes("DFM_ATTR002").Value <> oLANLAREL_Item_Heavy.Formats(oLANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR202").Value Then
+                        If oLANLAREL_Item_Heavy.DefaultDesignFormatId = "" OrElse oLANLAREL_Item_Heavy.Formats.Item(oLANLAREL_Item.DefaultViewableFormatID).Components.Row(1).Attributes.Item("DFM_ATTR002").Value <> oLANLAREL_Item_Heavy.Formats.Item(oLANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR202").Value Then
                             Functions.ShowAlert("A viewable format can not be added to this document because it already has a viewable format.", "Cannot Add Format to " & oLANLAREL_Item.DisplayName, "OK", "", "", 1, 0, False)
                             Exit Sub
                         End If

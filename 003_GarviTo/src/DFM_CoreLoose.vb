@@ -65,7 +65,7 @@ Partial Public NotInheritable Class DFM_Loose
 				' empty ID counts as absent. Exit Try leaves only the inner Try, so the error is
 				' thrown after cleanup.
 				For Each manifestRow As PelnoRa.DORVODOR_Manifest_Attributes_Row In oManifest.Attributes
-					Dim definitionRow As PelnoRa.DORVODOR_LANLAREL_AttributeDef = oDocumentType.Attributes(manifestRow.ID)
+					Dim definitionRow As PelnoRa.DORVODOR_LANLAREL_AttributeDef = oDocumentType.Attributes.Item(manifestRow.ID)
 					If definitionRow.ID = "" Then
 						sError = "Manifest attribute not contained within Document Type" & vbCrLf
 						sError = sError & "Document Type : " & oDocumentType.DisplayName & vbCrLf
@@ -200,7 +200,7 @@ Partial Public NotInheritable Class DFM_Loose
 											oControl.BackColor = Color.WhiteSmoke
 											CType(oControl, Windows.Forms.TextBox).BorderStyle = Windows.Forms.BorderStyle.FixedSingle
 										Case "DOCUMENT TYPE NAME", "FOLDER NAME", "UPLOADED BY DISPLAY NAME", "UPLOADED BY LOGIN", "UPLOADED FROM MACHINE", "UPLOADED FROM USER", "UPLOADED DATE"
-											oControl.Text = oManifest.Attributes(oAttributeDef.ID).Value
+											oControl.Text = oManifest.Attributes.Item(oAttributeDef.ID).Value
 											CType(oControl, Windows.Forms.TextBox).ReadOnly = True
 											oControl.TabStop = False
 											oControl.BackColor = Color.WhiteSmoke
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class DFM_Loose
 											If bIsCeApplied AndAlso Not bIsCeApplied_Parent AndAlso oHashtable.ContainsKey(oAttributeDef.ID) = True Then
 												oControl.Text = CType(oHashtable(oAttributeDef.ID), String)
 											ElseIf oManifest.Attributes.Contains(oAttributeDef.ID) Then
-												oControl.Text = oManifest.Attributes(oAttributeDef.ID).Value
+												oControl.Text = oManifest.Attributes.Item(oAttributeDef.ID).Value
 											End If
 									End Select
 							End Select
@@ -287,18 +287,18 @@ Partial Public NotInheritable Class DFM_Loose
 													Select Case oAttributeDef.Type
 														Case "Combo", "List"
 															If CType(oControl, ComboBox).SelectedItem Is Nothing Then
-																oManifest.Attributes(oAttributeDef.ID).Value = ""
+																oManifest.Attributes.Item(oAttributeDef.ID).Value = ""
 															Else
-																oManifest.Attributes(oAttributeDef.ID).Value = CType(CType(oControl, ComboBox).SelectedItem, PelnoRa.DORVODOR_LANLAREL_ListItem).SaveValue
+																oManifest.Attributes.Item(oAttributeDef.ID).Value = CType(CType(oControl, ComboBox).SelectedItem, PelnoRa.DORVODOR_LANLAREL_ListItem).SaveValue
 															End If
 														Case "Date"
 															If CStr(oControl.Text).Trim <> "" Then
-																oManifest.Attributes(oAttributeDef.ID).Value = CType(oControl.Text, Date).ToString("r")
+																oManifest.Attributes.Item(oAttributeDef.ID).Value = CType(oControl.Text, Date).ToString("r")
 															Else
-																oManifest.Attributes(oAttributeDef.ID).Value = ""
+																oManifest.Attributes.Item(oAttributeDef.ID).Value = ""
 															End If
 														Case Else
-															oManifest.Attributes(oAttributeDef.ID).Value = oControl.Text
+															oManifest.Attributes.Item(oAttributeDef.ID).Value = oControl.Text
 													End Select
 												End If
 											End If
@@ -526,12 +526,37 @@ Partial Public NotInheritable Class DFM_Loose
 		Viewable = 8
 		Thumbnail = 16
 		Markup = 32
+		' frmMain's names for the formats each of its calls reads next.
+		Copy_To_DWG = Design
+		Copy_To_Web = Design
+		DownloadCurrent = Design
+		DownloadCurrentLockNeverConfirm = Design
+		DFM_Check_Out = Design
+		DFM_Check_Out_2 = Design
+		GetSimple = Design
+		GetSheet = Design
+		View_Print_Open = Viewable
+		DFM_Open = Viewable
+		View_Print_Open_2 = Printable
+		DFM_Check_Out_Print = Printable
+		Open_Markup = Markup
+		Check_Out_Markupt = Markup
+		ciAct_Retr_Cache = Thumbnail
+		ciAct_Retr_App_Read = Viewable
+		ciAct_Retr_App_Print = Printable
+		ciAct_Retr_App_Edit = Design
 	End Enum
 
 	Public Enum CheckInAction As Integer
 		OnlineNormal = 1
 		OfflineQueue = 2
 		SubmitQueue = 4
+		' frmMain's names: online check-ins, the offline queue and its later submit.
+		NewVersion = OnlineNormal
+		check_in = OnlineNormal
+		NoDistribute = OnlineNormal
+		QueueDocumentForOnlineCheckIn = OfflineQueue
+		Submit_to_LANLAREL = SubmitQueue
 	End Enum
 
 #End Region

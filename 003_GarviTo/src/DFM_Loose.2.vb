@@ -644,7 +644,7 @@ Partial Public NotInheritable Class DFM_Loose
             Tables.Design.Design_Revision = oManifest.Item_Revision
             Tables.Design.Design_Source = oManifest.Design_Source
             Tables.Design.Design_Type = oManifest.Design_Type
-            Tables.Design.ParentInfo = oManifest.ParentInfo()
+            Tables.Design.ParentInfo = oManifest.ParentInfo
             Tables.Design.UnderChangeStatus = "NotUnderChange"
             Tables.Design.Previous_Version_ID = oManifest.Previous_Version_ID
 

@@ -412,11 +412,11 @@ Partial Public NotInheritable Class DFM_Loose
             ' Shortcut for newer vault cores: when the first component is already on disk with the
             ' server's hash, nothing is queued or downloaded. The name and hash lists are replaced
             ' here, while the full path is appended and lDownloadSize is left unchanged.
-            sThisFilePath = Functions.CombinePath(Tables.Design.DesignPath, oHeavyItem.Formats(sFormatID).Components.Row(1).Attributes("DFM_ATTR001").Value, "", "", "", "", "", "")
+            sThisFilePath = Functions.CombinePath(Tables.Design.DesignPath, oHeavyItem.Formats.Item(sFormatID).Components.Row(1).Attributes.Item("DFM_ATTR001").Value, "", "", "", "", "", "")
             If File.Exists(sThisFilePath) = True Then
-                If Functions.GetFileHash(sThisFilePath) = oHeavyItem.Formats(sFormatID).Components.Row(1).Attributes("DFM_ATTR002").Value Then
-                    sFileNameList = oHeavyItem.Formats(sFormatID).Components.Row(1).Attributes("DFM_ATTR001").Value
-                    sFileHashList = oHeavyItem.Formats(sFormatID).Components.Row(1).Attributes("DFM_ATTR002").Value
+                If Functions.GetFileHash(sThisFilePath) = oHeavyItem.Formats.Item(sFormatID).Components.Row(1).Attributes.Item("DFM_ATTR002").Value Then
+                    sFileNameList = oHeavyItem.Formats.Item(sFormatID).Components.Row(1).Attributes.Item("DFM_ATTR001").Value
+                    sFileHashList = oHeavyItem.Formats.Item(sFormatID).Components.Row(1).Attributes.Item("DFM_ATTR002").Value
                     sFileFullPathList = sFileFullPathList & sThisFilePath
                     Return True
                 End If
@@ -477,7 +477,7 @@ Partial Public NotInheritable Class DFM_Loose
                     ' Space is checked using the size in the first component's DFM_ATTR003, on the
                     ' drive named by the first letter of DesignPath. A size of 0 or less makes
                     ' FreeSpaceAvailable throw rather than return False.
-                    If FreeSpaceAvailable(CType(oHeavyItem.Formats(sFormatID).Components.Row(1).Attributes("DFM_ATTR003").Value, Long), New DriveInfo(Tables.Design.DesignPath.Substring(0, 1))) = False Then Return False
+                    If FreeSpaceAvailable(CType(oHeavyItem.Formats.Item(sFormatID).Components.Row(1).Attributes.Item("DFM_ATTR003").Value, Long), New DriveInfo(Tables.Design.DesignPath.Substring(0, 1))) = False Then Return False
                     bolDownloadComplete = Remote.FileDownload(Path.Combine(Tables.Design.DesignPath, foo.OriginalFileName), sDownloadMessage, sDownloadMessage, True, Nothing, True, foo.VaultFileName)
                     If bolDownloadComplete = False Then Return False
                     LogLocal(sDownloadMessage & " [Download]")

@@ -139,9 +139,9 @@ Partial Public NotInheritable Class DFM_Loose
             oFolderItem.IsSet = .IsSet
             ' Name and Number come from the SYS_ATTR7 and SYS_ATTR8 attributes, not from direct
             ' fields of the heavy item.
-            oFolderItem.Name = .Attributes("SYS_ATTR7").Value
+            oFolderItem.Name = .Attributes.Item("SYS_ATTR7").Value
             oFolderItem.NextVersionId = .NextVersionId
-            oFolderItem.Number = .Attributes("SYS_ATTR8").Value
+            oFolderItem.Number = .Attributes.Item("SYS_ATTR8").Value
             oFolderItem.OwnerId = .OwnerId
             ' The owner is copied into ParentInfo as well as OwnerId.
             oFolderItem.ParentInfo.Owner_ID = .OwnerId
@@ -197,7 +197,7 @@ Partial Public NotInheritable Class DFM_Loose
             ' If the printable file is not in the design folder, it is fetched and the path is
             ' checked again. If it is still missing, an alert is shown and nothing is linked or
             ' checked in.
-            ReferenceOut(BaseItem, GetAction.Printable)
+            ReferenceOut(BaseItem, GetAction.Printable, False)
             sDesignFolder = Functions.CombinePath(Tables.Design.DesignPath, Tables.Design.PrintableFormat)
             If File.Exists(sDesignFolder) Then
                 asOutItems(0) = sDesignFolder
@@ -216,7 +216,7 @@ Partial Public NotInheritable Class DFM_Loose
         If File.Exists(sDesignFolder) Then
             asOutItems(1) = sDesignFolder
         Else
-            ReferenceOut(LinkedItem, GetAction.Printable)
+            ReferenceOut(LinkedItem, GetAction.Printable, False)
             sDesignFolder = Functions.CombinePath(Tables.Design.DesignPath, Tables.Design.PrintableFormat)
             If File.Exists(sDesignFolder) Then
                 asOutItems(1) = sDesignFolder

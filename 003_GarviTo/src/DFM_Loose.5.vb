@@ -64,7 +64,7 @@ Debug.IndentLevel = 1
 		With Tables.Design
 			.ParentInfo = LANLAREL_Item.ParentInfo
 			.Design_Name = ReturnValue.ItemHeavy.DisplayName
-			.Design_Number = ReturnValue.ItemHeavy.Attributes("SYS_ATTR8").Value
+			.Design_Number = ReturnValue.ItemHeavy.Attributes.Item("SYS_ATTR8").Value
 			.Design_Revision = ReturnValue.ItemHeavy.Revision
 			.Design_Source = ReturnValue.ItemHeavy.SourceType
 			.Design_Status = ReturnValue.ItemHeavy.Status
@@ -82,14 +82,14 @@ Debug.IndentLevel = 1
 			' Format attributes are read only when the folder item names a default design format.
 			' Otherwise these fields keep their cached values.
 			If LANLAREL_Item.DefaultDesignFormatID <> "" Then
-				.Application_Comments = ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR111").Value
-				.Approved_By = ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR107").Value
-				.Approved_Date = StringToDate(ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR108").Value)
-				.Design_Comments = ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR110").Value
-				.Design_Contact = ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR103").Value
-				.Estimated_Completion_Date = StringToDate(ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR104").Value)
-				.Revised_By = ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR105").Value
-				.Revised_Date = StringToDate(ReturnValue.ItemHeavy.Formats(LANLAREL_Item.DefaultDesignFormatID).Attributes("SYS_ATTR106").Value)
+				.Application_Comments = ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR111").Value
+				.Approved_By = ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR107").Value
+				.Approved_Date = StringToDate(ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR108").Value)
+				.Design_Comments = ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR110").Value
+				.Design_Contact = ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR103").Value
+				.Estimated_Completion_Date = StringToDate(ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR104").Value)
+				.Revised_By = ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR105").Value
+				.Revised_Date = StringToDate(ReturnValue.ItemHeavy.Formats.Item(LANLAREL_Item.DefaultDesignFormatID).Attributes.Item("SYS_ATTR106").Value)
 			End If
 
 			If .DesignFormatZip <> "" Then
@@ -195,7 +195,7 @@ Debug.IndentLevel = 1
                                 'Wrapped in Try/Catch because this next line failed sometime around 5.2.4.0 for some hard to repro reason
                                 'and I didn't want to risk overall design failure based on inability to uncompress for single files
                                 'Therefore we  will just assume SingleFileName = IHeavy.DisplayName then
-                                SingleFileName = ReturnValue.ItemHeavy.Formats(ReturnValue.ItemHeavy.DefaultDesignFormatId).Attributes("SYS_ATTR172").Value.Trim()
+                                SingleFileName = ReturnValue.ItemHeavy.Formats.Item(ReturnValue.ItemHeavy.DefaultDesignFormatId).Attributes.Item("SYS_ATTR172").Value.Trim()
                                 ' An empty attribute falls back to the display name.
                                 If SingleFileName = "" Then SingleFileName = ReturnValue.ItemHeavy.DisplayName   ' For Backwards Compatibility.
                                 Dim FI_SingleFile As New FileInfo(Path.Combine(Tables.Design.DesignPath, SingleFileName))

@@ -61,7 +61,7 @@ Partial Public NotInheritable Class DFM_Loose
         sAppDirectory = System.Reflection.Assembly.GetExecutingAssembly().Location
         ' Strips the file name to get the assembly's folder, where both licence cache files
         ' are kept.
-        sAppDirectory = sAppDirectory.Substring(0, sAppDirectory.LastIndexOf("\"))
+        sAppDirectory = Path.GetDirectoryName(sAppDirectory)
 
         '### File Sharing 1.0 permissions
         bFileSharingBasic = False

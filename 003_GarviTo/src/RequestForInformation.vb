@@ -678,40 +678,40 @@ Public Class RequestForInformation
     ''' </summary>
     Public Sub AttributesToRFI(ByVal oAttributes As PelnoRa.DORVODOR_LANLAREL_AttributeList)
 
-        Number = oAttributes("SYS_ATTR185").Value
-        Subject = oAttributes("SYS_ATTR197").Value
+        Number = oAttributes.Item("SYS_ATTR185").Value
+        Subject = oAttributes.Item("SYS_ATTR197").Value
         ' CInt needs a numeric string. "-1" gives True, any other number gives False, and
         ' non-numeric text throws InvalidCastException.
-        If CInt(oAttributes("SYS_ATTR200").Value) = -1 Then
+        If CInt(oAttributes.Item("SYS_ATTR200").Value) = -1 Then
             IsOfficial = True
         Else
             IsOfficial = False
         End If
-        If CInt(oAttributes("SYS_ATTR182").Value) = -1 Then
+        If CInt(oAttributes.Item("SYS_ATTR182").Value) = -1 Then
             IsClosed = True
         Else
             IsClosed = False
         End If
-        DateCreated = oAttributes("SYS_ATTR181").Value
-        DateRequired = oAttributes("SYS_ATTR176").Value
-        DateResponded = oAttributes("SYS_ATTR196").Value
-        Importance = oAttributes("SYS_ATTR187").Value
-        Discipline = oAttributes("SYS_ATTR190").Value
-        Category = oAttributes("SYS_ATTR189").Value
-        AuthorEntityID = oAttributes("SYS_ATTR193").Value
-        AuthorCompany = oAttributes("SYS_ATTR180").Value
-        AuthorDisplayName = oAttributes("SYS_ATTR184").Value
-        AuthorRFINumber = oAttributes("SYS_ATTR179").Value
-        AnswerEntityID = oAttributes("SYS_ATTR177").Value
-        AnswerCompany = oAttributes("SYS_ATTR186").Value
-        AnswerDisplayName = oAttributes("SYS_ATTR192").Value
-        CoRespondent = oAttributes("SYS_ATTR178").Value
-        Question = oAttributes("SYS_ATTR188").Value
-        Suggestion = oAttributes("SYS_ATTR198").Value
-        Answer = oAttributes("SYS_ATTR195").Value
-        Comments = oAttributes("SYS_ATTR191").Value
-        Sketches = oAttributes("SYS_ATTR199").Value
-        SpecSection = oAttributes("SYS_ATTR194").Value
+        DateCreated = oAttributes.Item("SYS_ATTR181").Value
+        DateRequired = oAttributes.Item("SYS_ATTR176").Value
+        DateResponded = oAttributes.Item("SYS_ATTR196").Value
+        Importance = oAttributes.Item("SYS_ATTR187").Value
+        Discipline = oAttributes.Item("SYS_ATTR190").Value
+        Category = oAttributes.Item("SYS_ATTR189").Value
+        AuthorEntityID = oAttributes.Item("SYS_ATTR193").Value
+        AuthorCompany = oAttributes.Item("SYS_ATTR180").Value
+        AuthorDisplayName = oAttributes.Item("SYS_ATTR184").Value
+        AuthorRFINumber = oAttributes.Item("SYS_ATTR179").Value
+        AnswerEntityID = oAttributes.Item("SYS_ATTR177").Value
+        AnswerCompany = oAttributes.Item("SYS_ATTR186").Value
+        AnswerDisplayName = oAttributes.Item("SYS_ATTR192").Value
+        CoRespondent = oAttributes.Item("SYS_ATTR178").Value
+        Question = oAttributes.Item("SYS_ATTR188").Value
+        Suggestion = oAttributes.Item("SYS_ATTR198").Value
+        Answer = oAttributes.Item("SYS_ATTR195").Value
+        Comments = oAttributes.Item("SYS_ATTR191").Value
+        Sketches = oAttributes.Item("SYS_ATTR199").Value
+        SpecSection = oAttributes.Item("SYS_ATTR194").Value
 
     End Sub
 

@@ -873,7 +873,7 @@ Public Class dlgItemProperties
             ' A viewable format is preferred. The design format is used only when there is no
             ' default viewable format. The check above ensures at least one of the two is set.
             If oHeavyItem.DefaultViewableFormatId <> "" Then
-                bAllow = oParent.DownloadFormat(oHeavyItem.DefaultViewableFormatId, oHeavyItem, "Download Viewable for " + oHeavyItem.DisplayName, oParent.Tables.Design.ViewableFormat, oParent.Tables.Design.ViewableFormatHASH)
+                bAllow = oParent.DownloadFormat(oHeavyItem.DefaultViewableFormatId, oHeavyItem, "Download Viewable for " + oHeavyItem.DisplayName, oParent.Tables.Design.ViewableFormat, oParent.Tables.Design.ViewableFormatHASH, "", 0, False)
                 If Not bAllow Then Exit Sub
                 sFileSpec = ChooseComponent(oParent.Tables.Design.ViewableFormat)
                 oFI = New IO.FileInfo(sFileSpec)
@@ -883,29 +883,29 @@ Public Class dlgItemProperties
                 sComponent = ""
                 ' The value of this format attribute is used as the component's file name, with
                 ' the display name as the fallback when it is blank.
-                sComponent = oHeavyItem.Formats(oHeavyItem.DefaultDesignFormatId).Attributes("SYS_ATTR172").Value.Trim
+                sComponent = oHeavyItem.Formats.Item(oHeavyItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR172").Value.Trim
                 If sComponent = "" Then sComponent = oHeavyItem.DisplayName
 
                 oFI = New IO.FileInfo(System.IO.Path.Combine(oParent.Tables.Design.DesignPath, sComponent))
                 If oFI.Exists Then
                     ' The local copy is kept only if its hash equals the hash stored on the
                     ' format. Otherwise it is deleted and downloaded again below.
-                    If oHeavyItem.Formats(oHeavyItem.DefaultDesignFormatId).Attributes("SYS_ATTR202").Value.Trim = DFMcore.DFM_Core.Functions.GetFileHash(oFI.FullName) Then
+                    If oHeavyItem.Formats.Item(oHeavyItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR202").Value.Trim = DFMcore.DFM_Core.Functions.GetFileHash(oFI.FullName) Then
                         sFileSpec = oFI.FullName
                     Else
                         oParent.DeleteROFile(oFI.FullName)
                     End If
                 End If
                 If sFileSpec.Trim = "" Then
-                    bAllow = oParent.DownloadFormat(oHeavyItem.DefaultDesignFormatId, oHeavyItem, "Download Design Format for " + oHeavyItem.DisplayName, oParent.Tables.Design.DesignFormatZip, oParent.Tables.Design.DesignFormatZipHASH)
+                    bAllow = oParent.DownloadFormat(oHeavyItem.DefaultDesignFormatId, oHeavyItem, "Download Design Format for " + oHeavyItem.DisplayName, oParent.Tables.Design.DesignFormatZip, oParent.Tables.Design.DesignFormatZipHASH, "", 0, False)
                     If Not bAllow Then Exit Sub
 
                     oFI = New IO.FileInfo(oParent.Tables.Design.DesignPath & "\" & oParent.Tables.Design.DesignFormatZip)
                     ' The download is unzipped only when it is a .zip. The file is then looked up
                     ' by the attribute name alone, without the display-name fallback used above.
                     If oFI.Exists AndAlso oFI.Extension.ToUpper = ".ZIP" Then
-                        DFMcore.DFM_Core.Functions.UnZip(oFI.FullName, oParent.Tables.Design.DesignPath)
-                        oFI = New IO.FileInfo(System.IO.Path.Combine(oParent.Tables.Design.DesignPath, oHeavyItem.Formats(oHeavyItem.DefaultDesignFormatId).Attributes("SYS_ATTR172").Value.Trim))
+                        DFMcore.DFM_Core.Functions.UnZip(oFI.FullName, oParent.Tables.Design.DesignPath, "")
+                        oFI = New IO.FileInfo(System.IO.Path.Combine(oParent.Tables.Design.DesignPath, oHeavyItem.Formats.Item(oHeavyItem.DefaultDesignFormatId).Attributes.Item("SYS_ATTR172").Value.Trim))
                         If oFI.Exists Then sFileSpec = oFI.FullName Else sFileSpec = ""
                     End If
                 End If

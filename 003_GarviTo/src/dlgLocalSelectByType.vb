@@ -145,7 +145,7 @@ Friend Class dlgLocalSelectByType
                 ' in the project list, the combo stays empty.
                 If LimitToProject And Not ProductID.Trim = "" Then
                     If oProducts.Contains(ProductID) Then
-                        .Add(New DevExpress.XtraEditors.Controls.ImageComboBoxItem(oProducts(ProductID).DisplayName, oProducts(ProductID), 0))
+                        .Add(New DevExpress.XtraEditors.Controls.ImageComboBoxItem(oProducts.Item(ProductID).DisplayName, oProducts.Item(ProductID), 0))
                     End If
                 Else
                     Dim oProduct As DFMcore.DFM_ListItem

@@ -22,6 +22,10 @@ Public Class dlgRequestForInformationDetails
         Create
         Modify
         Close
+        ' frmMain's names; File > Submit RFI creates a new RFI.
+        SubmitRFI = Create
+        ModifyRFI = Modify
+        CloseRFI = Close
     End Enum
 
 #End Region
@@ -641,7 +645,7 @@ Public Class dlgRequestForInformationDetails
         nTic = System.Environment.TickCount
         Dim oDocType As DORVODOR_LANLAREL_ItemType = m_DocTypeList.Item("SYS_ITEMTYPE_RFI")
         Dim oAttributeDef As DORVODOR_LANLAREL_AttributeDef
-        oAttributeDef = oDocType.Attributes("SYS_ATTR187")
+        oAttributeDef = oDocType.Attributes.Item("SYS_ATTR187")
         ' A Combo attribute allows free text, while any other type limits the box to the lookup
         ' list. The list's default item is preselected.
         If oAttributeDef.Type = "Combo" Then
@@ -649,31 +653,31 @@ Public Class dlgRequestForInformationDetails
         Else
             cmbImportance.DropDownStyle = ComboBoxStyle.DropDownList
         End If
-        For Each oListItem As DORVODOR_LANLAREL_ListItem In m_DocTypeList.LookupLists("SYS_LISTS_RFI_IMPORTANCE")
+        For Each oListItem As DORVODOR_LANLAREL_ListItem In m_DocTypeList.LookupLists.Item("SYS_LISTS_RFI_IMPORTANCE")
             cmbImportance.Items.Add(oListItem)
             If oListItem.DefaultItem Then cmbImportance.SelectedItem = oListItem
         Next
         oAttributeDef = Nothing
 
-        oAttributeDef = oDocType.Attributes("SYS_ATTR189")
+        oAttributeDef = oDocType.Attributes.Item("SYS_ATTR189")
         If oAttributeDef.Type = "Combo" Then
             cmbCategory.DropDownStyle = ComboBoxStyle.DropDown
         Else
             cmbCategory.DropDownStyle = ComboBoxStyle.DropDownList
         End If
-        For Each oListItem As DORVODOR_LANLAREL_ListItem In m_DocTypeList.LookupLists("SYS_LISTS_RFI_CATEGORY")
+        For Each oListItem As DORVODOR_LANLAREL_ListItem In m_DocTypeList.LookupLists.Item("SYS_LISTS_RFI_CATEGORY")
             cmbCategory.Items.Add(oListItem)
             If oListItem.DefaultItem Then cmbCategory.SelectedItem = oListItem
         Next
         oAttributeDef = Nothing
 
-        oAttributeDef = oDocType.Attributes("SYS_ATTR190")
+        oAttributeDef = oDocType.Attributes.Item("SYS_ATTR190")
         If oAttributeDef.Type = "Combo" Then
             cmbDiscipline.DropDownStyle = ComboBoxStyle.DropDown
         Else
             cmbDiscipline.DropDownStyle = ComboBoxStyle.DropDownList
         End If
-        For Each oListItem As DORVODOR_LANLAREL_ListItem In m_DocTypeList.LookupLists("SYS_LISTS_RFI_DISCIPLINE")
+        For Each oListItem As DORVODOR_LANLAREL_ListItem In m_DocTypeList.LookupLists.Item("SYS_LISTS_RFI_DISCIPLINE")
             cmbDiscipline.Items.Add(oListItem)
             If oListItem.DefaultItem Then cmbDiscipline.SelectedItem = oListItem
         Next
@@ -768,7 +772,7 @@ Public Class dlgRequestForInformationDetails
                 Dim i As Integer = 1
                 For i = 1 To m_RFI.Links.Count
                     Dim oItem As ListViewItem
-                    Dim sTmpArray() As String = Split(m_RFI.Links.Item(i).ExtendedInformation, "||")
+                    Dim sTmpArray() As String = Split(m_RFI.Links.Row(i).ExtendedInformation, "||")
                     oItem = lvwDrawingValues.Items.Add(sTmpArray(0), 0)
                     'set the first link to Checked
                     If oItem.Index = 0 Then

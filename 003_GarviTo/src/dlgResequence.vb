@@ -177,6 +177,19 @@ Partial Public Class dlgResequence
         e.CanDrag = False
     End Sub
 
+    Private Sub tvwItems_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Dim oDragSize As Size
+
+        ' The drag box is DragSize, centred on the click; MouseMove starts the drag once the
+        ' pointer leaves it. With no selection the box stays empty and no drag starts.
+        If tvwItems.Selection.Count > 0 Then
+            oDragSize = SystemInformation.DragSize
+            dragBoxFromMouseDown = New Rectangle(New Point(e.X - (oDragSize.Width / 2), e.Y - (oDragSize.Height / 2)), oDragSize)
+        Else
+            dragBoxFromMouseDown = Rectangle.Empty
+        End If
+    End Sub
+
     Private Sub tvwItems_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvwItems.MouseMove
 
         Dim nRetVal As DragDropEffects

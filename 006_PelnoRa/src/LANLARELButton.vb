@@ -27,6 +27,36 @@
     Public Enum ColorModeEnum As Integer
         Blue = 0
         Grey = 1
+        ' Modes the designers name. Only Blue and Grey have images; Gray is Grey's other
+        ' spelling, and the setter ignores the rest, so those buttons keep their mode.
+        Gray = 1
+        White = 2
+        Normal = 3
+        Cancel = 4
+        DrawingAndDesign = 5
+        Signify = 6
+        Microsoft = 7
+        Standard = 8
+        SystemColors = 9
+        Warning = 10
+        Highlight = 11
+        Info = 12
+        LANLAREL = 13
+        Regular = 14
+        nrmBackColor = 15
+        fraBackColor = 16
+        StandardColor = 17
+        [Default] = 18
+        Critical = 19
+        GreenIE = 20
+        Invert = 21
+        LANLAREL_Ok = 22
+        LANLAREL_Cancel = 23
+        LightBlue = 24
+        Colors = 25
+        Caption = 26
+        Submit = 27
+        DrawingPrintColor = 28
     End Enum
     Private mintColorMode As ColorModeEnum = ColorModeEnum.Grey
     ''' <summary>
