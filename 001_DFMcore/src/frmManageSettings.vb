@@ -105,7 +105,8 @@ Friend Class frmManageSettings
         frmServer.ServerAddress = sServerAddress
         frmServer.ShowDialog()
 
-        If Not frmServer.FormCancelled Then
+        ' OK gives every gateway an ID; a form closed from its title bar leaves a new one without.
+        If Not frmServer.FormCancelled AndAlso frmServer.DesignServer.DORVODOR_ID <> "" Then
             If oDialogType = frmManageDesignServer.DialogTypeEnum.Add Then
                 ParentSettingsCore.DORVODOR_Servers.Add(frmServer.DesignServer)
                 cmbDORVODOR.Items.Add(frmServer.DesignServer)

@@ -298,10 +298,10 @@ Partial Public Class frmMain
                     ' only an unknown type stops here.
                     Select Case oFolder.Type
 
-                        Case PelnoRa.DORVODOR_LANLAREL_EntityType.Container
-                        Case PelnoRa.DORVODOR_LANLAREL_EntityType.Binder
-                        Case PelnoRa.DORVODOR_LANLAREL_EntityType.Project
-                        Case PelnoRa.DORVODOR_LANLAREL_EntityType.Folder
+                        Case PelnoRa.DORVODOR_LANLAREL_FolderType.BidPackages
+                        Case PelnoRa.DORVODOR_LANLAREL_FolderType.BidPackage
+                        Case PelnoRa.DORVODOR_LANLAREL_FolderType.DynamicFolder
+                        Case PelnoRa.DORVODOR_LANLAREL_FolderType.StaticFolder
                         Case Else
                             DFMcore.DFM_Core.Functions.ShowAlert(oFolder.DisplayName & " is a '" & oFolder.TypeDisplayName & " Folder'.  Transactions cannot be displayed for a '" & oFolder.TypeDisplayName & " Folder' because this version of " & oDFM.ApplicationName & " does not know about that folder type." & vbCrLf & vbCrLf & "You may need to upgrade to the latest version of this client.", oDFM.ApplicationName)
                             Exit Sub

@@ -53,9 +53,9 @@ Partial Public Class frmMain
                     ' Normal folders accept anything. Root folders accept only directories, and
                     ' this is tested only when FileList was given. Every other folder type is
                     ' refused.
-                    If DirParent.Type = DFM_Core_Interfaces.enumfolderType.Normal Then
+                    If DirParent.Type = PelnoRa.DORVODOR_LANLAREL_FolderType.StaticFolder Then
 
-                    ElseIf DirParent.Type = DFM_Core_Interfaces.enumfolderType.RootFolder Then
+                    ElseIf DirParent.Type = PelnoRa.DORVODOR_LANLAREL_FolderType.DynamicFolder Then
                         'check if is files, and all are dirs
                         If FileList IsNot Nothing Then
                             Dim FileListIsOK As Boolean = True
@@ -407,7 +407,7 @@ goodExit:
 
 #Region "Check more permissions on Target Folder"
 
-                FolderDesired_DocAttributes_LL = oDFM.Remote.GetItemTypes(DirParent.ParentInfo.Owner_ID, 4, DFM_Core_Interfaces.enumLibraryType.Pool, "")
+                FolderDesired_DocAttributes_LL = oDFM.Remote.GetItemTypes(DirParent.ParentInfo.Owner_ID, 4, PelnoRa.DORVODOR_Proxy_Constants.ItemType_Status_Active, "")
                 If oDFM.Best_Functionality Then
                     oDFM.FileOps.SaveItemTypeList(DirParent.ParentInfo.Library_ID, FolderDesired_DocAttributes_LL)
                 End If

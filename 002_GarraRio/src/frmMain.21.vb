@@ -59,7 +59,7 @@ Partial Public Class frmMain
                 If oFolder.ObjectVersion > 0 Then
 
 
-                    If oFolder.Type = LANLAREL_FolderType.FileSharingFolder Then
+                    If oFolder.Type = DORVODOR_LANLAREL_FolderType.DynamicFolder Then
 
                         ' An empty list leaves isFolder True and passes this check. One path that
                         ' is not an existing directory refuses the whole drop.
@@ -75,7 +75,7 @@ Partial Public Class frmMain
                             Exit Sub
                         End If
 
-                    ElseIf oFolder.Type <> LANLAREL_FolderType.MyFileshareLibrary Then
+                    ElseIf oFolder.Type <> DORVODOR_LANLAREL_FolderType.StaticFolder Then
                         ' can't add to this folder 
                         Functions.ShowAlert("This is a " & oFolder.TypeDisplayName & " Folder.  Documents cannot be added directly to a " & oFolder.TypeDisplayName & " Folder." & ControlChars.CrLf & ControlChars.CrLf & "Please select a sub-folder and try again.", oDFM.ApplicationName)
                         Exit Sub
@@ -299,7 +299,7 @@ Partial Public Class frmMain
 
                 ' The item types are fetched for the resolved owner, so owner resolution must run
                 ' first.
-                oSSADFSItemTypeList = oDFM.Remote.GetItemTypes(oFolder.ParentInfo.Owner_ID, LANLAREL_ItemTypeFilter.Document, LANLAREL_Application.FileSharing, "")
+                oSSADFSItemTypeList = oDFM.Remote.GetItemTypes(oFolder.ParentInfo.Owner_ID, DORVODOR_LANLAREL_Enums.LANLAREL_ListFilterType.FILTER_BY_FOLDER_RESOURCE_TYPE, DORVODOR_Proxy_Constants.ItemType_Status_Active, "")
 
                 If oDFM.Best_Functionality Then
                     oDFM.FileOps.SaveItemTypeList(oFolder.ParentInfo.Library_ID, oSSADFSItemTypeList)

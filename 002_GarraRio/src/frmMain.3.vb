@@ -248,7 +248,7 @@ Partial Public Class frmMain
         CommandLineCheck(Environment.GetCommandLineArgs(), False)
         AdjustFunctionality()
         bRunOnce = True
-        TimerState = ProgramState.Idle
+        If TimerState = ProgramState.StartingUp Then TimerState = ProgramState.Idle
     End Sub
 
 #End Region 'Load

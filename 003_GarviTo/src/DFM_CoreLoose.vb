@@ -482,7 +482,7 @@ Partial Public NotInheritable Class DFM_Loose
 		Dim sFile As String
 		Dim sFilename As String
 		For Each sFile In Directory.GetFiles(sRootPath)
-			sFilename = sFile.Substring(sFile.LastIndexOf("\") + 1)
+			sFilename = Path.GetFileName(sFile)
 			sFilename = sFilename.ToUpper
 			If sFilename.StartsWith("~") AndAlso sFilename.EndsWith(".TMP") Then Continue For
 			aFilenames.Add(sFile)
@@ -491,7 +491,7 @@ Partial Public NotInheritable Class DFM_Loose
 			Dim sDir As String
 			Dim sDirOnly As String
 			For Each sDir In Directory.GetDirectories(sRootPath)
-				sDirOnly = sDir.Substring(sDir.LastIndexOf("\") + 1)
+				sDirOnly = Path.GetFileName(sDir)
 				sDirOnly = sDirOnly.ToLower
 				If sDirOnly = "hash backups" Then Continue For
 				GetDirFilesWithoutTemp(sDir, bIncludeSubDirectories, aFilenames)

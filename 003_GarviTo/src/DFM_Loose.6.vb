@@ -536,12 +536,12 @@ skip_permissions:
 
     ''' <summary>
     ''' Returns the parent of DesignSpacePath. "C:\DFM\Design" gives "C:\DFM". With a trailing
-    ''' backslash, only that backslash is removed, and a path with no backslash throws.
+    ''' separator, only that separator is removed, and a path with no folder gives "".
     ''' </summary>
     Public Function DFMStoragePath() As String
         Dim sPath As String = Settings.Core.DesignSpacePath
 
-        Return sPath.Substring(0, sPath.LastIndexOf("\"))
+        Return Path.GetDirectoryName(sPath)
     End Function
 
     ''' <summary>

@@ -1043,8 +1043,10 @@ Friend Class RemoteCalls
 		oLink.ObjectType = CStr(oRow(If(bChildSide, "ChildType", "ParentType")))
 		oLink.RelationShip = If(bChildSide, "Child", "Parent")
 		If bExtended Then
+			' the linked item in seven "||"-separated fields: DisplayName, Description, Status, Name, Number, Version, Revision
 			Dim oItem As DataRow = FirstRow("Items", "ID", oLink.ObjectId)
-			If oItem IsNot Nothing Then oLink.ExtendedInformation = CStr(oItem("DisplayName"))
+			Dim aFields() As String = {"DisplayName", "Description", "Status", "Name", "Number", "Version", "Revision"}
+			oLink.ExtendedInformation = String.Join("||", aFields.Select(Function(f) If(oItem Is Nothing, "", CStr(oItem(f)))).ToArray)
 		End If
 		Return oLink
 	End Function
