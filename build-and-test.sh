@@ -7,6 +7,8 @@ dotnet build GarraRio.slnx -c Release -nologo -v q -clp:ErrorsOnly
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
+# the tests write the program's registry values and settings: give them a home of their own
+export HOME="$(mktemp -d)"
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Release/GarraRio.Tests.dll -parallel none -noshadow -xml tests/bin/results.xml || status=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET

@@ -70,7 +70,7 @@ Friend Class FileTransfer
 				Dim aBuffer(Math.Max(iBufferSize, 1) - 1) As Byte
 				oStream.Position = Math.Min(lStartPosition, oStream.Length)
 				iBytesRead = oStream.Read(aBuffer, 0, aBuffer.Length)
-				If iBytesRead < aBuffer.Length Then ReDim Preserve aBuffer(Math.Max(iBytesRead, 1) - 1)
+				If iBytesRead < aBuffer.Length Then ReDim Preserve aBuffer(iBytesRead - 1)
 				Return aBuffer
 			End Using
 		End SyncLock

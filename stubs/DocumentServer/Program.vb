@@ -1,5 +1,6 @@
 ' Stands in for the document server (the DORVODOR/LANLAREL server that the client reaches over .NET Remoting).
-' Usage: DocumentServer.exe <port> <data folder>
+' Usage: DocumentServer.exe <port> <data folder>   (under Mono: MONO_IOMAP=all mono DocumentServer.exe ..., since
+' PelnoRa's DORVODOR_Manifest reads the uploaded Manifest.xml through a "\" path)
 ' Listens on 127.0.0.1:<port>, serves PelnoRa.IDFS and PelnoRa.ISSA at DORVODOR/DORVODORRemoteCalls.rem and
 ' PelnoRa.IFileDownload and PelnoRa.IFileUpload at DORVODOR/DORVODORRemoteFileTransfer.rem, and answers the
 ' plain GETs of DORVODOR/test.asp (the caller's address) and ...rem?wsdl.

@@ -214,14 +214,21 @@ Friend Class RemoteCalls
 #Region "ISSA"
 
 	Private Function SSA_TestConnection() As String Implements ISSA.TestConnection
-		Return "DORVODOR " & CStr(Data.Tables("Site").Rows(0)("CoreVersion")) & " at " & Environment.MachineName & ", " & Data.Tables("Site").Rows(0)("DisplayName").ToString
+		SyncLock Lock
+			Return "DORVODOR " & CStr(Data.Tables("Site").Rows(0)("CoreVersion")) & " at " & Environment.MachineName & ", " & CStr(Data.Tables("Site").Rows(0)("DisplayName"))
+		End SyncLock
 	End Function
 
 	Private Function DORVODORCoreVersion() As String Implements ISSA.DORVODORCoreVersion
-		Return CStr(Data.Tables("Site").Rows(0)("CoreVersion"))
+		SyncLock Lock
+			Return CStr(Data.Tables("Site").Rows(0)("CoreVersion"))
+		End SyncLock
 	End Function
 
+	''' <summary>True for the members this server implements (the NotCalled_ ones are not).</summary>
 	Private Function FunctionalityExists(ByVal sKey As String) As Boolean Implements ISSA.FunctionalityExists
+		' not a member: the client asks it before reading a project's password from GetProductDetails
+		If sKey = "GetProductDetailsWithPassword" Then sKey = "GetProductDetails"
 		Dim aFlags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.IgnoreCase
 		Return GetType(RemoteCalls).GetMethod(sKey, aFlags) IsNot Nothing OrElse GetType(FileTransfer).GetMethod(sKey, aFlags) IsNot Nothing
 	End Function
