@@ -174,7 +174,7 @@ Friend Class frmCheckOut
         'Referenced:    none
         '*****************************************************************************************************
         Me.CheckOutResult.FormCancelled = True
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ''' <summary>
@@ -354,7 +354,7 @@ Friend Class frmCheckOut
                     sReturnMessage = ParentClass.UpdateItemUnderChange(oFolderItem.ID, False, True, "", False, "DFM Document Change Cancelled")
                     Me.Cursor = Cursors.Default
                     CheckOutResult.FormCancelled = True
-                    Me.Hide()
+                    Me.Close()
                     Exit Sub
                 End If
 
@@ -386,9 +386,9 @@ Friend Class frmCheckOut
 
             'Close the form
             Me.Cursor = Cursors.Default
-            ' The form is hidden rather than closed, and its results are read through
+            ' Closing a modal dialog does not dispose it: its results are read through
             ' CheckOutResult.
-            Me.Hide()
+            Me.Close()
 
         Catch ex As Exception
             Me.Cursor = Cursors.Default

@@ -52,12 +52,12 @@ Public Class frmInputBox
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         sReturnValue = txtResponse.Text
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         sReturnValue = ""
-        Me.Hide()
+        Me.Close()
     End Sub
 
 End Class

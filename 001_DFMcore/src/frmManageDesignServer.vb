@@ -331,9 +331,9 @@ CalculationFinished:
             End If
 
             bFormCancelled = False
-            ' The form is hidden rather than closed, so the caller can still read FormCancelled
+            ' Closing a modal dialog does not dispose it, so the caller can still read FormCancelled
             ' and DesignServer.
-            Me.Hide()
+            Me.Close()
 
         End If
 
@@ -343,7 +343,7 @@ CalculationFinished:
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
 
         bFormCancelled = True
-        Me.Hide()
+        Me.Close()
 
     End Sub
 

@@ -240,13 +240,13 @@ Friend Class frmManageSettings
                          OrElse ParentSettingsCore.UserName <> oSettingsBackup.UserName _
                          OrElse ParentSettingsCore.UserPassword <> oSettingsBackup.UserPassword
         bFinished = True
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         RestoreSettings()
         bFinished = True
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub frmManageSettings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing

@@ -413,7 +413,7 @@ Friend Class frmRemoteSelectByType
             oTempFolderStructure = Nothing
             oChildFolderNode = Nothing
             oTempFolderNode = Nothing
-            Me.Hide()
+            Me.Close()
 
         Else
             If TypeOf (Me.tvwFolders.FocusedNode.GetValue("Folder_Object")) Is DORVODOR_LANLAREL_Folder Then
@@ -454,7 +454,7 @@ Friend Class frmRemoteSelectByType
                 oTempFolderStructure = Nothing
                 oChildFolderNode = Nothing
                 oTempFolderNode = Nothing
-                Me.Hide()
+                Me.Close()
             Else
                 'did not select a folder
                 sDummy = DFM_Core.Functions.ShowAlert("Invalid selection." + vbCrLf + "You must select a non-root folder.", "Invalid Selection", "OK", "", "", 1, 0, False)
@@ -467,7 +467,7 @@ Friend Class frmRemoteSelectByType
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         oSelectedFolder = New DORVODOR_LANLAREL_Folder
         oSelectedItem = New DORVODOR_LANLAREL_FolderItem3
-        Me.Hide()
+        Me.Close()
     End Sub
     Private Sub cboPortals_DrawItem(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.ListBoxDrawItemEventArgs) Handles cboPortals.DrawItem
         DFM_Core.Functions.UI.HandleImageComboBoxEvent_DrawItem(e)

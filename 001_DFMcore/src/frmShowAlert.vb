@@ -287,17 +287,17 @@ Friend Class frmShowAlert
     ' to the calling procedure.
     Private Sub btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn1.Click
         ReturnValue = btn1.Text
-        ' Hide rather than Close leaves ReturnValue readable by the caller. Duplicate captions
-        ' cannot be told apart.
-        Me.Hide()
+        ' Closing a modal dialog does not dispose it, so ReturnValue stays readable by the caller.
+        ' Duplicate captions cannot be told apart.
+        Me.Close()
     End Sub
     Private Sub btn2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn2.Click
         ReturnValue = btn2.Text
-        Me.Hide()
+        Me.Close()
     End Sub
     Private Sub btn3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn3.Click
         ReturnValue = btn3.Text
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ' Determine which button should get the default focus.

@@ -273,7 +273,7 @@ Friend Class dlgLocalSelectByType
                     oPopulatingFolder = Nothing
                     oPrevFolder = Nothing
                     oCurrentFolder = Nothing
-                    Me.Hide()
+                    Me.Close()
                 End If
             Else
                 sDummy = DFMcore.DFM_Core.Functions.ShowAlert("Invalid selection." + ControlChars.NewLine + "You must select a non-root folder.", "Invalid Selection", "OK", "", "", 1, 0, False)

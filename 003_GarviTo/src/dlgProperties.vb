@@ -123,9 +123,9 @@ Public Class dlgProperties
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        ' Hiding does not dispose the form, so its added settings are still there if it is shown
-        ' again.
-        Me.Hide()
+        ' Closing a modal dialog does not dispose it, so its added settings are still there if it is
+        ' shown again.
+        Me.Close()
     End Sub
 
     Private Sub dlgProperties_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
