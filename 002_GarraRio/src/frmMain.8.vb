@@ -39,6 +39,8 @@ Partial Public Class frmMain
                 oStreamReader = IO.File.OpenText(PercentOne)
                 Dim sLine As String = oStreamReader.ReadLine
                 While sLine IsNot Nothing
+                    ' The value ends where its closing tag starts.
+                    If sLine.IndexOf("</") > -1 Then sLine = sLine.Substring(0, sLine.IndexOf("</"))
                     If sLine.ToLower.IndexOf("libraryid") > -1 Then
                         ' <LibraryID>21C395C6-789E-49DF-9305-7151EF089E99</LibraryID>
                         sCommandLibraryID = sLine.Substring(sLine.ToLower.IndexOf("libraryid") + 10)
@@ -61,11 +63,11 @@ Partial Public Class frmMain
                     End If
                     If sLine.ToLower.Contains("dorvodor_url") Then
                         ' <dorvodor_url>http://server/ssadev</dorvodor_url>
-                        sCommandDORVODOR_URL = sLine.Substring(sLine.ToLower.IndexOf("dorvodor_url") + 8)
+                        sCommandDORVODOR_URL = sLine.Substring(sLine.ToLower.IndexOf("dorvodor_url") + 13)
                     End If
                     If sLine.ToLower.Contains("dorvodor_name") Then
                         ' <dorvodor_name>http://server/ssadev</dorvodor_name>
-                        Current_LANLAREL_Name = sLine.Substring(sLine.ToLower.IndexOf("dorvodor_name") + 9)
+                        Current_LANLAREL_Name = sLine.Substring(sLine.ToLower.IndexOf("dorvodor_name") + 14)
                         Current_LANLAREL_Name = HttpUtility.UrlDecode(Current_LANLAREL_Name)
                     End If
                     sLine = oStreamReader.ReadLine
@@ -96,12 +98,12 @@ Partial Public Class frmMain
                 Dim url_parts() As String = Split(ParsedURI.GetComponents(UriComponents.Query, UriFormat.SafeUnescaped), "?")
                 Dim sToken As String = String.Empty
                 Dim sDecrypedToken As String = String.Empty
-                If oDFM.Settings.Core.DORVODOR_URL.ToLower.Contains(ParsedURI.Host.ToLower) Then
+                If oDFM.Settings.Core.DORVODOR_URL.ToLower.Contains(ParsedURI.Authority.ToLower) Then
                     sCommandDORVODOR_URL = oDFM.Settings.Core.DORVODOR_URL
-                ElseIf oDFM.Remote.TestDORVODORPresence("http://" & ParsedURI.Host & "/DORVODOR/DORVODORRemoteCalls.rem?wsdl", True) Then
-                    sCommandDORVODOR_URL = "http://" & ParsedURI.Host.ToLower
-                ElseIf oDFM.Remote.TestDORVODORPresence("https://" & ParsedURI.Host & "/DORVODOR/DORVODORRemoteCalls.rem?wsdl", True) Then
-                    sCommandDORVODOR_URL = "https://" & ParsedURI.Host.ToLower
+                ElseIf oDFM.Remote.TestDORVODORPresence("http://" & ParsedURI.Authority & "/DORVODOR/DORVODORRemoteCalls.rem?wsdl", True) Then
+                    sCommandDORVODOR_URL = "http://" & ParsedURI.Authority.ToLower
+                ElseIf oDFM.Remote.TestDORVODORPresence("https://" & ParsedURI.Authority & "/DORVODOR/DORVODORRemoteCalls.rem?wsdl", True) Then
+                    sCommandDORVODOR_URL = "https://" & ParsedURI.Authority.ToLower
                 Else
                     DFMcore.DFM_Core.Functions.ShowAlert("Host: " & ParsedURI.Host & " is not a valid DFM Gateway." & vbCrLf & "The default connection information from Environment Settings will be used." & vbCrLf & vbCrLf & Environment.CommandLine, "Invalid URL", "OK", "", "", 1, 0, False)
                     Return
@@ -132,7 +134,7 @@ Partial Public Class frmMain
                         sCommandEntityID = one.Substring(9)
                     End If
                     If one.Length > 9 AndAlso one.ToLower.Contains("dorvodor_name=") Then
-                        Current_LANLAREL_Name = one.Substring(9)
+                        Current_LANLAREL_Name = one.Substring(14)
                         Current_LANLAREL_Name = HttpUtility.UrlDecode(Current_LANLAREL_Name)
                     End If
                     If one.Length > 6 AndAlso one.ToLower.Contains("token=") Then

@@ -222,7 +222,7 @@ Friend Class dlgLocalSelectByType
                 sDummy = DFMcore.DFM_Core.Functions.ShowAlert("There is not a document currently selected.", "No Document Selected", "OK", "", "", 1, 0, False)
             Else
                 oSelectedItem = CType(tvwItems.FocusedNode.GetValue("Item_Object"), DFMcore.DFM_TablesDocumentsRow)
-                Hide()
+                Close()
             End If
         Else
             ' Only a node whose Folder_Object is an DORVODOR_LANLAREL_Folder can be returned; any other
@@ -285,9 +285,9 @@ Friend Class dlgLocalSelectByType
         ' Cancel swaps in fresh empty objects, so the caller never gets a half-made selection.
         oSelectedFolder = New PelnoRa.DORVODOR_LANLAREL_Folder
         oSelectedItem = New DFMcore.DFM_TablesDocumentsRow
-        ' Hide rather than close, so the caller can still read SelectedFolder or SelectedItem
-        ' afterwards.
-        Hide()
+        ' Closing a modal dialog does not dispose it, so the caller can still read SelectedFolder
+        ' or SelectedItem afterwards.
+        Close()
     End Sub
 
     Private Sub cboProjects_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboProjects.SelectedIndexChanged

@@ -1158,17 +1158,47 @@ Friend Class RemoteCalls
 		Return oList
 	End Function
 
+	''' <summary>An empty "Table" in its own DataSet with these columns, for the logs the item properties read by
+	''' column name.</summary>
+	Private Shared Function ClientTable(ByVal sColumns As String) As DataTable
+		Dim oTable As DataTable = New DataSet("DocumentServer").Tables.Add("Table")
+		For Each sColumn As String In sColumns.Split(","c)
+			oTable.Columns.Add(sColumn)
+		Next
+		Return oTable
+	End Function
+
+	''' <summary>The item properties' Access tab. The filter "None" lets every entry through.</summary>
 	Private Function GetLANLARELAccessLogByItem(ByVal sLANLAREL_ID As String, ByVal oUser As DORVODOR_UserInfo, ByVal sItemID As String, ByVal sFilterName As String) As DataSet Implements IDFS.GetLANLARELAccessLogByItem
 		SyncLock Lock
 			CheckUser(oUser)
-			Return TableAsDataSet(Rows("AccessLog", "ItemID", sItemID).Where(Function(r) sFilterName = "" OrElse CStr(r("UserName")) = sFilterName OrElse CStr(r("Application")) = sFilterName), "AccessLog")
+			Dim oTable As DataTable = ClientTable("Entity_Display_Name,Audit_DateTime,Audit_Action,Message,Portal_Display_Name,Product_Display_Name")
+			For Each oRow As DataRow In Rows("AccessLog", "ItemID", sItemID).Where(Function(r) sFilterName = "" OrElse sFilterName = "None" OrElse CStr(r("UserName")) = sFilterName OrElse CStr(r("Application")) = sFilterName)
+				Dim oUserRow As DataRow = FirstRow("Users", "UserName", CStr(oRow("UserName")))
+				Dim oProduct As DataRow = FirstRow("Products", "ID", CStr(oRow("ProductID")))
+				Dim oPortal As DataRow = If(oProduct Is Nothing, Nothing, FirstRow("Portals", "ID", CStr(oProduct("PortalID"))))
+				oTable.Rows.Add(If(oUserRow Is Nothing, oRow("UserName"), oUserRow("DisplayName")), oRow("AccessDateTime"), oRow("Action"), oRow("Message"), _
+					If(oPortal Is Nothing, "", oPortal("DisplayName")), If(oProduct Is Nothing, "", oProduct("DisplayName")))
+			Next
+			Return oTable.DataSet
 		End SyncLock
 	End Function
 
+	''' <summary>The item properties' History tab: the log of every version of a document, asked for by its source item
+	''' ID. Every action this server logs on a document creates or edits it, so "CreateAndEdits" lets all through.</summary>
 	Private Function GetLANLARELEnhancedAuditLog(ByVal sLANLAREL_ID As String, ByVal oUser As DORVODOR_UserInfo, ByVal sItemID As String, ByVal sFilterName As String) As DataSet Implements IDFS.GetLANLARELEnhancedAuditLog
 		SyncLock Lock
 			CheckUser(oUser)
-			Return TableAsDataSet(Rows("AuditLog", "ObjectID", sItemID).Where(Function(r) sFilterName = "" OrElse CStr(r("UserName")) = sFilterName OrElse CStr(r("Action")) = sFilterName), "AuditLog")
+			Dim oTable As DataTable = ClientTable("Entity_Name,Audit_DateTime,Document_Name,Status_Text,Version,Revision,Audit_Action_Text,Audit_SubAction_Text,Message,Status,Under_Change_Status")
+			For Each oItem As DataRow In Data.Tables("Items").Rows
+				If CStr(oItem("ID")) <> sItemID AndAlso CStr(oItem("SourceItemID")) <> sItemID Then Continue For
+				For Each oRow As DataRow In Rows("AuditLog", "ObjectID", CStr(oItem("ID"))).Where(Function(r) sFilterName = "" OrElse sFilterName = "CreateAndEdits" OrElse CStr(r("UserName")) = sFilterName OrElse CStr(r("Action")) = sFilterName)
+					Dim oUserRow As DataRow = FirstRow("Users", "UserName", CStr(oRow("UserName")))
+					oTable.Rows.Add(If(oUserRow Is Nothing, oRow("UserName"), oUserRow("DisplayName")), oRow("AuditDateTime"), oItem("DisplayName"), oItem("Status"), oItem("Version"), oItem("Revision"), _
+						oRow("Action"), oRow("Application"), oRow("Message"), StatusBit(CStr(oItem("Status"))), Array.IndexOf(New String() {"UnderChangeAvailable", "UnderChangeUnavailable"}, CStr(oItem("UnderChangeStatus"))) + 1)
+				Next
+			Next
+			Return oTable.DataSet
 		End SyncLock
 	End Function
 

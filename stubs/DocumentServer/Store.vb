@@ -133,10 +133,12 @@ Friend Module Store
 		Return sValue.Trim.ToUpper = "TRUE" OrElse sValue.Trim.ToUpper = "YES" OrElse sValue.Trim = "1"
 	End Function
 
-	''' <summary>A copy of a table, for the log members that answer with a DataSet.</summary>
+	''' <summary>A copy of a table, for the log members that answer with a DataSet. It is named "Table", as a data
+	''' adapter names it: the client's log viewers read Tables("Table").</summary>
 	Friend Function TableAsDataSet(ByVal oRows As IEnumerable(Of DataRow), ByVal sTable As String) As DataSet
 		Dim oSet As New DataSet("DocumentServer")
 		Dim oTable As DataTable = Data.Tables(sTable).Clone
+		oTable.TableName = "Table"
 		For Each oRow As DataRow In oRows
 			oTable.ImportRow(oRow)
 		Next

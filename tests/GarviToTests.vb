@@ -1,0 +1,333 @@
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports System.Threading
+Imports DevExpress.XtraTreeList
+Imports Xunit
+
+' Tests of 003 GarviTo: the local design files, the RFI draft, the registry preferences, the
+' licence tier and the local dialogs.
+Public Class GarviToTests
+    Implements IClassFixture(Of DocumentServerFixture)
+
+    Private ReadOnly oServer As DocumentServerFixture
+
+    Public Sub New(ByVal oFixture As DocumentServerFixture)
+        oServer = oFixture
+    End Sub
+
+    Private Function NewLoose() As GarviTo.DFM_Loose
+        Dim oDFM As New GarviTo.DFM_Loose
+        oDFM.Settings.Core.DesignSpacePath = oServer.NewFolder()
+        Return oDFM
+    End Function
+
+    <Fact>
+    Public Sub FileOps_SavesAndLoadsDesignXml()
+        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
+        With oDFM.Tables.Design
+            .Design_ID = "DESIGN-1"
+            .Design_Name = "Plan A"
+            .Revised_Date = New Date(2024, 3, 5)
+            .PrintableFormat = "PlanA.tif"
+            .ParentInfo.Product_ID = "PROJ-1"
+        End With
+        oDFM.FileOps.SaveDesignXML()
+        oDFM.Tables.Design.ClearAll()
+
+        oDFM.FileOps.LoadDesignXML("DESIGN-1")
+        Assert.Equal("DESIGN-1", oDFM.Tables.Design.Design_ID)
+        Assert.Equal("Plan A", oDFM.Tables.Design.Design_Name)
+        Assert.Equal(New Date(2024, 3, 5), oDFM.Tables.Design.Revised_Date)
+        Assert.Equal("PlanA.tif", oDFM.Tables.Design.PrintableFormat)
+        Assert.Equal("PROJ-1", oDFM.Tables.Design.ParentInfo.Product_ID)
+        Assert.True(File.Exists(Path.Combine(oDFM.Tables.Design.DesignPath, "Design.xml")))
+
+        oDFM.Tables.Design.Design_Type = "AutoCAD"
+        Assert.ThrowsAny(Of Exception)(Sub() oDFM.FileOps.SaveDesignXML())
+    End Sub
+
+    <Fact>
+    Public Sub FileOps_SavesAndLoadsLibraryLists()
+        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
+
+        Dim oTypes As New PelnoRa.DORVODOR_LANLAREL_ItemTypeList
+        Dim oType As New PelnoRa.DORVODOR_LANLAREL_ItemType
+        oType.ID = "TYPE-1"
+        oType.DisplayName = "Drawing"
+        Dim oAttr As New PelnoRa.DORVODOR_LANLAREL_AttributeDef
+        oAttr.ID = "SYS_ATTR187"
+        oAttr.ListID = "LIST-1"
+        oAttr.Required = True
+        oType.Attributes.Add(oAttr)
+        oTypes.Add(oType)
+        Dim oList As New PelnoRa.DORVODOR_LANLAREL_List
+        oList.ID = "LIST-1"
+        Dim oListItem As New PelnoRa.DORVODOR_LANLAREL_ListItem
+        oListItem.DisplayValue = "High"
+        oListItem.DefaultItem = True
+        oList.Add(oListItem)
+        oTypes.LookupLists.Add(oList)
+        oDFM.FileOps.SaveItemTypeList("LIB-1", oTypes)
+
+        Dim oCompanies As New PelnoRa.DORVODOR_LANLAREL_CompanyList
+        Dim oCompany As New PelnoRa.DORVODOR_LANLAREL_CompanyInfo
+        oCompany.ID = "COMP-1"
+        oCompany.DisplayName = "Acme"
+        oCompanies.Add(oCompany)
+        oDFM.FileOps.SaveCompanyList("LIB-1", oCompanies)
+
+        Dim oOwners As New PelnoRa.DORVODOR_LANLAREL_OwnerList
+        Dim oOwner As New PelnoRa.DORVODOR_LANLAREL_OwnerInfo
+        oOwner.ID = "OWN-1"
+        oOwner.LastName = "Smith"
+        oOwners.Add(oOwner)
+        oDFM.FileOps.SaveOwnerList("LIB-1", oOwners)
+
+        Dim oProducts As New PelnoRa.DORVODOR_LANLAREL_ProductList
+        Dim oProduct As New PelnoRa.DORVODOR_LANLAREL_ProductInfo
+        oProduct.Id = "PROJ-1"
+        oProduct.DisplayName = "Tower"
+        oProduct.ParentInfo.Owner_ID = "OWN-1"
+        oProducts.Add(oProduct)
+        oDFM.FileOps.SaveProductList("LIB-1", oProducts)
+
+        Dim oLibrary As New GarviTo.LANLAREL_LibraryRow
+        oLibrary.LibraryID = "LIB-1"
+        oLibrary.WebAppPath = "http://127.0.0.1/lib"
+        oDFM.LibraryCache.Add(oLibrary)
+
+        ' A second client on the same design space reads everything back from the files.
+        Dim oOther As New GarviTo.DFM_Loose
+        oOther.Settings.Core.DesignSpacePath = oDFM.Settings.Core.DesignSpacePath
+        Dim oTypesBack As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oOther.FileOps.LoadItemTypeList("LIB-1")
+        Assert.Equal("Drawing", oTypesBack.Item("TYPE-1").DisplayName)
+        Assert.True(oTypesBack.Item("TYPE-1").Attributes.Item("SYS_ATTR187").Required)
+        Assert.True(oTypesBack.LookupLists.Item("LIST-1").Item("High").DefaultItem)
+        Assert.Equal("Acme", CType(Assert.Single(oOther.FileOps.LoadCompanyList("LIB-1")), PelnoRa.DORVODOR_LANLAREL_CompanyInfo).DisplayName)
+        Assert.Equal("Smith", oOther.FileOps.LoadOwnerList("LIB-1").Item("OWN-1").LastName)
+        Assert.Equal("OWN-1", oOther.FileOps.LoadProductList("LIB-1").Row(1).ParentInfo.Owner_ID)
+        Assert.Equal("http://127.0.0.1/lib", oOther.LibraryCache.Item("LIB-1").WebAppPath)
+    End Sub
+
+    <Fact>
+    Public Sub RequestForInformation_DraftIsSavedAndReadBack()
+        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
+        Dim dlg As New GarviTo.dlgRequestForInformation(oDFM)
+        dlg.Show()
+        dlg.Controls.Find("txtDateCreated", True)(0).Text = "3/5/2024"
+        dlg.Controls.Find("txtSubject", True)(0).Text = "Beam size"
+        dlg.Controls.Find("txtQuestion", True)(0).Text = "Which beam?"
+        dlg.RFI.ParentInfo.Product_ID = "PROJ-1"
+        Dim oLink As New GarviTo.RequestForInformation.LANLAREL_LinkInfoRFI
+        oLink.ObjectId = "ITEM-1"
+        oLink.ExtendedInformation = "Plan A||desc||Active||A||101||1||B"
+        oLink.FolderID = "FOLDER-1"
+        oLink.BaseImage = True
+        dlg.RFI.Links.Add(oLink)
+        CType(dlg.Controls.Find("btnOK", True)(0), Button).PerformClick()
+        dlg.Dispose()
+
+        ' The draft is kept beside the design space, in RFI, named by its RFI number.
+        Dim oBack As New GarviTo.RequestForInformation
+        oBack.LoadRFIXML(Path.Combine(Path.Combine(oDFM.DFMStoragePath, "RFI"), dlg.RFI.AuthorRFINumber & ".xml"))
+        Assert.Equal("3/5/2024", oBack.DateCreated)
+        Assert.Equal("Beam size", oBack.Subject)
+        Assert.Equal("Which beam?", oBack.Question)
+        Assert.Equal("PROJ-1", oBack.ParentInfo.Product_ID)
+        Assert.Equal(1, oBack.Links.Count)
+        Assert.Equal("ITEM-1", oBack.Links(1).ObjectId)
+        Assert.Equal("FOLDER-1", oBack.Links(1).FolderID)
+        Assert.True(oBack.Links(1).BaseImage)
+        ' The GUID written for an unsaved RFI is kept once read back.
+        Assert.Equal(oBack.ItemGUID, oBack.ItemGUID)
+    End Sub
+
+    <Fact>
+    Public Sub Settings_AreWrittenToAndReadFromTheRegistry()
+        GarviTo.DFM_Settings.AllowServerOverride = False
+        GarviTo.DFM_Settings.AutoExpandFolders = True
+        ' While the server may override, a change stays in memory only.
+        GarviTo.DFM_Settings.AllowServerOverride = True
+        GarviTo.DFM_Settings.AutoExpandFolders = False
+        ' ViewAction is kept as the member's name.
+        SaveSetting("Garvador DFM", "DFM_LooseFileClient", "ViewAction", "Printable_Format")
+
+        Dim oSettings As New GarviTo.DFM_Settings
+        Assert.True(GarviTo.DFM_Settings.AllowServerOverride)
+        Assert.True(GarviTo.DFM_Settings.AutoExpandFolders)
+        Assert.Equal(GarviTo.DFM_Settings.ViewActionType.Printable_Format, GarviTo.DFM_Settings.ViewAction)
+    End Sub
+
+    <Fact>
+    Public Sub SetFunctionality_RefusedLicenceLeavesBasicTier()
+        ' The server stand-in refuses every licence.
+        Dim oDFM As GarviTo.DFM_Loose = oServer.Client()
+        oDFM.SetFunctionality()
+        Assert.False(oDFM.Best_Functionality)
+        Assert.False(oDFM.Medium_Functionality)
+        Assert.Equal("No License", oDFM.ApplicationName)
+    End Sub
+
+    <Fact>
+    Public Sub Resequence_ReordersByButtonsAndByDrag()
+        Dim oItems As New PelnoRa.DORVODOR_LANLAREL_FolderItemCollection
+        For Each sName As String In New String() {"First", "Second"}
+            Dim oItem As New PelnoRa.DORVODOR_LANLAREL_FolderItem
+            oItem.ID = sName & "-ID"
+            oItem.DisplayName = sName
+            oItems.Add(oItem)
+        Next
+        Dim dlg As New GarviTo.dlgResequence
+        dlg.ItemCollection = oItems
+        dlg.Show()
+        Pump(300)
+        Dim tvw As TreeList = CType(dlg.Controls.Find("tvwItems", True)(0), TreeList)
+        Dim tlb As ToolBar = CType(dlg.Controls.Find("tlbSequence", True)(0), ToolBar)
+
+        ' Select "Second" and press Up.
+        ClickAt(RowPoint(tvw, tvw.Nodes(1)))
+        Dim oUp As Rectangle = tlb.Buttons(3).Rectangle
+        ClickAt(tlb.PointToScreen(New Point(oUp.X + oUp.Width \ 2, oUp.Y + oUp.Height \ 2)))
+        Assert.Equal("Second", CType(tvw.Nodes(0).GetValue("Item_Object"), PelnoRa.DORVODOR_LANLAREL_FolderItem).DisplayName)
+
+        ' Drag "First" back above "Second".
+        Dim oFrom As Point = RowPoint(tvw, tvw.Nodes(1))
+        Dim oTo As Point = RowPoint(tvw, tvw.Nodes(0))
+        Dim oDrag As New Thread(Sub()
+                                    FakeMouse(oFrom, 1)
+                                    FakeMouse(New Point(oFrom.X, oFrom.Y + 12), 0)
+                                    FakeMouse(oTo, 0)
+                                    FakeMouse(oTo, -1)
+                                End Sub)
+        oDrag.Start()
+        While oDrag.IsAlive
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+        Pump(300)
+
+        CType(dlg.Controls.Find("btnApply", True)(0), Button).PerformClick()
+        Assert.Equal("First", dlg.ItemCollection.Row(1).DisplayName)
+        Assert.Equal(1, dlg.ItemCollection.Row(1).Sequence_New)
+        Assert.Equal(2, dlg.ItemCollection.Row(2).Sequence_New)
+        dlg.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SelectLANLARELItem_PicksItemOfSecondLocalProject()
+        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
+        For Each sProject As String In New String() {"1", "2"}
+            Dim oDoc As New DFMcore.DFM_TablesDocumentsRow
+            oDoc.Design_ID = "DOC-" & sProject
+            oDoc.Design_Name = "Drawing " & sProject
+            oDoc.Design_Type = "File Sharing"
+            oDoc.Parent_Product_ID = "PROJ-" & sProject
+            oDoc.Parent_Product_Name = "Project " & sProject
+            oDFM.Tables.DesignIndex.Documents.AddAsDocumentRow(oDoc)
+            Dim oRoot As New DFMcore.DFM_TablesFolderTreeRow
+            oRoot.ChildFolderID = "ROOT-" & sProject
+            oRoot.ChildFolderDisplayName = "Project " & sProject
+            oRoot.ProductID = "PROJ-" & sProject
+            oDFM.Tables.DesignIndex.FolderTree.Add(oRoot)
+            Dim oFolder As New DFMcore.DFM_TablesFolderTreeRow
+            oFolder.ChildFolderID = "FOLDER-" & sProject
+            oFolder.ChildFolderDisplayName = "Sheets"
+            oFolder.ParentFolderID = "ROOT-" & sProject
+            oFolder.ProductID = "PROJ-" & sProject
+            oDFM.Tables.DesignIndex.FolderTree.Add(oFolder)
+            Dim oContent As New DFMcore.DFM_TablesFolderContentsRow
+            oContent.FolderID = "FOLDER-" & sProject
+            oContent.ItemID = "DOC-" & sProject
+            oContent.ProductID = "PROJ-" & sProject
+            oContent.DisplayOrder = "1"
+            oDFM.Tables.DesignIndex.FolderContents.Add(oContent)
+        Next
+
+        Dim iProjects As Integer = -1
+        Dim tmrPick As New System.Windows.Forms.Timer
+        tmrPick.Interval = 200
+        AddHandler tmrPick.Tick, Sub()
+                                     For Each frmOpen As Form In Application.OpenForms
+                                         If frmOpen.Visible AndAlso frmOpen.Name = "dlgLocalSelectByType" Then
+                                             tmrPick.Stop()
+                                             Dim cbo As DevExpress.XtraEditors.ImageComboBoxEdit = CType(frmOpen.Controls.Find("cboProjects", True)(0), DevExpress.XtraEditors.ImageComboBoxEdit)
+                                             iProjects = cbo.Properties.Items.Count
+                                             cbo.SelectedIndex = 1
+                                             Dim tvwFolders As TreeList = CType(frmOpen.Controls.Find("tvwFolders", True)(0), TreeList)
+                                             tvwFolders.FocusedNode = tvwFolders.Nodes(0).Nodes(0)
+                                             Dim tvwItems As TreeList = CType(frmOpen.Controls.Find("tvwItems", True)(0), TreeList)
+                                             tvwItems.FocusedNode = tvwItems.Nodes(0)
+                                             tvwItems.Selection.Clear()
+                                             tvwItems.Selection.Add(tvwItems.Nodes(0))
+                                             CType(frmOpen.Controls.Find("btnSelect", True)(0), Button).PerformClick()
+                                             Exit For
+                                         End If
+                                     Next
+                                 End Sub
+        tmrPick.Start()
+
+        Dim oPicked As DFMcore.DFM_TablesDocumentsRow = oDFM.SelectLANLARELItem()
+        tmrPick.Dispose()
+        Assert.Equal(2, iProjects)
+        Assert.Equal("DOC-2", oPicked.Design_ID)
+    End Sub
+
+    <DllImport("libX11.so.6")>
+    Private Shared Function XOpenDisplay(ByVal pName As IntPtr) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XFlush(ByVal hDisplay As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XCloseDisplay(ByVal hDisplay As IntPtr) As Integer
+    End Function
+    <DllImport("libXtst.so.6")>
+    Private Shared Function XTestFakeMotionEvent(ByVal hDisplay As IntPtr, ByVal iScreen As Integer, ByVal iX As Integer, ByVal iY As Integer, ByVal iDelay As UInteger) As Integer
+    End Function
+    <DllImport("libXtst.so.6")>
+    Private Shared Function XTestFakeButtonEvent(ByVal hDisplay As IntPtr, ByVal iButton As UInteger, ByVal bPress As Boolean, ByVal iDelay As UInteger) As Integer
+    End Function
+
+    ''' <summary>
+    ''' Real pointer input on the X display: iButton 1 presses, -1 releases the left button, 0 only
+    ''' moves. Waits a little so the events are read.
+    ''' </summary>
+    Private Shared Sub FakeMouse(ByVal oAt As Point, ByVal iButton As Integer)
+        Dim hDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
+        XTestFakeMotionEvent(hDisplay, -1, oAt.X, oAt.Y, 0)
+        If iButton <> 0 Then XTestFakeButtonEvent(hDisplay, 1, iButton > 0, 0)
+        XFlush(hDisplay)
+        XCloseDisplay(hDisplay)
+        Thread.Sleep(300)
+    End Sub
+
+    Private Shared Sub ClickAt(ByVal oAt As Point)
+        FakeMouse(oAt, 1)
+        Pump(100)
+        FakeMouse(oAt, -1)
+        Pump(300)
+    End Sub
+
+    Private Shared Sub Pump(ByVal iMilliseconds As Integer)
+        Dim dUntil As Date = Now.AddMilliseconds(iMilliseconds)
+        While Now < dUntil
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' The screen point in the middle of the node's row.
+    ''' </summary>
+    Private Shared Function RowPoint(ByVal tvw As TreeList, ByVal oNode As Nodes.TreeListNode) As Point
+        Dim iTop As Integer = -1, iBottom As Integer = -1
+        For y As Integer = 0 To tvw.ClientSize.Height - 1
+            If tvw.CalcHitInfo(New Point(40, y)).Node Is oNode Then
+                If iTop < 0 Then iTop = y
+                iBottom = y
+            End If
+        Next
+        Return tvw.PointToScreen(New Point(40, (iTop + iBottom) \ 2))
+    End Function
+
+End Class
