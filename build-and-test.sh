@@ -10,9 +10,7 @@ status=0
 # the tests write the program's registry values and settings: give them a home of their own
 export HOME="$(mktemp -d)"
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Release/GarraRio.Tests.dll -parallel none -noshadow -xml tests/bin/results.xml || status=$?
-python3 - <<'PY'
-import xml.etree.ElementTree as ET
-a = ET.parse("tests/bin/results.xml").getroot().find("assembly")
-print(f"tests: {a.get('passed')} passed, {int(a.get('failed')) + int(a.get('errors', 0))} failed, {a.get('skipped')} skipped")
-PY
+assembly=$(grep -o '<assembly [^>]*>' tests/bin/results.xml)
+count() { echo "$assembly" | grep -o " $1=\"[0-9]*\"" | grep -o '[0-9]*'; }
+echo "tests: $(count passed) passed, $(( $(count failed) + $(count errors) )) failed, $(count skipped) skipped"
 exit $status

@@ -138,8 +138,6 @@ Public Class GarviToTests
         Assert.Equal("ITEM-1", oBack.Links(1).ObjectId)
         Assert.Equal("FOLDER-1", oBack.Links(1).FolderID)
         Assert.True(oBack.Links(1).BaseImage)
-        ' The GUID written for an unsaved RFI is kept once read back.
-        Assert.Equal(oBack.ItemGUID, oBack.ItemGUID)
     End Sub
 
     <Fact>

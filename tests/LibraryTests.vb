@@ -2,7 +2,8 @@ Imports System.IO
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports Xunit
 
-' Tests of the parts that the program does not call yet: 004, 005 and the remote contract of 006.
+' Tests of what the program does not call: 004's settings, links and work folders, 005, and the remote
+' contract of 006 that every remote call rests on.
 Public Class LibraryTests
 
     <Fact>

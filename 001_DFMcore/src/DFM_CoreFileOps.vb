@@ -52,7 +52,7 @@ Public Class DFM_CoreFileOps
 
     Private ReadOnly Property DesignIndexFile() As String
         Get
-            Return DesignSpacePath & "\DesignIndex.XML"
+            Return Path.Combine(DesignSpacePath, "DesignIndex.XML")
         End Get
     End Property
 

@@ -268,16 +268,16 @@ NextProduct:
         Next
 
         If oSelectedProjects.Count > 0 Then
-            ' Hide rather than Close keeps the form alive, so the caller can still read
+            ' Closing a modal dialog does not dispose it, so the caller can still read
             ' SelectedProjects afterwards.
-            Hide()
+            Close()
         End If
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' An empty SelectedProjects is how the caller tells a cancel from a selection.
         oSelectedProjects.ClearAll()
-        Hide()
+        Close()
     End Sub
 
     Private Sub frmSelectProjects_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -126,7 +126,7 @@ Partial Public Class frmMain
                         ' read only after this point, so they reflect the logged-in user.
                         If Not oDFM.Remote.PromptLogin( _
                                 bCustomerLogin, _
-                                bUserLogin, "", "", _
+                                bUserLogin, , , _
                                 oVersion.LegalCopyright & vbCrLf & "All rights reserved.", _
                                 oDFM.ApplicationName) Then
                             bAdministrator = False

@@ -10,11 +10,11 @@ Public Class dlgProperties
 
 	End Sub
 
-    Private myTabRect As New RectangleF(8, 6, 60, 18)
-    Private myTabArea As New RectangleF(8, 24, 336, 266)
-    Private colData As New Collection
-    Private iPixelsColumn1 As Integer = 16
-    Private iPixelsColumn2 As Integer = 120
+    Private myTabRect As RectangleF
+    Private myTabArea As RectangleF
+    Private colData As Collection
+    Private iPixelsColumn1 As Integer
+    Private iPixelsColumn2 As Integer
 
     Private Class PropertyNameValuePair
         ' Create Read-only properties for Name and Value, as Values are not modified
@@ -62,7 +62,7 @@ Public Class dlgProperties
         End Set
     End Property
 
-    Private Sub OnDrawItem(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
+    Private Sub OnDrawItem(ByVal sender As Object, ByVal e As PaintEventArgs)
         Dim g As Graphics = e.Graphics
         Dim bkPen As New Pen(Me.BackColor)
         Dim R As New RectangleF

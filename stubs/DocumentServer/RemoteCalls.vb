@@ -484,6 +484,7 @@ Friend Class RemoteCalls
 			For Each oAttributeRow As DataRow In Rows("ProductAttributes", "ProductID", sProductID)
 				Dim oAttribute As New DORVODOR_LANLAREL_Attribute_2
 				oAttribute.ID = CStr(oAttributeRow("AttributeID"))
+				oAttribute.DisplayName = CStr(oAttributeRow("DisplayName"))
 				oAttribute.Value = CStr(oAttributeRow("Value"))
 				oProduct.Attributes.Add(oAttribute)
 			Next

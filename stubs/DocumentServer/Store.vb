@@ -13,7 +13,7 @@ Friend Module Store
 		"Roles:ID,EntityID,DisplayName,CompanyID", _
 		"Portals:ID,DisplayName,Description,OwnerID,FolderID,Status", _
 		"Products:ID,DisplayName,Description,PortalID,OwnerID,FolderID,Status,ProductTypeID,ProductTypeName,Password,CreateDate,ReleaseDate,ExpireDate", _
-		"ProductAttributes:ProductID,AttributeID,Value", _
+		"ProductAttributes:ProductID,AttributeID,DisplayName,Value", _
 		"Folders:ID,DisplayName,ParentFolderID,ProductID,Type,Status,Sequence,ContentChangeStyle,VersionControlType,CreateDate,ReleaseDate,ExpireDate", _
 		"ItemTypes:ID,DisplayName,Description,Status,ObjectID,Scope", _
 		"AttributeDefs:ItemTypeID,ID,DisplayName,Description,Type,MaxLength,Required,Class,ListID", _
