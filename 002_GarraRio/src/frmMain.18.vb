@@ -95,7 +95,7 @@ Partial Public Class frmMain
                 End If
 
                 'check to see if this dfm in Edit status.  If it is, don't open it... tell user to continue editing or go online to open it
-                If CType(oDFM.Tables.Design, DFM_CoreTablesDesignsRow).Design_Status = "Edit" AndAlso DFM_Settings.ViewAction <> DFM_Settings.ViewActionType.DesignFormat Then
+                If CType(oDFM.Tables.Design, DFM_CoreTablesDesignsRow).Design_Status = "Edit" AndAlso DFM_Settings.ViewAction <> DFM_Settings.ViewActionType.Design_Format Then
                     ' Edit documents can still be opened offline when ViewAction is DesignFormat.
                     ' Every other view action stops here.
                     ShowAlert("Can not view this document because it is an Edit document that does not yet exist in LANLAREL." & vbNewLine & _
@@ -105,13 +105,13 @@ Partial Public Class frmMain
 
                 'now that we're the design, find out what format to use
                 Select Case DFM_Settings.ViewAction
-                    Case DFM_Settings.ViewActionType.ViewableFormat
+                    Case DFM_Settings.ViewActionType.Automatic
                         ' Each format is resolved only when its field is non-blank.
                         ' ChooseComponent can still return "", which leads into the chooser below.
                         If Not oDFM.Tables.Design.ViewableFormat.Trim = "" Then sFullPath = ChooseComponent(oDFM.Tables.Design.ViewableFormat)
-                    Case DFM_Settings.ViewActionType.PrintableFormat
+                    Case DFM_Settings.ViewActionType.Printable_Format
                         If Not oDFM.Tables.Design.PrintableFormat.Trim = "" Then sFullPath = ChooseComponent(oDFM.Tables.Design.PrintableFormat)
-                    Case DFM_Settings.ViewActionType.DesignFormat
+                    Case DFM_Settings.ViewActionType.Design_Format
                         If Not oDFM.Tables.Design.DesignFormatFullPath.Trim = "" Then sFullPath = ChooseComponent(oDFM.Tables.Design.DesignFormatFullPath)
                 End Select
 
@@ -189,7 +189,7 @@ Partial Public Class frmMain
 
                     ' Blocked only for the design format. Viewable and printable formats of
                     ' AutoCAD documents continue.
-                    If oItem.SourceApplication = "AutoCAD" AndAlso DFM_Settings.ViewAction = DFM_Settings.ViewActionType.DesignFormat Then
+                    If oItem.SourceApplication = "AutoCAD" AndAlso DFM_Settings.ViewAction = DFM_Settings.ViewActionType.Design_Format Then
                         ShowAlert("Can not View " & oItem.DisplayName & " because it is a Managed AutoCAD Document." & vbNewLine & _
                         "Managed AutoCAD Formats are encrypted and password protected, so retrieving the Compressed Document would not be useful.", oDFM.ApplicationName)
                         Exit Sub
@@ -270,7 +270,7 @@ Partial Public Class frmMain
 
                     'now that we're the design, find out what format to use
                     Select Case DFM_Settings.ViewAction
-                        Case DFM_Settings.ViewActionType.ViewableFormat
+                        Case DFM_Settings.ViewActionType.Automatic
                             ' Medium and Best servers open a local file. Basic servers can only
                             ' send the user to the web viewer.
                             If oDFM.Medium_Functionality OrElse oDFM.Best_Functionality Then
@@ -377,7 +377,7 @@ Partial Public Class frmMain
 
                         ' The design format has no web fallback and no functionality check. It
                         ' requires a default design format ID on every server.
-                        Case DFM_Settings.ViewActionType.DesignFormat
+                        Case DFM_Settings.ViewActionType.Design_Format
                             'if this item has no design format, throw an exception 
                             If itm.DefaultDesignFormatId = "" Then
                                 ShowAlert(itm.DisplayName & " does not have a Design Format.  Please choose another Format from the Options Dialog Box then try again.", oDFM.ApplicationName)
@@ -415,7 +415,7 @@ Partial Public Class frmMain
                             End If
 
 
-                        Case DFM_Settings.ViewActionType.PrintableFormat
+                        Case DFM_Settings.ViewActionType.Printable_Format
                             'if this item has no printable format, throw an exception 
                             If itm.DefaultPrintableFormatId = "" Then
                                 ShowAlert(itm.DisplayName & " does not have a Printable Format.  Please choose another Format from the Options Dialog Box then try again.", oDFM.ApplicationName)

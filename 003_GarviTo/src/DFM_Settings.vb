@@ -32,10 +32,6 @@ Public Class DFM_Settings
         Automatic = 0
         Printable_Format
         Design_Format
-        ' frmMain's names; Automatic tries the viewable format first.
-        ViewableFormat = Automatic
-        PrintableFormat = Printable_Format
-        DesignFormat = Design_Format
     End Enum
     Public Sub New()
         ' Get settings from registry
