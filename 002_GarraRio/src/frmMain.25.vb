@@ -71,7 +71,7 @@ Partial Public Class frmMain
             If sender Is cmnuSyncProjectOffline Then
 
                 If GarviTo.DFM_Settings.PromptSaveSync Then
-                    If oDFM.Tables.DesignIndex.Synchronizations.Contains(DirectCast(cboProjects.EditValue, PelnoRa.DORVODOR_LANLAREL_ProductInfo).Id) = False Then
+                    If oDFM.Tables.DesignIndex.Synchronizations.Contains(DirectCast(cboProjects.EditValue, PelnoRa.DORVODOR_LANLAREL_ProductInfo).FolderId) = False Then
                         AskSaveSync = True
                     End If
                 End If
