@@ -133,6 +133,39 @@ Public Class MainWindowFixture
         Return oLoose.CheckIn(sFile, "Active", True, oTypes.Row(1), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder)
     End Function
 
+    ''' <summary>Another user's RFI on this drawing, in the Drawings folder, checked in the way Submit RFI
+    ''' checks it in (the RFI's attributes and links in the manifest).</summary>
+    Public Function AddRFI(ByVal oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3, ByVal bClosed As Boolean) As PelnoRa.DORVODOR_LANLAREL_Item_Base
+        Dim oLoose As GarviTo.DFM_Loose = Server.Client()
+        Dim oRFI As New GarviTo.RequestForInformation
+        oRFI.DFM = oLoose
+        oRFI.Number = "042"
+        oRFI.Subject = "Beam size"
+        oRFI.DateCreated = Date.Today.ToShortDateString
+        oRFI.IsClosed = bClosed
+        oRFI.ParentInfo = oDrawing.ParentInfo
+        Dim oLink As New GarviTo.RequestForInformation.LANLAREL_LinkInfoRFI
+        oLink.RelationShip = "Child"
+        oLink.ObjectType = "Item"
+        oLink.LoadingObjectID = oRFI.ItemGUID
+        oLink.LinkType = "RFI"
+        oLink.ObjectId = oDrawing.ID
+        oLink.ExtendedInformation = oDrawing.DisplayName & "|| ||Active||||||1||"
+        oRFI.Links.Add(oLink)
+        Dim oManifest As New PelnoRa.DORVODOR_Manifest
+        oRFI.RFItoAttributes(oManifest.Attributes)
+        oManifest.Design_ID = oRFI.ItemGUID
+        oManifest.Links = oRFI.Links
+        oManifest.Item_Name = "RFI 042: Beam size"
+        Dim sFile As String = Path.Combine(Server.NewFolder(), "RFI 042.png")
+        Using oPage As New Bitmap(85, 110)
+            oPage.Save(sFile, Imaging.ImageFormat.Png)
+        End Using
+        Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes("SYSTEM", 32, 2, "SYS_ITEMTYPE_RFI")
+        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
+        Return oLoose.CheckIn(sFile, "Active", True, oTypes.Item("SYS_ITEMTYPE_RFI"), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder, oManifest)
+    End Function
+
     ''' <summary>Shows the Drawings folder's items and right-clicks the node with this key in a tree.</summary>
     Public Sub RightClick(ByVal sTree As String, ByVal sKeyID As String)
         Dim tvwFolders As DevExpress.XtraTreeList.TreeList = Tree("tvwFolders")
@@ -204,7 +237,7 @@ Public Class MainWindowSyncRfiTests
     End Sub
 
     <Fact>
-    Public Sub SubmitRFI_OpensTheDraft_TakesTheNextProjectRFINumber_AndMakesTheRFIFolder()
+    Public Sub SubmitRFI_OpensTheDraft_TakesTheNextProjectRFINumber_MakesTheRFIFolder_AndChecksTheRFIIn()
         ' a draft for a drawing of the project, saved by Create RFI
         Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("A103.txt")
         oMain.RightClick("tvwItems", oDrawing.ID)
@@ -223,6 +256,9 @@ Public Class MainWindowSyncRfiTests
         Assert.Equal(lNumber + 1, fNumber())
         Dim oTree As PelnoRa.DORVODOR_LANLAREL_FolderTree = oRemote.GetProductFolderTree(oRemote.GetProductList("").Row(1))
         Assert.Contains(Enumerable.Range(1, oTree.Count), Function(i) oTree.Row(i).DisplayName = "Request For Information" AndAlso oTree.Row(i).ParentFolderId = "FLD-0001")
+        ' the RFI, saved as a TIFF, is checked into it
+        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = Enumerable.Range(1, oTree.Count).Select(Function(i) oTree.Row(i)).First(Function(f) f.DisplayName = "Request For Information")
+        Assert.Contains(oRemote.GetFolderContents3(oFolder).Cast(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)(), Function(o) o.DisplayName.StartsWith("RFI "))
     End Sub
 
     <Fact>
@@ -351,6 +387,37 @@ Public Class MainWindowSyncRfiTests
         oMain.EnsureSynced()
 
         Assert.Null(Search("NoSuchDrawing"))
+    End Sub
+
+    <Fact>
+    Public Sub ModifyRFI_OpensTheStoredRFIForEditing()
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = oMain.AddRFI(oMain.AddDrawing("A104.txt"), False)
+        oMain.RightClick("tvwItems", oRFI.ID)
+        Dim sShown As String = ""
+        oMain.Answers("dlgRequestForInformationDetails") = Sub(f)
+                                                               ' no window manager under Xvfb activates the dialog: as one would
+                                                               GetType(Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {EventArgs.Empty})
+                                                               sShown = MainWindowFixture.AllText(f) & "|" & String.Join("|", CType(MainWindowFixture.Member(f, "lvwDrawingValues"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)) & "|"
+                                                               f.DialogResult = DialogResult.Cancel
+                                                           End Sub
+
+        oMain.CallHandler("cmnuModifyRFI_Click")
+
+        Assert.Contains("|Modify|", sShown)
+        Assert.Contains("|042|", sShown)
+        Assert.Contains("|Beam size|", sShown)
+        Assert.Contains("|A104.txt|", sShown)
+    End Sub
+
+    <Fact>
+    Public Sub CloseRFI_OfAClosedRFI_IsRefused()
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = oMain.AddRFI(oMain.AddDrawing("A105.txt"), True)
+        oMain.RightClick("tvwItems", oRFI.ID)
+
+        oMain.CallHandler("cmnuCloseRFI_Click")
+
+        Assert.Contains(oMain.Dialogs, Function(s) s.Contains("This RFI is already closed."))
+        Assert.DoesNotContain(oMain.Dialogs, Function(s) s.StartsWith("dlgRequestForInformationDetails"))
     End Sub
 
 End Class

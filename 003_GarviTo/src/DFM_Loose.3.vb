@@ -161,7 +161,7 @@ Partial Public NotInheritable Class DFM_Loose
 
     Public Function CreateMultiPageTIF(ByVal FullPath As String, ByVal FrameList As String()) As Boolean
         Dim bolIsCombined As Boolean
-        Dim ep As System.Drawing.Imaging.EncoderParameters
+        Dim lstPages As New List(Of Bitmap)
         Dim EncoderPlaceHolder As System.Drawing.Bitmap
         Dim ImagesToDispose As System.Drawing.Bitmap
         Dim sMissingFiles As String = ""
@@ -170,10 +170,8 @@ Partial Public NotInheritable Class DFM_Loose
         Dim lTotalMarginDistance As Integer = 0
         Dim lIndexOfSquarest As Integer = -1
         Dim lCurrentMargin As Integer = 0
-        Dim ei As System.Drawing.Imaging.ImageCodecInfo
         Dim lFrame As Integer
 
-        ep = Nothing
         EncoderPlaceHolder = Nothing
         ImagesToDispose = Nothing
         Dim ImagesToCombine(FrameList.Length - 1) As Bitmap
@@ -269,12 +267,8 @@ Partial Public NotInheritable Class DFM_Loose
 
 
         ' There is no Catch: an encoder or save failure goes to the caller. The Finally still
-        ' disposes the parameters, the canvases and the loaded frames.
+        ' disposes the canvases and the loaded frames.
         Try
-            ei = Functions.Imaging.GetEncoderInfo("image/tiff")
-
-            ep = New System.Drawing.Imaging.EncoderParameters(3)
-
             ' Frame 0 is used directly as page one only when it is both the base frame and already
             ' 1bpp. Otherwise it is centred on a blank 1bpp canvas the size of the base frame, so
             ' page one has the base size.
@@ -291,19 +285,9 @@ Partial Public NotInheritable Class DFM_Loose
             End If
 
             'Make the first page of a multipage document
-            ep.Param(0) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.ColorDepth, CLng(1))
-            ' Compression 4 is EncoderValue.CompressionCCITT4 (Group 4 fax), which takes only 1bpp
+            ' The pages are saved as CCITT Group 4 (fax), which takes only 1bpp
             ' images. That is why every page below is a Format1bppIndexed bitmap.
-            ep.Param(1) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Compression, CLng(4))
-            ' SaveFlag 18 is EncoderValue.MultiFrame: this Save opens the TIFF as a multi-page
-            ' file and writes frame 0 as page one. Every later page must be added through this
-            ' same EncoderPlaceHolder object.
-            ep.Param(2) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.SaveFlag, CLng(18))
-            EncoderPlaceHolder.Save(FullPath, ei, ep)
-
-            ' 23 is EncoderValue.FrameDimensionPage, so each SaveAdd from here on appends a page
-            ' to the open file instead of starting a new one.
-            ep.Param(2) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.SaveFlag, CLng(23))
+            lstPages.Add(EncoderPlaceHolder)
 
             ' One canvas collects frames 1 onward and is added as a single second page after the
             ' loop.
@@ -334,27 +318,19 @@ Partial Public NotInheritable Class DFM_Loose
                     ConvertToG4Tiff(ImagesToCombine(lFrame), ImagesToDispose, True, (ImagesToDispose.Width - ImagesToCombine(lFrame).Width) \ 2, (ImagesToDispose.Height - ImagesToCombine(lFrame).Height) \ 2)
 
                     'Add page to multipage document
-                    EncoderPlaceHolder.SaveAdd(ImagesToDispose, ep)
+                    lstPages.Add(ImagesToDispose)
                 End If
             Next
             If bolIsCombined = True Then
-                EncoderPlaceHolder.SaveAdd(ImagesToDispose, ep)
+                lstPages.Add(ImagesToDispose)
             End If
 
             'Finish the multipage document
-            ep.Param(2) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.SaveFlag, CLng(20))
-            ' SaveFlag 20 is EncoderValue.Flush, set on the line above. This SaveAdd closes the
-            ' file. Skipping it, or disposing EncoderPlaceHolder first, leaves the TIFF
-            ' unfinished.
-            EncoderPlaceHolder.SaveAdd(ep)
+            Functions.Imaging.SaveG4Tiff(FullPath, lstPages)
 
             Return True
         Finally
             ' Runs after the Return True as well as after an exception.
-            If ep IsNot Nothing Then
-                ep.Dispose()
-                ep = Nothing
-            End If
             If EncoderPlaceHolder IsNot Nothing Then
                 EncoderPlaceHolder.Dispose()
                 EncoderPlaceHolder = Nothing

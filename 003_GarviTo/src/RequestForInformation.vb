@@ -1106,7 +1106,6 @@ Public Class RequestForInformation
 
         Dim bmOriginal As Bitmap = Nothing
         Dim bmG4 As Bitmap = Nothing
-        Dim eps As System.Drawing.Imaging.EncoderParameters = Nothing
 
         Try
 
@@ -1373,19 +1372,11 @@ Public Class RequestForInformation
             oGraphic.Dispose()
             oGraphic = Nothing
 
-            ' bmG4 is Nothing until this call, so the call has to fill it. Otherwise bmG4.Save
+            ' bmG4 is Nothing until this call, so the call has to fill it. Otherwise the save
             ' throws and the failure ends up in the Catch.
             m_DFM.ConvertToG4Tiff(bmOriginal, bmG4, False, 0, 0)
 
-            ' ColorDepth 1 gives a bilevel image. The value 4 is EncoderValue.CompressionCCITT4
-            ' and 18 is EncoderValue.MultiFrame.
-            eps = New System.Drawing.Imaging.EncoderParameters(3)
-            eps.Param(0) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.ColorDepth, 1L)
-            eps.Param(1) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Compression, 4L)
-            eps.Param(2) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.SaveFlag, 18L)
-
-            Dim iCodecInfo As System.Drawing.Imaging.ImageCodecInfo = DFM_Core.Functions.Imaging.GetEncoderInfo("image/tiff")
-            bmG4.Save(sRFIPath, iCodecInfo, eps)
+            DFM_Core.Functions.Imaging.SaveG4Tiff(sRFIPath, New Bitmap() {bmG4})
 
         Catch ex As Exception
 
@@ -1403,7 +1394,7 @@ Public Class RequestForInformation
         Finally
 
             ' Finally disposes every GDI+ object whether or not drawing succeeded. Each one is
-            ' checked for Nothing because a failure can happen before bmOriginal, bmG4 or eps
+            ' checked for Nothing because a failure can happen before bmOriginal or bmG4
             ' exist.
             If ArialFont IsNot Nothing Then
                 ArialFont.Dispose()
@@ -1443,11 +1434,6 @@ Public Class RequestForInformation
             If oGraphic IsNot Nothing Then
                 oGraphic.Dispose()
                 oGraphic = Nothing
-            End If
-
-            If eps IsNot Nothing Then
-                eps.Dispose()
-                eps = Nothing
             End If
 
         End Try
