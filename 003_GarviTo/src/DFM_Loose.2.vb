@@ -373,7 +373,7 @@ Partial Public NotInheritable Class DFM_Loose
 
             'UPDATE DOES NOT ALLOW A DOCUMENT TYPE CHANGE, REMOVE ANY EXISTING ATTRIBUTES NOT IN THE NEW DOCUMENT TYPE
             If oManifest.Attributes.Count > 0 Then
-                For Each oRow As DORVODOR_Manifest_Attributes_Row In oManifest.Attributes
+                For Each oRow As DORVODOR_Manifest_Attributes_Row In New ArrayList(oManifest.Attributes)
                     If DocumentType.Attributes.Item(oRow.ID).ID = "" Then
                         oManifest.Attributes.Remove(oRow)
                     End If
