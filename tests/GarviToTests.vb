@@ -141,6 +141,28 @@ Public Class GarviToTests
     End Sub
 
     <Fact>
+    Public Sub CreateMultiPageTIF_WritesTheFramesAsPagesOfABilevelTiff()
+        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
+        Dim sFolder As String = oServer.NewFolder()
+        Dim saFrames(1) As String
+        For iFrame As Integer = 0 To 1
+            saFrames(iFrame) = Path.Combine(sFolder, "Frame" & iFrame & ".png")
+            Using oFrame As New Bitmap(40, 60), oGraphics As Graphics = Graphics.FromImage(oFrame)
+                oGraphics.Clear(Color.Black)
+                oFrame.Save(saFrames(iFrame), Imaging.ImageFormat.Png)
+            End Using
+        Next
+        Dim sTiff As String = Path.Combine(sFolder, "Combined.tif")
+
+        Assert.True(oDFM.CreateMultiPageTIF(sTiff, saFrames))
+
+        Using oTiff As New Bitmap(sTiff)
+            Assert.Equal(2, oTiff.GetFrameCount(Imaging.FrameDimension.Page))
+            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 30).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Settings_AreWrittenToAndReadFromTheRegistry()
         GarviTo.DFM_Settings.AllowServerOverride = False
         GarviTo.DFM_Settings.AutoExpandFolders = True
