@@ -344,10 +344,10 @@ Friend Class frmCheckOut
                 End If
                 bDownloadOK = False
                 'Make sure the correct path exists
-                If IO.Directory.Exists("C:\DFM Storage\Temp") = False Then
-                    IO.Directory.CreateDirectory("C:\DFM Storage\Temp")
+                If IO.Directory.Exists(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp")) = False Then
+                    IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"))
                 End If
-                bDownloadOK = ParentClass.FileDownload("C:\DFM Storage\Temp\" & sCachedFile, "Remote Download", "Downloading Design Format from server", True, False, False, "")
+                bDownloadOK = ParentClass.FileDownload(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp", sCachedFile), "Remote Download", "Downloading Design Format from server", True, False, False, "")
 
                 If bDownloadOK = False Then
                     'The download failed, set the item back to not under change

@@ -54,7 +54,7 @@ Partial Public NotInheritable Class DFM_Loose
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             sTargetDir = System.IO.Path.Combine(Settings.Core.DesignSpacePath, Functions.RelativeDesignPath(oCheckOutResult.NewDesignID))
-            oSourceFile = New System.IO.FileInfo("C:\DFM Storage\Temp\" & oCheckOutResult.CachedFile)
+            oSourceFile = New System.IO.FileInfo(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp", oCheckOutResult.CachedFile))
             ' Size is read before the temp copy is deleted, because the access log entry uses it.
             lFileSize = oSourceFile.Length
 

@@ -190,7 +190,7 @@ Partial Public NotInheritable Class DFM_Loose
 
         ' Built from the base item's PrintableFormat before Tables.Design is cleared for the
         ' linked item, so the combined file keeps the base item's format name.
-        Dim sTempPrintable As String = Functions.CombinePath("C:\DFM Storage\Temp", Tables.Design.PrintableFormat)
+        Dim sTempPrintable As String = Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), Tables.Design.PrintableFormat)
         If File.Exists(sDesignFolder) Then
             asOutItems(0) = sDesignFolder
         Else

@@ -196,7 +196,7 @@ Partial Public NotInheritable Class DFM_Loose
 
         oManifest.AddFormat.FileName = ROfileinfo.Name
 
-        TempDirectory = "C:\DFM Storage\Temp\" & oManifest.Design_ID
+        TempDirectory = IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp", oManifest.Design_ID)
         ' Any folder left by an earlier run for the same Design_ID is removed first, so stale
         ' files are not zipped into this bundle.
         If Directory.Exists(TempDirectory) Then

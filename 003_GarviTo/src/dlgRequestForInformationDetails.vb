@@ -486,7 +486,7 @@ Public Class dlgRequestForInformationDetails
                     ' Link 1 names the output. The combined tiff path and the new item's display
                     ' name come from its design; a design named "A-101" gives "A-101 (RFI)".
                     If nIndex = 1 Then
-                        sTopItemPath = DFM_Core.Functions.CombinePath("C:\DFM Storage\Temp", m_RFI.DFM.Tables.Design.PrintableFormat)
+                        sTopItemPath = DFM_Core.Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), m_RFI.DFM.Tables.Design.PrintableFormat)
                         sFolderDisplayName = m_RFI.DFM.Tables.Design.Design_Name & " (RFI)"
                     End If
                     If System.IO.File.Exists(sPrintablePath) Then
@@ -498,7 +498,7 @@ Public Class dlgRequestForInformationDetails
                         If System.IO.File.Exists(sPrintablePath) Then
                             saTIFFs.SetValue(sPrintablePath, i)
                             If nIndex = 1 Then
-                                sTopItemPath = DFM_Core.Functions.CombinePath("C:\DFM Storage\Temp", m_RFI.DFM.Tables.Design.PrintableFormat)
+                                sTopItemPath = DFM_Core.Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), m_RFI.DFM.Tables.Design.PrintableFormat)
                             End If
                         Else
                             Call DFM_Core.Functions.ShowAlert(m_RFI.DFM.Tables.Design.Design_Name & " Does not have a printable format", "GarraRio")
