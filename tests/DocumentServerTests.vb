@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -227,3 +228,43 @@ Public Class DocumentServerTests
     End Sub
 
 End Class
+
+''' <summary>The program's main window as the tests start it and reach into it.</summary>
+Public Module MainWindowAccess
+
+    ''' <summary>A member of the program's own objects, public or not.</summary>
+    Public Function Member(ByVal oObject As Object, ByVal sName As String) As Object
+        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim oProperty As PropertyInfo = oObject.GetType().GetProperty(sName, eFlags)
+        If oProperty IsNot Nothing Then Return oProperty.GetValue(oObject, Nothing)
+        Return oObject.GetType().GetField(sName, eFlags).GetValue(oObject)
+    End Function
+
+    ''' <summary>Creates the main window the way the program's entry point does (My.MyApplication).</summary>
+    Public Function NewMainWindow() As GarraRio.frmMain
+        Dim oApplication As Object = Activator.CreateInstance(GetType(GarraRio.frmMain).Assembly.GetType("GarraRio.My.MyApplication"), True)
+        oApplication.GetType().GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oApplication, Nothing)
+        Return CType(Member(oApplication, "MainForm"), GarraRio.frmMain)
+    End Function
+
+    ''' <summary>Makes the stand-in server at sURL the main window's one gateway, logged in as dfmuser,
+    ''' with its design space in sDesignSpacePath.</summary>
+    Public Sub UseServer(ByVal oMain As GarraRio.frmMain, ByVal sURL As String, ByVal sDesignSpacePath As String)
+        Dim oGateway As New PelnoRa.DORVODOR_Servers_Row
+        oGateway.DORVODOR_ID = "GW-1"
+        oGateway.Display_Name = "Stand-in"
+        oGateway.DORVODOR_URL = sURL
+        oGateway.UserName = "dfmuser"
+        oGateway.UserPassword = "dfmpass"
+        With CType(Member(oMain, "oDFM"), GarviTo.DFM_Loose).Settings.Core
+            .DORVODOR_Servers.Add(oGateway)
+            .DORVODOR_Display_Name = oGateway.Display_Name
+            .DORVODOR_URL = oGateway.DORVODOR_URL
+            .LANLAREL_ID = DocumentServerFixture.LANLAREL_ID
+            .UserName = oGateway.UserName
+            .UserPassword = oGateway.UserPassword
+            .DesignSpacePath = sDesignSpacePath
+        End With
+    End Sub
+
+End Module

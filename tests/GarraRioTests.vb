@@ -38,13 +38,6 @@ Public Class GarraRioTests
         Return sText
     End Function
 
-    Private Function Member(ByVal oObject As Object, ByVal sName As String) As Object
-        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim oProperty As PropertyInfo = oObject.GetType().GetProperty(sName, eFlags)
-        If oProperty IsNot Nothing Then Return oProperty.GetValue(oObject, Nothing)
-        Return oObject.GetType().GetField(sName, eFlags).GetValue(oObject)
-    End Function
-
     Private Sub WaitFor(ByVal fDone As Func(Of Boolean))
         Dim dEnd As Date = Now.AddSeconds(20)
         While Not fDone() AndAlso Now < dEnd
@@ -63,26 +56,8 @@ Public Class GarraRioTests
         Directory.CreateDirectory(sSettings)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sSettings)
         tmrAnswer.Start()
-        Dim oApplication As Object = Activator.CreateInstance(GetType(GarraRio.frmMain).Assembly.GetType("GarraRio.My.MyApplication"), True)
-        oApplication.GetType().GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oApplication, Nothing)
-        oMain = CType(Member(oApplication, "MainForm"), GarraRio.frmMain)
-        If bServer Then
-            Dim oGateway As New PelnoRa.DORVODOR_Servers_Row
-            oGateway.DORVODOR_ID = "GW-1"
-            oGateway.Display_Name = "Stand-in"
-            oGateway.DORVODOR_URL = oServer.URL
-            oGateway.UserName = "dfmuser"
-            oGateway.UserPassword = "dfmpass"
-            With CType(Member(oMain, "oDFM"), GarviTo.DFM_Loose).Settings.Core
-                .DORVODOR_Servers.Add(oGateway)
-                .DORVODOR_Display_Name = oGateway.Display_Name
-                .DORVODOR_URL = oGateway.DORVODOR_URL
-                .LANLAREL_ID = DocumentServerFixture.LANLAREL_ID
-                .UserName = oGateway.UserName
-                .UserPassword = oGateway.UserPassword
-                .DesignSpacePath = oServer.NewFolder()
-            End With
-        End If
+        oMain = NewMainWindow()
+        If bServer Then UseServer(oMain, oServer.URL, oServer.NewFolder())
         oMain.Show()
         Return oMain
     End Function

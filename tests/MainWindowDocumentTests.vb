@@ -35,24 +35,8 @@ Public Class MainWindowDocumentFixture
                                  AddHandler tmrAnswer.Tick, AddressOf AnswerDialogs
                                  tmrAnswer.Start()
                                  AddHandler Application.ThreadException, Sub(o, e) Dialogs.Add("Unhandled: " & e.Exception.ToString())
-                                 Dim oApplication As Object = Activator.CreateInstance(GetType(GarraRio.frmMain).Assembly.GetType("GarraRio.My.MyApplication"), True)
-                                 oApplication.GetType().GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oApplication, Nothing)
-                                 Main = CType(Member(oApplication, "MainForm"), GarraRio.frmMain)
-                                 Dim oGateway As New PelnoRa.DORVODOR_Servers_Row
-                                 oGateway.DORVODOR_ID = "GW-1"
-                                 oGateway.Display_Name = "Stand-in"
-                                 oGateway.DORVODOR_URL = Server.URL
-                                 oGateway.UserName = "dfmuser"
-                                 oGateway.UserPassword = "dfmpass"
-                                 With DFM.Settings.Core
-                                     .DORVODOR_Servers.Add(oGateway)
-                                     .DORVODOR_Display_Name = oGateway.Display_Name
-                                     .DORVODOR_URL = oGateway.DORVODOR_URL
-                                     .LANLAREL_ID = DocumentServerFixture.LANLAREL_ID
-                                     .UserName = oGateway.UserName
-                                     .UserPassword = oGateway.UserPassword
-                                     .DesignSpacePath = Path.Combine(Server.NewFolder(), "Design")
-                                 End With
+                                 Main = NewMainWindow()
+                                 UseServer(Main, Server.URL, Path.Combine(Server.NewFolder(), "Design"))
                                  AddHandler Main.Shown, Sub() oReady.Set()
                                  Application.Run(Main)
                              End Sub)
@@ -67,13 +51,6 @@ Public Class MainWindowDocumentFixture
             Return CType(Member(Main, "oDFM"), GarviTo.DFM_Loose)
         End Get
     End Property
-
-    Public Shared Function Member(ByVal oObject As Object, ByVal sName As String) As Object
-        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim oProperty As PropertyInfo = oObject.GetType().GetProperty(sName, eFlags)
-        If oProperty IsNot Nothing Then Return oProperty.GetValue(oObject, Nothing)
-        Return oObject.GetType().GetField(sName, eFlags).GetValue(oObject)
-    End Function
 
     Public Shared Function AllControls(ByVal oControl As Control) As IEnumerable(Of Control)
         Return oControl.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
@@ -133,7 +110,7 @@ Public Class MainWindowDocumentTests
     End Sub
 
     Private Function Member(ByVal sName As String) As Object
-        Return MainWindowDocumentFixture.Member(oMain, sName)
+        Return MainWindowAccess.Member(oMain, sName)
     End Function
 
     Private ReadOnly Property tvwItems() As TreeList

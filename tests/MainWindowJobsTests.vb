@@ -43,24 +43,8 @@ Public Class MainWindowJobsFixture
         Dim tmrAnswer As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler tmrAnswer.Tick, AddressOf tmrAnswer_Tick
         tmrAnswer.Start()
-        Dim oApplication As Object = Activator.CreateInstance(GetType(GarraRio.frmMain).Assembly.GetType("GarraRio.My.MyApplication"), True)
-        oApplication.GetType().GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oApplication, Nothing)
-        Main = CType(Member(oApplication, "MainForm"), GarraRio.frmMain)
-        Dim oGateway As New PelnoRa.DORVODOR_Servers_Row
-        oGateway.DORVODOR_ID = "GW-1"
-        oGateway.Display_Name = "Stand-in"
-        oGateway.DORVODOR_URL = Server.URL
-        oGateway.UserName = "dfmuser"
-        oGateway.UserPassword = "dfmpass"
-        With DFM.Settings.Core
-            .DORVODOR_Servers.Add(oGateway)
-            .DORVODOR_Display_Name = oGateway.Display_Name
-            .DORVODOR_URL = oGateway.DORVODOR_URL
-            .LANLAREL_ID = DocumentServerFixture.LANLAREL_ID
-            .UserName = oGateway.UserName
-            .UserPassword = oGateway.UserPassword
-            .DesignSpacePath = Server.NewFolder()
-        End With
+        Main = NewMainWindow()
+        UseServer(Main, Server.URL, Server.NewFolder())
         AddHandler Main.Shown, Sub()
                                    bAnswer = False
                                    oStarted.Set()
@@ -109,13 +93,6 @@ Public Class MainWindowJobsFixture
         Return sText
     End Function
 
-    Public Shared Function Member(ByVal oObject As Object, ByVal sName As String) As Object
-        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim oProperty As PropertyInfo = oObject.GetType().GetProperty(sName, eFlags)
-        If oProperty IsNot Nothing Then Return oProperty.GetValue(oObject, Nothing)
-        Return oObject.GetType().GetField(sName, eFlags).GetValue(oObject)
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Main.Invoke(New Action(Sub() Main.Close()))
@@ -151,7 +128,7 @@ Public Class MainWindowJobsTests
     End Property
 
     Private Shared Function TreeOf(ByVal oForm As Form, ByVal sName As String) As DevExpress.XtraTreeList.TreeList
-        Return CType(MainWindowJobsFixture.Member(oForm, sName), DevExpress.XtraTreeList.TreeList)
+        Return CType(Member(oForm, sName), DevExpress.XtraTreeList.TreeList)
     End Function
 
     ''' <summary>Calls a form's own event handler by name.</summary>
@@ -192,7 +169,7 @@ Public Class MainWindowJobsTests
     ''' <summary>Answers an input box, or a file or folder dialog (Mono's form of a CommonDialog), with this text.</summary>
     Private Shared Function Answer(ByVal oForm As Form, ByVal sText As String) As Boolean
         If TypeOf oForm Is DFMcore.frmInputBox Then
-            CType(MainWindowJobsFixture.Member(oForm, "txtResponse"), TextBox).Text = sText
+            CType(Member(oForm, "txtResponse"), TextBox).Text = sText
             Handler(oForm, "btnOK_Click")
             Return True
         End If
@@ -275,7 +252,7 @@ Public Class MainWindowJobsTests
                          If Not TypeOf oForm Is GarviTo.dlgItemProperties OrElse bOpened Then Return False
                          bOpened = True
                          Return Inside(oForm, Sub()
-                                                  Dim tabProperties As TabControl = CType(MainWindowJobsFixture.Member(oForm, "tabProperties"), TabControl)
+                                                  Dim tabProperties As TabControl = CType(Member(oForm, "tabProperties"), TabControl)
                                                   ' the Versions menu on the (only) version: View downloads it
                                                   tabProperties.SelectedIndex = 2
                                                   RightClick(TreeOf(oForm, "tvwVersions"), TreeOf(oForm, "tvwVersions").Nodes(0))

@@ -24,25 +24,9 @@ Public Class MainWindowFixture
     Public Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Server.NewFolder())
         tmrAnswer.Start()
-        Dim oApplication As Object = Activator.CreateInstance(GetType(GarraRio.frmMain).Assembly.GetType("GarraRio.My.MyApplication"), True)
-        oApplication.GetType().GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oApplication, Nothing)
-        Main = CType(Member(oApplication, "MainForm"), GarraRio.frmMain)
-        Dim oGateway As New PelnoRa.DORVODOR_Servers_Row
-        oGateway.DORVODOR_ID = "GW-1"
-        oGateway.Display_Name = "Stand-in"
-        oGateway.DORVODOR_URL = Server.URL
-        oGateway.UserName = "dfmuser"
-        oGateway.UserPassword = "dfmpass"
-        With DFM.Settings.Core
-            .DORVODOR_Servers.Add(oGateway)
-            .DORVODOR_Display_Name = oGateway.Display_Name
-            .DORVODOR_URL = oGateway.DORVODOR_URL
-            .LANLAREL_ID = DocumentServerFixture.LANLAREL_ID
-            .UserName = oGateway.UserName
-            .UserPassword = oGateway.UserPassword
-            ' a folder of its own under the design space's parent, where the RFI drafts go
-            .DesignSpacePath = Path.Combine(Server.NewFolder(), "Design")
-        End With
+        Main = NewMainWindow()
+        ' a folder of its own under the design space's parent, where the RFI drafts go
+        UseServer(Main, Server.URL, Path.Combine(Server.NewFolder(), "Design"))
         Main.Show()
         WaitIdle()
     End Sub
@@ -52,13 +36,6 @@ Public Class MainWindowFixture
             Return CType(Member(Main, "oDFM"), GarviTo.DFM_Loose)
         End Get
     End Property
-
-    Public Shared Function Member(ByVal oObject As Object, ByVal sName As String) As Object
-        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim oProperty As PropertyInfo = oObject.GetType().GetProperty(sName, eFlags)
-        If oProperty IsNot Nothing Then Return oProperty.GetValue(oObject, Nothing)
-        Return oObject.GetType().GetField(sName, eFlags).GetValue(oObject)
-    End Function
 
     Public Shared Sub Click(ByVal oForm As Form, ByVal sButton As String)
         CType(Member(oForm, sButton), Button).PerformClick()
@@ -226,7 +203,7 @@ Public Class MainWindowSyncRfiTests
         Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("A101.txt")
         oMain.RightClick("tvwItems", oDrawing.ID)
         oMain.Answers("dlgRequestForInformation") = Sub(f)
-                                                        CType(MainWindowFixture.Member(f, "txtSubject"), TextBox).Text = "Beam size"
+                                                        CType(Member(f, "txtSubject"), TextBox).Text = "Beam size"
                                                         MainWindowFixture.Click(f, "btnOK")
                                                     End Sub
 
@@ -266,7 +243,7 @@ Public Class MainWindowSyncRfiTests
         Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("A102.txt")
         oMain.RightClick("tvwItems", oDrawing.ID)
         oMain.Answers("dlgRequestForInformation") = Sub(f)
-                                                        CType(MainWindowFixture.Member(f, "txtDateCreated"), TextBox).Text = ""
+                                                        CType(Member(f, "txtDateCreated"), TextBox).Text = ""
                                                         MainWindowFixture.Click(f, "btnOK")
                                                         ' still open after the refusal
                                                         f.DialogResult = DialogResult.Cancel
@@ -318,7 +295,7 @@ Public Class MainWindowSyncRfiTests
         oMain.CallHandler("mnuSynchronize_Click")
 
         Assert.True(oMain.DFM.Tables.DesignIndex.Documents.Contains(oDrawing.ID))
-        Assert.StartsWith("Completed synchronize of", CType(MainWindowFixture.Member(oMain.Main, "staStatus"), Control).Text)
+        Assert.StartsWith("Completed synchronize of", CType(Member(oMain.Main, "staStatus"), Control).Text)
     End Sub
 
     <Fact>
@@ -326,7 +303,7 @@ Public Class MainWindowSyncRfiTests
         oMain.EnsureSynced()
         Dim iShown As Integer = -1
         oMain.Answers("dlgManageSynchronizations") = Sub(f)
-                                                         iShown = CType(MainWindowFixture.Member(f, "tvwSynchronizations"), DevExpress.XtraTreeList.TreeList).Nodes.Count
+                                                         iShown = CType(Member(f, "tvwSynchronizations"), DevExpress.XtraTreeList.TreeList).Nodes.Count
                                                          MainWindowFixture.Click(f, "btnSave")
                                                      End Sub
 
@@ -342,7 +319,7 @@ Public Class MainWindowSyncRfiTests
         Try
             oMain.CallHandler("mnuLocal_Click")
 
-            Assert.True(CType(MainWindowFixture.Member(oMain.Main, "mnuLocal"), ToolStripMenuItem).Checked)
+            Assert.True(CType(Member(oMain.Main, "mnuLocal"), ToolStripMenuItem).Checked)
             ' the folder tree now comes from the local design index
             Assert.IsType(Of DFMcore.DFM_TablesFolderTreeRow)(oMain.Tree("tvwFolders").Nodes(0).GetValue("Folder_Object"))
             ' going offline needs the top licence tier, which the server refuses
@@ -359,10 +336,10 @@ Public Class MainWindowSyncRfiTests
     Private Function Search(ByVal sName As String) As DFMcore.DFM_TablesDocumentsRow
         Dim oFound As DFMcore.DFM_TablesDocumentsRow = Nothing
         oMain.Answers("dlgFindOfflineDocument") = Sub(f)
-                                                      CType(MainWindowFixture.Member(f, "tabFind"), TabControl).SelectedIndex = 1
-                                                      CType(MainWindowFixture.Member(f, "txtName"), TextBox).Text = sName
+                                                      CType(Member(f, "tabFind"), TabControl).SelectedIndex = 1
+                                                      CType(Member(f, "txtName"), TextBox).Text = sName
                                                       MainWindowFixture.Click(f, "btnSearch")
-                                                      Dim tvwSearch As DevExpress.XtraTreeList.TreeList = CType(MainWindowFixture.Member(f, "tvwSearch"), DevExpress.XtraTreeList.TreeList)
+                                                      Dim tvwSearch As DevExpress.XtraTreeList.TreeList = CType(Member(f, "tvwSearch"), DevExpress.XtraTreeList.TreeList)
                                                       tvwSearch.FocusedNode = tvwSearch.Nodes(0)
                                                       MainWindowFixture.Click(f, "btnOk")
                                                       oFound = CType(f, GarviTo.dlgFindOfflineDocument).ReturnDocument
@@ -397,7 +374,7 @@ Public Class MainWindowSyncRfiTests
         oMain.Answers("dlgRequestForInformationDetails") = Sub(f)
                                                                ' no window manager under Xvfb activates the dialog: as one would
                                                                GetType(Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {EventArgs.Empty})
-                                                               sShown = MainWindowFixture.AllText(f) & "|" & String.Join("|", CType(MainWindowFixture.Member(f, "lvwDrawingValues"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)) & "|"
+                                                               sShown = MainWindowFixture.AllText(f) & "|" & String.Join("|", CType(Member(f, "lvwDrawingValues"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)) & "|"
                                                                f.DialogResult = DialogResult.Cancel
                                                            End Sub
 
