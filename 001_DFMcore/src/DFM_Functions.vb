@@ -110,13 +110,14 @@ Public Class DFM_Functions
     Public Shared Function DeleteDirectory(ByVal sDirectoryPath As String, ByVal bRecursiveDelete As Boolean) As Boolean
 
 
+        Dim sDeletePath As String = sDirectoryPath
         sDirectoryPath = sDirectoryPath.ToUpper
 
         If sDirectoryPath.Length < 4 Then Return False
         If sDirectoryPath.StartsWith(Environment.ExpandEnvironmentVariables("%WINDIR%").ToUpper) Then Return False
-        If sDirectoryPath.StartsWith(Environment.SystemDirectory.ToUpper) Then Return False
-        If sDirectoryPath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.System).ToUpper) Then Return False
-        If sDirectoryPath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToUpper) Then Return False
+        If Environment.SystemDirectory <> "" AndAlso sDirectoryPath.StartsWith(Environment.SystemDirectory.ToUpper) Then Return False
+        If Environment.GetFolderPath(Environment.SpecialFolder.System) <> "" AndAlso sDirectoryPath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.System).ToUpper) Then Return False
+        If Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) <> "" AndAlso sDirectoryPath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToUpper) Then Return False
         Try
             Dim sDesktopPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
             Dim sDesktopDrive As String = sDesktopPath.Substring(0, sDesktopPath.IndexOf("\", sDesktopPath.IndexOf("\") + 1))
@@ -126,8 +127,8 @@ Public Class DFM_Functions
         If sDirectoryPath.StartsWith(AppDomain.CurrentDomain.BaseDirectory.ToUpper) Then Return False
 
         Try
-            ClearReadOnlyAttributes(sDirectoryPath, bRecursiveDelete)
-            Directory.Delete(sDirectoryPath, bRecursiveDelete)
+            ClearReadOnlyAttributes(sDeletePath, bRecursiveDelete)
+            Directory.Delete(sDeletePath, bRecursiveDelete)
             Return True
         Catch ex As Exception
             Return False

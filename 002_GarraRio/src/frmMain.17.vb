@@ -239,9 +239,9 @@ Partial Public Class frmMain
                     If System.IO.Directory.Exists(FileList(i)) Then
                         If FileList(i).Length >= 4 Then
                             If FileList(i).ToUpper.StartsWith(Environment.ExpandEnvironmentVariables("%WINDIR%").ToUpper) Then
-                            ElseIf FileList(i).ToUpper.StartsWith(Environment.SystemDirectory.ToUpper) Then
-                            ElseIf FileList(i).ToUpper.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.System).ToUpper) Then
-                            ElseIf FileList(i).ToUpper.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToUpper) Then
+                            ElseIf Environment.SystemDirectory <> "" AndAlso FileList(i).ToUpper.StartsWith(Environment.SystemDirectory.ToUpper) Then
+                            ElseIf Environment.GetFolderPath(Environment.SpecialFolder.System) <> "" AndAlso FileList(i).ToUpper.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.System).ToUpper) Then
+                            ElseIf Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) <> "" AndAlso FileList(i).ToUpper.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToUpper) Then
                             Else
                                 ' Only a directory that passed every prefix test jumps past the
                                 ' rejection below.
@@ -255,8 +255,8 @@ Partial Public Class frmMain
 goodExit:
                         ' The remote name is the last path segment, so "D:\Work\Plans" is checked
                         ' as "Plans". An existing subfolder of that name cancels the batch.
-                        If oDFM.Remote.SubFolderExists(DirParent, FileList(i).Substring(FileList(i).LastIndexOf("\") + 1)) Then
-                            DFM_Core.Functions.ShowAlert("A folder named '" & FileList(i).Substring(FileList(i).LastIndexOf("\") + 1) & "' already exists in folder " & DirParent.DisplayName & "." & vbCrLf & "Please choose a different folder name and try again.", "Batch upload canceled", "OK", "", "", 1)
+                        If oDFM.Remote.SubFolderExists(DirParent, Path.GetFileName(FileList(i))) Then
+                            DFM_Core.Functions.ShowAlert("A folder named '" & Path.GetFileName(FileList(i)) & "' already exists in folder " & DirParent.DisplayName & "." & vbCrLf & "Please choose a different folder name and try again.", "Batch upload canceled", "OK", "", "", 1)
                             ReleaseTimerLock()
                             Return
                         End If

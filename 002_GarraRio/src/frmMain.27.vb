@@ -337,7 +337,7 @@ Public Class FileCopy
     Public Class CreateDir
         Public ReadOnly Property ParentCreateDir() As CreateDir
             Get
-                Dim sParentDirectoryName As String = DirectoryName.Substring(0, DirectoryName.LastIndexOf("\"))
+                Dim sParentDirectoryName As String = DirectoryName.Substring(0, DirectoryName.LastIndexOfAny("\/".ToCharArray))
                 Dim oDir As CreateDir
                 ' Lookup is an exact, case-sensitive match on the full path. A miss returns an
                 ' empty CreateDir, not Nothing.
@@ -349,7 +349,7 @@ Public Class FileCopy
         End Property
         Public ReadOnly Property NewFolderName() As String
             Get
-                If DirectoryName.LastIndexOf("\") > -1 Then Return DirectoryName.Substring(DirectoryName.LastIndexOf("\") + 1)
+                If DirectoryName.LastIndexOfAny("\/".ToCharArray) > -1 Then Return DirectoryName.Substring(DirectoryName.LastIndexOfAny("\/".ToCharArray) + 1)
                 Return DirectoryName
             End Get
         End Property
@@ -373,13 +373,13 @@ Public Class FileCopy
         Public ReadOnly Property NewFolderName() As String
             Get
                 ' Example: "C:\a\b.txt" gives "C:\a" here and "b.txt" from NewFileName.
-                If Source.LastIndexOf("\") > -1 Then Return Source.Substring(0, Source.LastIndexOf("\"))
+                If Source.LastIndexOfAny("\/".ToCharArray) > -1 Then Return Source.Substring(0, Source.LastIndexOfAny("\/".ToCharArray))
                 Return Source
             End Get
         End Property
         Public ReadOnly Property NewFileName() As String
             Get
-                If Source.LastIndexOf("\") > -1 Then Return Source.Substring(Source.LastIndexOf("\") + 1)
+                If Source.LastIndexOfAny("\/".ToCharArray) > -1 Then Return Source.Substring(Source.LastIndexOfAny("\/".ToCharArray) + 1)
                 Return Source
             End Get
         End Property

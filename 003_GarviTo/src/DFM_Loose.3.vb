@@ -214,7 +214,7 @@ Partial Public NotInheritable Class DFM_Loose
                 ' height when the width did not beat it. lIndexOfSquarest is the frame that set it
                 ' and gives the size of every page. It starts at 0, so the first frame that loads
                 ' always sets it.
-                ImagesToCombine(lFrame) = New Bitmap(FrameList(lFrame), False)
+                ImagesToCombine(lFrame) = New Bitmap(FrameList(lFrame).Replace("\"c, Path.DirectorySeparatorChar), False)
                 'Adding squaring capability
                 If ImagesToCombine(lFrame).Width > lTotalMarginDistance Then
                     lIndexOfSquarest = lFrame

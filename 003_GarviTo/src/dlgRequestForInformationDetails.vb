@@ -503,6 +503,7 @@ Public Class dlgRequestForInformationDetails
                         Else
                             Call DFM_Core.Functions.ShowAlert(m_RFI.DFM.Tables.Design.Design_Name & " Does not have a printable format", "GarraRio")
                             DialogResult = Windows.Forms.DialogResult.Cancel
+                            Exit Sub
                         End If
                     End If
                     i += 1
@@ -518,6 +519,7 @@ Public Class dlgRequestForInformationDetails
                         Call m_RFI.DFM.DeleteROFile(sTopItemPath)
                     End If
                     DialogResult = Windows.Forms.DialogResult.Cancel
+                    Exit Sub
                 End If
                 dConnectionDialog.lblStatus.Text = "11 of " & sCloseTotal & ": Get the Document Type"
                 dConnectionDialog.Refresh()
@@ -532,6 +534,7 @@ Public Class dlgRequestForInformationDetails
                 oDocType = m_RFI.DFM.Remote.SelectDocumentType("DFM_FILESHARING", m_RFI.ParentInfo, oItemTypes)
                 If oDocType.ID = "" Then
                     DialogResult = Windows.Forms.DialogResult.Cancel
+                    Exit Sub
                 End If
 
                 ' This second manifest describes a new item that follows the first listed drawing
@@ -557,9 +560,11 @@ Public Class dlgRequestForInformationDetails
                     oFolderItem = m_RFI.DFM.Remote.SelectLANLARELFolder(oProduct.Id, "", "DFM_FILESHARING", True, Nothing, Nothing, "", 3, 19, 19, 3, True, True)
                     If IsNothing(oFolderItem) Then
                         DialogResult = Windows.Forms.DialogResult.Cancel
+                        Exit Sub
                     End If
                     If oFolderItem.ID = "" Then
                         DialogResult = Windows.Forms.DialogResult.Cancel
+                        Exit Sub
                     End If
                 End If
 
