@@ -1,6 +1,8 @@
 ' Stands in for the document server (the DORVODOR/LANLAREL server that the client reaches over .NET Remoting).
 ' Documents: versions, under-change state, the check-in and add-format bundles the client uploads, and the
 ' download queue that prepares stored files for DownloadChunk.
+' In place of the server's renderer, in its plainest form: a document checked in (new or new version) whose
+' design file is an image (tif, tiff, png, bmp, gif, jpg) gets that same file as its default printable format.
 Imports System.IO.Compression
 
 Friend Module Documents
@@ -201,6 +203,11 @@ Friend Module Documents
 			If .SetDefaultElectronic Then oItem("DefaultElectronicFormatID") = sFormatID
 			If .SetDefaultMarkUp Then oItem("DefaultMarkupFormatID") = sFormatID
 			If .ClearDesignID Then oItem("DefaultDesignFormatID") = ""
+			For i As Integer = 1 To oManifest.Attributes.Count
+				Dim oAttribute As DataRow = FirstRow("ItemAttributes", "ItemID", CStr(oItem("ID")), "AttributeID", oManifest.Attributes.Row(i).ID)
+				If oAttribute Is Nothing Then oAttribute = AddRow("ItemAttributes", "ItemID", CStr(oItem("ID")), "AttributeID", oManifest.Attributes.Row(i).ID)
+				oAttribute("Value") = If(oManifest.Attributes.Row(i).Value, "")
+			Next
 			oItem("LastEditDate") = NowText()
 			Audit(oUserRow, CStr(oItem("ID")), "Add Format", .DisplayName & " added", .FileName)
 		End With
@@ -240,12 +247,13 @@ Friend Module Documents
 		Dim sDesignFormat As String = AddFormat(sItemID, "Design", "Design Format", New String() {oManifest.Design_FileName}, sWork)
 		oItem("DefaultDesignFormatID") = sDesignFormat
 		Dim sDesignHash As String = ""
+		Dim sEntryFolder As String = Path.Combine(sWork, NewID)
 		Using oArchive As ZipArchive = ZipFile.OpenRead(sInnerZip)
 			Dim oEntry As ZipArchiveEntry = oArchive.Entries.FirstOrDefault(Function(e) e.FullName.Replace("\", "/").TrimStart("/"c) = sOriginal)
 			If oEntry IsNot Nothing Then
-				Dim sEntryFile As String = Path.Combine(sWork, NewID)
-				oEntry.ExtractToFile(sEntryFile)
-				sDesignHash = FileHash(sEntryFile)
+				Directory.CreateDirectory(sEntryFolder)
+				oEntry.ExtractToFile(Path.Combine(sEntryFolder, sOriginal))
+				sDesignHash = FileHash(Path.Combine(sEntryFolder, sOriginal))
 			End If
 		End Using
 		Dim aFormatAttributes() As String = { _
@@ -269,6 +277,9 @@ Friend Module Documents
 			oPrintable.Add(oManifest.PrintableFiles.Row(i).FileName)
 		Next
 		If oPrintable.Count > 0 Then oItem("DefaultPrintableFormatID") = AddFormat(sItemID, "Printable", "Printable Format", oPrintable, sWork)
+		If oPrintable.Count = 0 AndAlso sDesignHash <> "" AndAlso {".tif", ".tiff", ".png", ".bmp", ".gif", ".jpg"}.Contains(Path.GetExtension(sOriginal).ToLower) Then
+			oItem("DefaultPrintableFormatID") = AddFormat(sItemID, "Printable", "Printable Format", New String() {sOriginal}, sEntryFolder)
+		End If
 
 		For i As Integer = 1 To oManifest.Attributes.Count
 			AddRow("ItemAttributes", "ItemID", sItemID, "AttributeID", oManifest.Attributes.Row(i).ID, "Value", oManifest.Attributes.Row(i).Value)
