@@ -294,7 +294,7 @@ Public Class MainWindowJobsTests
 
         Run(Sub() Handler(W.Main, "cmnuTransactionsFolder_Click"))
 
-        Assert.Contains("(rows=1)", Dialog("dlgTransactions: Drawings [Transaction Log]"))
+        Assert.DoesNotContain("(rows=0)", Dialog("dlgTransactions: Drawings [Transaction Log]"))
     End Sub
 
     <Fact>

@@ -79,6 +79,9 @@ Friend Module Documents
 		Dim oAttribute As New DORVODOR_LANLAREL_Attribute
 		oAttribute.ID = sID
 		oAttribute.Value = sValue
+		' the name the client's constants give the code (Format_Attrib_DesignFileName: "Design File Name")
+		Dim oConstant As Reflection.FieldInfo = GetType(DORVODOR_Proxy_Constants).GetFields.FirstOrDefault(Function(f) f.Name.Contains("_Attrib_") AndAlso CStr(f.GetValue(Nothing)) = sID)
+		oAttribute.DisplayName = If(oConstant Is Nothing, sID, Text.RegularExpressions.Regex.Replace(oConstant.Name.Substring(oConstant.Name.IndexOf("_Attrib_") + 8).Replace("_", " "), "(?<=[a-z])(?=[A-Z])|(?<=[A-Z])(?=[A-Z][a-z])", " "))
 		Return oAttribute
 	End Function
 
@@ -120,9 +123,11 @@ Friend Module Documents
 
 #Region "Changing"
 
-	Friend Sub Audit(ByVal oUserRow As DataRow, ByVal sObjectID As String, ByVal sAction As String, ByVal sMessage As String, ByVal sComment As String)
+	''' <summary>An audit row under the object; a folder's row is written under its project too.</summary>
+	Friend Sub Audit(ByVal oUserRow As DataRow, ByVal sObjectID As String, ByVal sAction As String, ByVal sMessage As String, ByVal sComment As String, Optional ByVal sObjectType As String = "Item")
 		AddRow("AuditLog", "ID", NewID, "AuditDateTime", NowText, "Message", sMessage, "Comment", sComment, "Action", sAction, "Application", "DocumentServer", _
-			"ObjectID", sObjectID, "ObjectType", "Item", "EntityID", CStr(oUserRow("EntityID")), "UserName", CStr(oUserRow("UserName")))
+			"ObjectID", sObjectID, "ObjectType", sObjectType, "EntityID", CStr(oUserRow("EntityID")), "UserName", CStr(oUserRow("UserName")))
+		If sObjectType = "Folder" Then Audit(oUserRow, CStr(RowByID("Folders", sObjectID)("ProductID")), sAction, sMessage, sComment, "Project")
 	End Sub
 
 	''' <summary>Check out (bUnderChange) or undo it. Answers the design format to download on a check out.</summary>
@@ -309,6 +314,7 @@ Friend Module Documents
 			AddRow("FolderItems", "FolderID", CStr(oFolder("ID")), "ItemID", sItemID, "Sequence", (Rows("FolderItems", "FolderID", CStr(oFolder("ID"))).Count + 1).ToString)
 		End If
 		Audit(oUserRow, sItemID, "Check In", CStr(oItem("DisplayName")) & " version " & iVersion.ToString & " checked in", oManifest.LogComment)
+		Audit(oUserRow, CStr(oFolder("ID")), "Check In", CStr(oItem("DisplayName")) & " version " & iVersion.ToString & " checked in", oManifest.LogComment, "Folder")
 	End Sub
 
 #End Region

@@ -763,22 +763,27 @@ Friend Class RemoteCalls
 
 	Private Sub ReSequenceFolders(ByVal sLANLAREL_ID As String, ByVal oFolders As DORVODOR_LANLAREL_ChildFolderCollection, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.ReSequenceFolders
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
+			Dim oRow As DataRow = Nothing
 			For Each oChild As DORVODOR_LANLAREL_ChildFolder In oFolders
-				RowByID("Folders", oChild.ID)("Sequence") = oChild.Sequence_New.ToString
+				oRow = RowByID("Folders", oChild.ID)
+				oRow("Sequence") = oChild.Sequence_New.ToString
 			Next
+			If oRow IsNot Nothing Then Documents.Audit(oUserRow, CStr(oRow("ParentFolderID")), "Resequence", "Subfolders resequenced", "", "Folder")
 			Save()
 		End SyncLock
 	End Sub
 
 	Private Sub ReSequenceFolderItems(ByVal oFolderItems As DORVODOR_LANLAREL_FolderItemCollection, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.ReSequenceFolderItems
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
+			Dim oRow As DataRow = Nothing
 			For Each oItem As DORVODOR_LANLAREL_FolderItem In oFolderItems
-				Dim oRow As DataRow = FirstRow("FolderItems", "FolderID", oItem.ParentInfo.Folder_ID, "ItemID", oItem.ID)
+				oRow = FirstRow("FolderItems", "FolderID", oItem.ParentInfo.Folder_ID, "ItemID", oItem.ID)
 				If oRow Is Nothing Then Throw New ApplicationException("Document " & oItem.DisplayName & " is not in folder " & oItem.ParentInfo.Folder_DisplayName & ".")
 				oRow("Sequence") = oItem.Sequence_New.ToString
 			Next
+			If oRow IsNot Nothing Then Documents.Audit(oUserRow, CStr(oRow("FolderID")), "Resequence", "Documents resequenced", "", "Folder")
 			Save()
 		End SyncLock
 	End Sub
@@ -815,7 +820,7 @@ Friend Class RemoteCalls
 
 	Private Function CreateSubFolder(ByVal oParentFolder As DORVODOR_LANLAREL_Folder, ByVal sNewSubFolderName As String, ByVal oUser As DORVODOR_UserInfo) As DORVODOR_LANLAREL_Folder Implements IDFS.CreateSubFolder
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			Dim oParent As DataRow = RowByID("Folders", oParentFolder.ID)
 			If FolderLocked(oParent) Then Throw New ApplicationException("Folder " & CStr(oParent("DisplayName")) & " is locked.")
 			If sNewSubFolderName.Trim = "" Then Throw New ApplicationException("A folder needs a name.")
@@ -826,6 +831,7 @@ Friend Class RemoteCalls
 			Dim oRow As DataRow = AddRow("Folders", "ID", NewID, "DisplayName", sNewSubFolderName.Trim, "ParentFolderID", oParentFolder.ID, "ProductID", CStr(oParent("ProductID")), _
 				"Type", "0", "Status", "Active", "Sequence", iSequence.ToString, "ContentChangeStyle", CStr(oParent("ContentChangeStyle")), _
 				"VersionControlType", CStr(oParent("VersionControlType")), "CreateDate", NowText)
+			Documents.Audit(oUserRow, CStr(oRow("ID")), "Create Folder", "Folder " & CStr(oRow("DisplayName")) & " created in " & CStr(oParent("DisplayName")), "", "Folder")
 			Save()
 			Return MakeFolder(oRow)
 		End SyncLock
@@ -833,11 +839,12 @@ Friend Class RemoteCalls
 
 	Private Sub RenameFolder(ByVal oFolder As DORVODOR_LANLAREL_Folder, ByVal sNewFolderName As String, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.RenameFolder
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			Dim oRow As DataRow = RowByID("Folders", oFolder.ID)
 			If sNewFolderName.Trim = "" Then Throw New ApplicationException("A folder needs a name.")
 			Dim oSame As DataRow = FirstRow("Folders", "ParentFolderID", CStr(oRow("ParentFolderID")), "DisplayName", sNewFolderName.Trim)
 			If oSame IsNot Nothing AndAlso oSame IsNot oRow Then Throw New ApplicationException("A folder named '" & sNewFolderName.Trim & "' already exists there.")
+			Documents.Audit(oUserRow, oFolder.ID, "Rename Folder", "Folder " & CStr(oRow("DisplayName")) & " renamed to " & sNewFolderName.Trim, "", "Folder")
 			oRow("DisplayName") = sNewFolderName.Trim
 			Save()
 		End SyncLock
@@ -845,9 +852,10 @@ Friend Class RemoteCalls
 
 	Private Sub DeleteFolder(ByVal oFolder As DORVODOR_LANLAREL_Folder, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.DeleteFolder
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			Dim oRow As DataRow = RowByID("Folders", oFolder.ID)
 			If CStr(oRow("ParentFolderID")) = "" Then Throw New ApplicationException("The root folder of a project can not be deleted.")
+			Documents.Audit(oUserRow, oFolder.ID, "Delete Folder", "Folder " & CStr(oRow("DisplayName")) & " deleted", "", "Folder")
 			' the folder goes with its subfolders; the documents stay in their other folders
 			For Each oGone As DataRow In FolderTreeRows(oFolder.ID)
 				For Each oLink As DataRow In Rows("FolderItems", "FolderID", CStr(oGone("ID")))
@@ -862,16 +870,18 @@ Friend Class RemoteCalls
 
 	Private Sub UpdateFolderStatus(ByVal sLANLAREL_ID As String, ByVal sFolderID As String, ByVal sStatus As String, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.UpdateFolderStatus
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			RowByID("Folders", sFolderID)("Status") = sStatus
+			Documents.Audit(oUserRow, sFolderID, "Status", "Folder status changed to " & sStatus, "", "Folder")
 			Save()
 		End SyncLock
 	End Sub
 
 	Private Sub UpdateFolderContentChangeStyle(ByVal sLANLAREL_ID As String, ByVal sFolderID As String, ByVal sContentChangeStyle As String, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.UpdateFolderContentChangeStyle
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			RowByID("Folders", sFolderID)("ContentChangeStyle") = sContentChangeStyle
+			Documents.Audit(oUserRow, sFolderID, "Content Change Style", "Folder content change style changed to " & sContentChangeStyle, "", "Folder")
 			Save()
 		End SyncLock
 	End Sub
@@ -980,16 +990,20 @@ Friend Class RemoteCalls
 
 	Private Sub AddItemToFolder(ByVal oItem As DORVODOR_LANLAREL_FolderItem, ByVal oFolder As DORVODOR_LANLAREL_Folder, ByVal bRemoveItemFromSourceFolder As Boolean, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.AddItemToFolder
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			RowByID("Items", oItem.ID)
 			RowByID("Folders", oFolder.ID)
 			If bRemoveItemFromSourceFolder Then
 				Dim oSource As DataRow = FirstRow("FolderItems", "FolderID", oItem.ParentInfo.Folder_ID, "ItemID", oItem.ID)
-				If oSource IsNot Nothing Then oSource.Delete()
+				If oSource IsNot Nothing Then
+					oSource.Delete()
+					Documents.Audit(oUserRow, oItem.ParentInfo.Folder_ID, "Remove From Folder", oItem.DisplayName & " moved to folder " & oFolder.DisplayName, "", "Folder")
+				End If
 			End If
 			If FirstRow("FolderItems", "FolderID", oFolder.ID, "ItemID", oItem.ID) Is Nothing Then
 				AddRow("FolderItems", "FolderID", oFolder.ID, "ItemID", oItem.ID, "Sequence", (Rows("FolderItems", "FolderID", oFolder.ID).Count + 1).ToString)
 			End If
+			Documents.Audit(oUserRow, oFolder.ID, "Add To Folder", oItem.DisplayName & " added to the folder", "", "Folder")
 			Data.AcceptChanges()
 			Save()
 		End SyncLock
@@ -997,9 +1011,10 @@ Friend Class RemoteCalls
 
 	Private Sub RemoveItemFromFolder(ByVal oItem As DORVODOR_LANLAREL_FolderItem, ByVal oUser As DORVODOR_UserInfo) Implements IDFS.RemoveItemFromFolder
 		SyncLock Lock
-			CheckEdit(oUser)
+			Dim oUserRow As DataRow = CheckEdit(oUser)
 			Dim oRow As DataRow = FirstRow("FolderItems", "FolderID", oItem.ParentInfo.Folder_ID, "ItemID", oItem.ID)
 			If oRow Is Nothing Then Throw New ApplicationException("Document " & oItem.DisplayName & " is not in folder " & oItem.ParentInfo.Folder_DisplayName & ".")
+			Documents.Audit(oUserRow, oItem.ParentInfo.Folder_ID, "Remove From Folder", oItem.DisplayName & " removed from the folder", "", "Folder")
 			oRow.Delete()
 			Data.AcceptChanges()
 			Save()
