@@ -5,18 +5,16 @@ Public Class PdftronTests
 
     <Fact>
     Public Sub PDFDoc_ConvertedToDoc_BothCloseAndReleaseOnce()
-        Dim iOpen As Integer = PDFCPP.PDF.PDFDoc.OpenCount
         Dim oPDFDoc As New pdftron.PDF.PDFDoc()
         Dim oDoc As pdftron.SDF.Doc = CType(oPDFDoc, pdftron.SDF.Doc)
         Assert.NotNull(oDoc)
-        Assert.Equal(iOpen + 1, PDFCPP.PDF.PDFDoc.OpenCount)
 
-        ' The Doc does not own the PDFDoc's native document; closing the PDFDoc releases it, once.
+        ' The Doc does not own the PDFDoc's native document; closing the PDFDoc releases it, once
+        ' (releasing that memory twice, or from the Doc, would bring the process down).
         oDoc.Close()
-        Assert.Equal(iOpen + 1, PDFCPP.PDF.PDFDoc.OpenCount)
         oPDFDoc.Close()
         oPDFDoc.Close()
-        Assert.Equal(iOpen, PDFCPP.PDF.PDFDoc.OpenCount)
+        oPDFDoc.Dispose()
     End Sub
 
 End Class

@@ -349,31 +349,16 @@ Namespace DevExpress.XtraEditors.Controls
     End Class
 
     Public Class EditorButton
-        Private eKind As ButtonPredefines
-
         Public Sub New(ByVal eKind As ButtonPredefines)
-            Me.eKind = eKind
         End Sub
-
-        Public ReadOnly Property Kind() As ButtonPredefines
-            Get
-                Return eKind
-            End Get
-        End Property
     End Class
 
+    ''' <summary>
+    ''' The combo draws its own drop-down button; the buttons added here are not kept.
+    ''' </summary>
     Public Class EditorButtonCollection
-        Private oButtons As New List(Of EditorButton)
-
         Public Sub AddRange(ByVal aButtons() As EditorButton)
-            oButtons.AddRange(aButtons)
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return oButtons.Count
-            End Get
-        End Property
     End Class
 
 End Namespace
@@ -431,17 +416,8 @@ Namespace DevExpress.XtraEditors.Repository
     End Class
 
     Public Class RepositoryItemCollection
-        Private oItems As New List(Of RepositoryItem)
-
         Public Sub AddRange(ByVal aItems() As RepositoryItem)
-            oItems.AddRange(aItems)
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return oItems.Count
-            End Get
-        End Property
     End Class
 
     ''' <summary>

@@ -477,11 +477,9 @@ Namespace DevExpress.XtraTreeList
             End If
         End Sub
 
-        Friend Function RaiseBeforeExpand(ByVal oNode As TreeListNode) As Boolean
-            Dim e As New BeforeExpandEventArgs(oNode)
-            RaiseEvent BeforeExpand(Me, e)
-            Return e.CanExpand
-        End Function
+        Friend Sub RaiseBeforeExpand(ByVal oNode As TreeListNode)
+            RaiseEvent BeforeExpand(Me, New BeforeExpandEventArgs(oNode))
+        End Sub
 
         Friend Sub RaiseAfterExpand(ByVal oNode As TreeListNode)
             RaiseEvent AfterExpand(Me, New NodeEventArgs(oNode))

@@ -100,25 +100,14 @@ Namespace DevExpress.XtraTreeList
     End Class
 
     ''' <summary>
-    ''' Raised before a node opens; CanExpand = False keeps it closed.
+    ''' Raised before a node opens.
     ''' </summary>
     Public Class BeforeExpandEventArgs
         Inherits NodeEventArgs
 
-        Private bCanExpand As Boolean = True
-
         Public Sub New(ByVal oNode As TreeListNode)
             MyBase.New(oNode)
         End Sub
-
-        Public Property CanExpand() As Boolean
-            Get
-                Return bCanExpand
-            End Get
-            Set(ByVal Value As Boolean)
-                bCanExpand = Value
-            End Set
-        End Property
     End Class
 
     ''' <summary>
@@ -212,13 +201,10 @@ Namespace DevExpress.XtraTreeList
             End Get
         End Property
 
-        Public Property CellText() As String
+        Public ReadOnly Property CellText() As String
             Get
                 Return sCellText
             End Get
-            Set(ByVal Value As String)
-                sCellText = Value
-            End Set
         End Property
 
         Public Property Handled() As Boolean
@@ -1002,7 +988,7 @@ Namespace DevExpress.XtraTreeList.Nodes
         End Property
 
         ''' <summary>
-        ''' Opening raises BeforeExpand (which may refuse) and then AfterExpand. Closing a node that
+        ''' Opening raises BeforeExpand and then AfterExpand. Closing a node that
         ''' holds the focused node moves the focus to it.
         ''' </summary>
         Public Property Expanded() As Boolean
@@ -1014,11 +1000,10 @@ Namespace DevExpress.XtraTreeList.Nodes
                 If oTreeList Is Nothing Then
                     bExpanded = Value
                 ElseIf Value Then
-                    If oTreeList.RaiseBeforeExpand(Me) Then
-                        bExpanded = True
-                        oTreeList.LayoutChanged()
-                        oTreeList.RaiseAfterExpand(Me)
-                    End If
+                    oTreeList.RaiseBeforeExpand(Me)
+                    bExpanded = True
+                    oTreeList.LayoutChanged()
+                    oTreeList.RaiseAfterExpand(Me)
                 Else
                     bExpanded = False
                     oTreeList.NodeCollapsed(Me)

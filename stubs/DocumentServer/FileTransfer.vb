@@ -36,37 +36,31 @@ Friend Class FileTransfer
 
 #Region "Download"
 
-	''' <summary>A prepared file of the download queue; the name may not leave the queue folder.</summary>
-	Private Shared Function QueuedFile(ByVal sFileName As String) As String
-		If sFileName Is Nothing OrElse sFileName <> Path.GetFileName(sFileName) OrElse sFileName = "" Then Throw New ApplicationException("Invalid file name '" & sFileName & "'.")
-		Return Path.Combine(QueuePath, sFileName)
-	End Function
-
 	Private Function Download_FileExists(ByVal sFileName As String, ByVal oUser As DORVODOR_UserInfo) As Boolean Implements IFileDownload.FileExists
 		SyncLock Lock
 			CheckAuthorized(oUser)
-			Return File.Exists(QueuedFile(sFileName))
+			Return File.Exists(Path.Combine(QueuePath, sFileName))
 		End SyncLock
 	End Function
 
 	Private Function Download_GetFileSize(ByVal sFileName As String, ByVal oUser As DORVODOR_UserInfo) As Long Implements IFileDownload.GetFileSize
 		SyncLock Lock
 			CheckAuthorized(oUser)
-			Return New FileInfo(QueuedFile(sFileName)).Length
+			Return New FileInfo(Path.Combine(QueuePath, sFileName)).Length
 		End SyncLock
 	End Function
 
 	Private Function GetFileHash(ByVal sFileName As String, ByVal oUser As DORVODOR_UserInfo) As String Implements IFileDownload.GetFileHash
 		SyncLock Lock
 			CheckAuthorized(oUser)
-			Return FileHash(QueuedFile(sFileName))
+			Return FileHash(Path.Combine(QueuePath, sFileName))
 		End SyncLock
 	End Function
 
 	Private Function DownloadChunk(ByVal sFileName As String, ByVal lStartPosition As Long, ByVal iBufferSize As Integer, ByRef iBytesRead As Integer, ByVal oUser As DORVODOR_UserInfo) As Byte() Implements IFileDownload.DownloadChunk
 		SyncLock Lock
 			CheckAuthorized(oUser)
-			Using oStream As New FileStream(QueuedFile(sFileName), FileMode.Open, FileAccess.Read, FileShare.Read)
+			Using oStream As New FileStream(Path.Combine(QueuePath, sFileName), FileMode.Open, FileAccess.Read, FileShare.Read)
 				Dim aBuffer(Math.Max(iBufferSize, 1) - 1) As Byte
 				oStream.Position = Math.Min(lStartPosition, oStream.Length)
 				iBytesRead = oStream.Read(aBuffer, 0, aBuffer.Length)

@@ -44,13 +44,23 @@ Friend Class RemoteCalls
 		Return oInfo
 	End Function
 
+	''' <summary>A folder type's name as the client's constants give it.</summary>
+	Private Shared Function FolderTypeName(ByVal iType As Integer) As String
+		Select Case iType
+			Case DORVODOR_Proxy_Constants.FolderType_RootFolder : Return DORVODOR_Proxy_Constants.FolderType_RootFolderDisplayName
+			Case DORVODOR_Proxy_Constants.FolderType_BidPackages : Return DORVODOR_Proxy_Constants.FolderType_BidPackagesDisplayName
+			Case DORVODOR_Proxy_Constants.FolderType_BidPackage : Return DORVODOR_Proxy_Constants.FolderType_BidPackageDisplayName
+		End Select
+		Return DORVODOR_Proxy_Constants.FolderType_DocumentDisplayName
+	End Function
+
 	Private Shared Function MakeFolder(ByVal oRow As DataRow) As DORVODOR_LANLAREL_Folder
 		Dim oFolder As New DORVODOR_LANLAREL_Folder
 		oFolder.ID = CStr(oRow("ID"))
 		oFolder.DisplayName = CStr(oRow("DisplayName"))
 		oFolder.ParentFolderId = CStr(oRow("ParentFolderID"))
 		oFolder.Type = CInt(Val(oRow("Type")))
-		oFolder.TypeDisplayName = If(oFolder.Type = 1, "Root", "Document")
+		oFolder.TypeDisplayName = FolderTypeName(oFolder.Type)
 		oFolder.Status = CStr(oRow("Status"))
 		oFolder.StatusDisplayName = oFolder.Status
 		oFolder.ContentChangeStyle = CStr(oRow("ContentChangeStyle"))
@@ -752,7 +762,7 @@ Friend Class RemoteCalls
 				oChild.Status = CStr(oRow("Status"))
 				oChild.StatusDisplayName = oChild.Status
 				oChild.Type = CInt(Val(oRow("Type")))
-				oChild.TypeDisplayName = If(oChild.Type = 1, "Root", "Document")
+				oChild.TypeDisplayName = FolderTypeName(oChild.Type)
 				oChild.Sequence = CInt(Val(oRow("Sequence")))
 				oChild.Sequence_New = oChild.Sequence
 				oList.Add(oChild)
