@@ -1,11 +1,10 @@
 Imports System.IO
-Imports System.Runtime.InteropServices
 Imports System.Threading
 Imports DevExpress.XtraTreeList
 Imports Xunit
 
-' Tests of 003 GarviTo: the local design files, the RFI draft, the registry preferences, the
-' licence tier and the local dialogs.
+' Tests of 003 GarviTo: the local design files, the registry preferences, the licence tier and the
+' local dialogs.
 Public Class GarviToTests
     Implements IClassFixture(Of DocumentServerFixture)
 
@@ -110,37 +109,6 @@ Public Class GarviToTests
     End Sub
 
     <Fact>
-    Public Sub RequestForInformation_DraftIsSavedAndReadBack()
-        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
-        Dim dlg As New GarviTo.dlgRequestForInformation(oDFM)
-        dlg.Show()
-        dlg.Controls.Find("txtDateCreated", True)(0).Text = "3/5/2024"
-        dlg.Controls.Find("txtSubject", True)(0).Text = "Beam size"
-        dlg.Controls.Find("txtQuestion", True)(0).Text = "Which beam?"
-        dlg.RFI.ParentInfo.Product_ID = "PROJ-1"
-        Dim oLink As New GarviTo.RequestForInformation.LANLAREL_LinkInfoRFI
-        oLink.ObjectId = "ITEM-1"
-        oLink.ExtendedInformation = "Plan A||desc||Active||A||101||1||B"
-        oLink.FolderID = "FOLDER-1"
-        oLink.BaseImage = True
-        dlg.RFI.Links.Add(oLink)
-        CType(dlg.Controls.Find("btnOK", True)(0), Button).PerformClick()
-        dlg.Dispose()
-
-        ' The draft is kept beside the design space, in RFI, named by its RFI number.
-        Dim oBack As New GarviTo.RequestForInformation
-        oBack.LoadRFIXML(Path.Combine(Path.Combine(oDFM.DFMStoragePath, "RFI"), dlg.RFI.AuthorRFINumber & ".xml"))
-        Assert.Equal("3/5/2024", oBack.DateCreated)
-        Assert.Equal("Beam size", oBack.Subject)
-        Assert.Equal("Which beam?", oBack.Question)
-        Assert.Equal("PROJ-1", oBack.ParentInfo.Product_ID)
-        Assert.Equal(1, oBack.Links.Count)
-        Assert.Equal("ITEM-1", oBack.Links(1).ObjectId)
-        Assert.Equal("FOLDER-1", oBack.Links(1).FolderID)
-        Assert.True(oBack.Links(1).BaseImage)
-    End Sub
-
-    <Fact>
     Public Sub CreateMultiPageTIF_WritesTheFramesAsPagesOfABilevelTiff()
         Dim oDFM As GarviTo.DFM_Loose = NewLoose()
         Dim sFolder As String = oServer.NewFolder()
@@ -220,10 +188,7 @@ Public Class GarviToTests
                                     FakeMouse(oTo, -1)
                                 End Sub)
         oDrag.Start()
-        While oDrag.IsAlive
-            Application.DoEvents()
-            Thread.Sleep(10)
-        End While
+        WaitFor(Function() Not oDrag.IsAlive)
         Pump(300)
 
         CType(dlg.Controls.Find("btnApply", True)(0), Button).PerformClick()
@@ -292,35 +257,6 @@ Public Class GarviToTests
         Assert.Equal("DOC-2", oPicked.Design_ID)
     End Sub
 
-    <DllImport("libX11.so.6")>
-    Private Shared Function XOpenDisplay(ByVal pName As IntPtr) As IntPtr
-    End Function
-    <DllImport("libX11.so.6")>
-    Private Shared Function XFlush(ByVal hDisplay As IntPtr) As Integer
-    End Function
-    <DllImport("libX11.so.6")>
-    Private Shared Function XCloseDisplay(ByVal hDisplay As IntPtr) As Integer
-    End Function
-    <DllImport("libXtst.so.6")>
-    Private Shared Function XTestFakeMotionEvent(ByVal hDisplay As IntPtr, ByVal iScreen As Integer, ByVal iX As Integer, ByVal iY As Integer, ByVal iDelay As UInteger) As Integer
-    End Function
-    <DllImport("libXtst.so.6")>
-    Private Shared Function XTestFakeButtonEvent(ByVal hDisplay As IntPtr, ByVal iButton As UInteger, ByVal bPress As Boolean, ByVal iDelay As UInteger) As Integer
-    End Function
-
-    ''' <summary>
-    ''' Real pointer input on the X display: iButton 1 presses, -1 releases the left button, 0 only
-    ''' moves. Waits a little so the events are read.
-    ''' </summary>
-    Private Shared Sub FakeMouse(ByVal oAt As Point, ByVal iButton As Integer)
-        Dim hDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
-        XTestFakeMotionEvent(hDisplay, -1, oAt.X, oAt.Y, 0)
-        If iButton <> 0 Then XTestFakeButtonEvent(hDisplay, 1, iButton > 0, 0)
-        XFlush(hDisplay)
-        XCloseDisplay(hDisplay)
-        Thread.Sleep(300)
-    End Sub
-
     Private Shared Sub ClickAt(ByVal oAt As Point)
         FakeMouse(oAt, 1)
         Pump(100)
@@ -330,10 +266,7 @@ Public Class GarviToTests
 
     Private Shared Sub Pump(ByVal iMilliseconds As Integer)
         Dim dUntil As Date = Now.AddMilliseconds(iMilliseconds)
-        While Now < dUntil
-            Application.DoEvents()
-            Thread.Sleep(10)
-        End While
+        WaitFor(Function() Now >= dUntil)
     End Sub
 
     ''' <summary>

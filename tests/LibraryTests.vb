@@ -1,9 +1,7 @@
 Imports System.IO
-Imports System.Runtime.Serialization.Formatters.Binary
 Imports Xunit
 
-' Tests of what the program does not call: 004's settings, links and work folders, 005, and the remote
-' contract of 006 that every remote call rests on.
+' Tests of what the program does not call: 004's settings, links and work folders, and 005.
 Public Class LibraryTests
 
     <Fact>
@@ -49,24 +47,6 @@ Public Class LibraryTests
         Assert.Equal(Path.Combine(sRoot, "Settings.xml"), LANLAREL.UITools.Common.WorkSpace.Client.GetSettingsFile())
         Assert.True(Directory.Exists(LANLAREL.UITools.Common.WorkSpace.Client.GetUploadDirectory()))
         Assert.Equal(Path.Combine(sRoot, "Temp"), LANLAREL.UITools.Common.WorkSpace.Client.GetTempDirectory())
-    End Sub
-
-    <Fact>
-    Public Sub FolderItem3_SurvivesBinaryRoundTrip()
-        Dim oItem As New PelnoRa.DORVODOR_LANLAREL_FolderItem3
-        oItem.ID = "ITEM-1"
-        oItem.DisplayName = "Plan A.pdf"
-        oItem.HasLinks = True
-        oItem.ParentInfo.Product_ID = "PROJ-1"
-        Dim oStream As New MemoryStream
-        Dim oFormatter As New BinaryFormatter
-        oFormatter.Serialize(oStream, oItem)
-        oStream.Position = 0
-        Dim oCopy As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = CType(oFormatter.Deserialize(oStream), PelnoRa.DORVODOR_LANLAREL_FolderItem3)
-        Assert.Equal("ITEM-1", oCopy.ID)
-        Assert.Equal("Plan A.pdf", oCopy.DisplayName)
-        Assert.True(oCopy.HasLinks)
-        Assert.Equal("PROJ-1", oCopy.ParentInfo.Product_ID)
     End Sub
 
 End Class

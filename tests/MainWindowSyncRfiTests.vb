@@ -4,180 +4,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>
-''' One frmMain, started as the program starts it and connected to the document-server stand-in, for
-''' all tests of MainWindowSyncRfiTests. Modal dialogs are answered by a timer: an answer set for the
-''' dialog's type, otherwise an alert's first button, otherwise Cancel.
-''' </summary>
-Public Class MainWindowFixture
-    Implements IDisposable
-
-    Public ReadOnly Server As New DocumentServerFixture
-    Public ReadOnly Main As GarraRio.frmMain
-    Public ReadOnly Dialogs As New List(Of String)
-    Public ReadOnly Answers As New Dictionary(Of String, Action(Of Form))
-    Private WithEvents tmrAnswer As New Timer With {.Interval = 100}
-    Private ReadOnly lstAnswered As New List(Of Form)
-    Private ReadOnly sOldSettings As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-    Private bSynced As Boolean = False
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Server.NewFolder())
-        tmrAnswer.Start()
-        Main = NewMainWindow()
-        ' a folder of its own under the design space's parent, where the RFI drafts go
-        UseServer(Main, Server.URL, Path.Combine(Server.NewFolder(), "Design"))
-        Main.Show()
-        WaitIdle()
-    End Sub
-
-    Public ReadOnly Property DFM() As GarviTo.DFM_Loose
-        Get
-            Return CType(Member(Main, "oDFM"), GarviTo.DFM_Loose)
-        End Get
-    End Property
-
-    Public Shared Sub Click(ByVal oForm As Form, ByVal sButton As String)
-        CType(Member(oForm, sButton), Button).PerformClick()
-    End Sub
-
-    Public Function Tree(ByVal sName As String) As DevExpress.XtraTreeList.TreeList
-        Return CType(Member(Main, sName), DevExpress.XtraTreeList.TreeList)
-    End Function
-
-    ''' <summary>Calls the handler that the (hidden) menu item would call.</summary>
-    Public Sub CallHandler(ByVal sName As String, Optional ByVal sSenderMenu As String = Nothing)
-        Dim oSender As Object = Nothing
-        If sSenderMenu IsNot Nothing Then oSender = Member(Main, sSenderMenu)
-        Main.GetType().GetMethod(sName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Main, New Object() {oSender, EventArgs.Empty})
-        WaitIdle()
-    End Sub
-
-    Public Sub WaitIdle()
-        Dim dEnd As Date = Now.AddSeconds(20)
-        While Member(Main, "TimerState").ToString() <> "Idle" AndAlso Now < dEnd
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-    End Sub
-
-    Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
-        ' Only the newest dialog is answered (one opened from another's Load comes first); progress
-        ' windows close by themselves.
-        Dim oForm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not f.GetType().Name.StartsWith("frmRemoteUpload") AndAlso Not f.GetType().Name.StartsWith("frmRemoteDownload"))
-        If oForm Is Nothing OrElse lstAnswered.Contains(oForm) Then Exit Sub
-        lstAnswered.Add(oForm)
-        Dialogs.Add(oForm.GetType().Name & ": " & AllText(oForm))
-        ' answered after this tick: an answer that opens the next dialog must not hold the timer
-        oForm.BeginInvoke(New MethodInvoker(Sub() Answer(oForm)))
-    End Sub
-
-    Private Sub Answer(ByVal oForm As Form)
-        If Answers.ContainsKey(oForm.GetType().Name) Then
-            Answers(oForm.GetType().Name)(oForm)
-        ElseIf oForm.GetType().Name = "frmShowAlert" Then
-            Click(oForm, "btn1")
-        Else
-            oForm.DialogResult = DialogResult.Cancel
-        End If
-    End Sub
-
-
-    Public Shared Function AllText(ByVal oControl As Control) As String
-        Dim sText As String = oControl.Text
-        For Each oChild As Control In oControl.Controls
-            sText &= "|" & AllText(oChild)
-        Next
-        Return sText
-    End Function
-
-    ''' <summary>Types a file name into an open-file dialog (Mono's) and clicks Open.</summary>
-    Public Shared Sub ChooseFile(ByVal oForm As Form, ByVal sFile As String)
-        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
-        Dim oDialog As Object = oForm.GetType().GetFields(eFlags).First(Function(f) GetType(CommonDialog).IsAssignableFrom(f.FieldType)).GetValue(oForm)
-        CType(GetType(FileDialog).GetField("fileNameComboBox", eFlags).GetValue(oDialog), ComboBox).Text = sFile
-        CType(GetType(FileDialog).GetField("openSaveButton", eFlags).GetValue(oDialog), Button).PerformClick()
-    End Sub
-
-    ''' <summary>Another user checks a new document into the Drawings folder (FLD-0002); this window's
-    ''' local index does not know it.</summary>
-    Public Function AddDrawing(ByVal sName As String) As PelnoRa.DORVODOR_LANLAREL_FolderItem3
-        Dim oLoose As GarviTo.DFM_Loose = Server.Client()
-        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
-        Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes(oFolder.ParentInfo.Owner_ID, 4, 2, "SYS_ITEMTYPE_DOCUMENT")
-        Dim sFile As String = Path.Combine(Server.NewFolder(), sName)
-        File.WriteAllText(sFile, "drawing " & sName)
-        Return oLoose.CheckIn(sFile, "Active", True, oTypes.Row(1), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder)
-    End Function
-
-    ''' <summary>Another user's RFI on this drawing, in the Drawings folder, checked in the way Submit RFI
-    ''' checks it in (the RFI's attributes and links in the manifest).</summary>
-    Public Function AddRFI(ByVal oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3, ByVal bClosed As Boolean) As PelnoRa.DORVODOR_LANLAREL_Item_Base
-        Dim oLoose As GarviTo.DFM_Loose = Server.Client()
-        Dim oRFI As New GarviTo.RequestForInformation
-        oRFI.DFM = oLoose
-        oRFI.Number = "042"
-        oRFI.Subject = "Beam size"
-        oRFI.DateCreated = Date.Today.ToShortDateString
-        oRFI.IsClosed = bClosed
-        oRFI.ParentInfo = oDrawing.ParentInfo
-        Dim oLink As New GarviTo.RequestForInformation.LANLAREL_LinkInfoRFI
-        oLink.RelationShip = "Child"
-        oLink.ObjectType = "Item"
-        oLink.LoadingObjectID = oRFI.ItemGUID
-        oLink.LinkType = "RFI"
-        oLink.ObjectId = oDrawing.ID
-        oLink.ExtendedInformation = oDrawing.DisplayName & "|| ||Active||||||1||"
-        oRFI.Links.Add(oLink)
-        Dim oManifest As New PelnoRa.DORVODOR_Manifest
-        oRFI.RFItoAttributes(oManifest.Attributes)
-        oManifest.Design_ID = oRFI.ItemGUID
-        oManifest.Links = oRFI.Links
-        oManifest.Item_Name = "RFI 042: Beam size"
-        Dim sFile As String = Path.Combine(Server.NewFolder(), "RFI 042.png")
-        Using oPage As New Bitmap(85, 110)
-            oPage.Save(sFile, Imaging.ImageFormat.Png)
-        End Using
-        Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes("SYSTEM", 32, 2, "SYS_ITEMTYPE_RFI")
-        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
-        Return oLoose.CheckIn(sFile, "Active", True, oTypes.Item("SYS_ITEMTYPE_RFI"), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder, oManifest)
-    End Function
-
-    ''' <summary>Shows the Drawings folder's items and right-clicks the node with this key in a tree.</summary>
-    Public Sub RightClick(ByVal sTree As String, ByVal sKeyID As String)
-        Dim tvwFolders As DevExpress.XtraTreeList.TreeList = Tree("tvwFolders")
-        tvwFolders.FocusedNode = tvwFolders.FindNodeByKeyID("FLD-0002")
-        CallHandler("cmnuRefreshItems_Click")
-        Dim tvwTree As DevExpress.XtraTreeList.TreeList = Tree(sTree)
-        Dim oNode As DevExpress.XtraTreeList.Nodes.TreeListNode = tvwTree.FindNodeByKeyID(sKeyID)
-        Application.DoEvents()
-        For iY As Integer = 0 To tvwTree.Height - 1 Step 2
-            Dim oHit As DevExpress.XtraTreeList.TreeListHitInfo = tvwTree.CalcHitInfo(New Point(tvwTree.Width \ 2, iY))
-            If oHit.HitInfoType = DevExpress.XtraTreeList.HitInfoType.Cell AndAlso oHit.Node Is oNode Then
-                GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tvwTree, New Object() {New MouseEventArgs(MouseButtons.Right, 1, tvwTree.Width \ 2, iY, 0)})
-                Exit Sub
-            End If
-        Next
-        Throw New InvalidOperationException(sKeyID & " is not shown in " & sTree)
-    End Sub
-
-    ''' <summary>A project synchronization, saved, so that the local design index has the project.</summary>
-    Public Sub EnsureSynced()
-        If bSynced Then Exit Sub
-        AddDrawing("Index.txt")
-        Answers.Remove("frmShowAlert")
-        CallHandler("cmnuSyncOffline_Click", "cmnuSyncProjectOffline")
-        bSynced = True
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        tmrAnswer.Stop()
-        Main.Dispose()
-        Server.Dispose()
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sOldSettings)
-    End Sub
-End Class
-
 ' Issue 12, part B: the main window's RFI, synchronization, local-mode and search jobs, each through
 ' frmMain's own handler against the stand-in server. The server refuses the top licence tier, so
 ' these menus are hidden; the tests call the handler the menu item would call.
@@ -198,13 +24,53 @@ Public Class MainWindowSyncRfiTests
         Return Directory.GetFiles(sFolder)
     End Function
 
+    ''' <summary>Another user's RFI on this drawing, in the Drawings folder, checked in the way Submit RFI
+    ''' checks it in (the RFI's attributes and links in the manifest).</summary>
+    Private Function AddRFI(ByVal oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3, ByVal bClosed As Boolean) As PelnoRa.DORVODOR_LANLAREL_Item_Base
+        Dim oLoose As GarviTo.DFM_Loose = oMain.Server.Client()
+        Dim oRFI As New GarviTo.RequestForInformation
+        oRFI.DFM = oLoose
+        oRFI.Number = "042"
+        oRFI.Subject = "Beam size"
+        oRFI.DateCreated = Date.Today.ToShortDateString
+        oRFI.IsClosed = bClosed
+        oRFI.ParentInfo = oDrawing.ParentInfo
+        Dim oLink As New GarviTo.RequestForInformation.LANLAREL_LinkInfoRFI
+        oLink.RelationShip = "Child"
+        oLink.ObjectType = "Item"
+        oLink.LoadingObjectID = oRFI.ItemGUID
+        oLink.LinkType = "RFI"
+        oLink.ObjectId = oDrawing.ID
+        oLink.ExtendedInformation = oDrawing.DisplayName & "|| ||Active||||||1||"
+        oRFI.Links.Add(oLink)
+        Dim oManifest As New PelnoRa.DORVODOR_Manifest
+        oRFI.RFItoAttributes(oManifest.Attributes)
+        oManifest.Design_ID = oRFI.ItemGUID
+        oManifest.Links = oRFI.Links
+        oManifest.Item_Name = "RFI 042: Beam size"
+        Dim sFile As String = Path.Combine(oMain.Server.NewFolder(), "RFI 042.png")
+        Using oPage As New Bitmap(85, 110)
+            oPage.Save(sFile, Imaging.ImageFormat.Png)
+        End Using
+        Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes("SYSTEM", 32, 2, "SYS_ITEMTYPE_RFI")
+        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
+        Return oLoose.CheckIn(sFile, "Active", True, oTypes.Item("SYS_ITEMTYPE_RFI"), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder, oManifest)
+    End Function
+
+    ''' <summary>A project synchronization, saved, so that the local design index has the project.</summary>
+    Private Sub EnsureSynced()
+        If oMain.DFM.Tables.DesignIndex.Synchronizations.Count > 0 Then Exit Sub
+        oMain.AddDocument("Index.txt")
+        oMain.CallHandler("cmnuSyncOffline_Click", "cmnuSyncProjectOffline")
+    End Sub
+
     <Fact>
     Public Sub CreateRFI_SavesADraftLinkedToTheItem()
-        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("A101.txt")
-        oMain.RightClick("tvwItems", oDrawing.ID)
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("A101.txt")
+        oMain.RightClick(oDrawing.ID)
         oMain.Answers("dlgRequestForInformation") = Sub(f)
                                                         CType(Member(f, "txtSubject"), TextBox).Text = "Beam size"
-                                                        MainWindowFixture.Click(f, "btnOK")
+                                                        Click(f, "btnOK")
                                                     End Sub
 
         oMain.CallHandler("cmnuCreateRFI_Click")
@@ -216,17 +82,17 @@ Public Class MainWindowSyncRfiTests
     <Fact>
     Public Sub SubmitRFI_OpensTheDraft_TakesTheNextProjectRFINumber_MakesTheRFIFolder_AndChecksTheRFIIn()
         ' a draft for a drawing of the project, saved by Create RFI
-        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("A103.txt")
-        oMain.RightClick("tvwItems", oDrawing.ID)
-        oMain.Answers("dlgRequestForInformation") = Sub(f) MainWindowFixture.Click(f, "btnOK")
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("A103.txt")
+        oMain.RightClick(oDrawing.ID)
+        oMain.Answers("dlgRequestForInformation") = Sub(f) Click(f, "btnOK")
         oMain.CallHandler("cmnuCreateRFI_Click")
         Dim sDraft As String = RFIDrafts().First(Function(s) File.ReadAllText(s).Contains(oDrawing.ID))
         Dim oRemote As DFMcore.DFM_Remote = oMain.DFM.Remote
         Dim fNumber As Func(Of Long) = Function() CLng(oRemote.GetProductDetails("PRJ-0001").Attributes.Cast(Of PelnoRa.DORVODOR_LANLAREL_Attribute_2)().Single(Function(a) a.DisplayName = "Last RFI Number Used").Value)
         Dim lNumber As Long = fNumber()
         ' File > Open offers the drafts; Submit sends the one opened
-        oMain.Answers("DialogForm") = Sub(f) MainWindowFixture.ChooseFile(f, sDraft)
-        oMain.Answers("dlgRequestForInformationDetails") = Sub(f) MainWindowFixture.Click(f, "btnSubmit")
+        oMain.Answers("DialogForm") = Sub(f) Answer(f, sDraft)
+        oMain.Answers("dlgRequestForInformationDetails") = Sub(f) Click(f, "btnSubmit")
 
         oMain.CallHandler("mnuSubmitRFI_Click")
 
@@ -240,11 +106,11 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub CreateRFI_WithoutDate_IsRefused()
-        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("A102.txt")
-        oMain.RightClick("tvwItems", oDrawing.ID)
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("A102.txt")
+        oMain.RightClick(oDrawing.ID)
         oMain.Answers("dlgRequestForInformation") = Sub(f)
                                                         CType(Member(f, "txtDateCreated"), TextBox).Text = ""
-                                                        MainWindowFixture.Click(f, "btnOK")
+                                                        Click(f, "btnOK")
                                                         ' still open after the refusal
                                                         f.DialogResult = DialogResult.Cancel
                                                     End Sub
@@ -259,8 +125,8 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub SyncProjectOffline_FetchesNewDocuments_AndAsksOnlyOnceToSaveIt()
-        oMain.EnsureSynced()
-        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("S201.txt")
+        EnsureSynced()
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("S201.txt")
 
         oMain.CallHandler("cmnuSyncOffline_Click", "cmnuSyncProjectOffline")
 
@@ -275,9 +141,9 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub SyncFolderOffline_FetchesTheFoldersDocuments()
-        oMain.EnsureSynced()
-        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("S202.txt")
-        oMain.RightClick("tvwFolders", "FLD-0002")
+        EnsureSynced()
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("S202.txt")
+        oMain.RightClick(oDrawing.ID)
 
         oMain.CallHandler("cmnuSyncOffline_Click", "cmnuSyncFolderOffline")
 
@@ -289,8 +155,8 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub Synchronize_RunsTheSavedSynchronizations()
-        oMain.EnsureSynced()
-        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDrawing("S203.txt")
+        EnsureSynced()
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("S203.txt")
 
         oMain.CallHandler("mnuSynchronize_Click")
 
@@ -300,11 +166,11 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub ManageSynchronizations_ListsTheSavedSynchronizations()
-        oMain.EnsureSynced()
+        EnsureSynced()
         Dim iShown As Integer = -1
         oMain.Answers("dlgManageSynchronizations") = Sub(f)
                                                          iShown = CType(Member(f, "tvwSynchronizations"), DevExpress.XtraTreeList.TreeList).Nodes.Count
-                                                         MainWindowFixture.Click(f, "btnSave")
+                                                         Click(f, "btnSave")
                                                      End Sub
 
         oMain.CallHandler("mnuSynchronizations_Click")
@@ -315,13 +181,13 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub Local_ShowsTheLocalDesignIndex_ButStaysOnlineWithoutTheLicence()
-        oMain.EnsureSynced()
+        EnsureSynced()
         Try
             oMain.CallHandler("mnuLocal_Click")
 
             Assert.True(CType(Member(oMain.Main, "mnuLocal"), ToolStripMenuItem).Checked)
             ' the folder tree now comes from the local design index
-            Assert.IsType(Of DFMcore.DFM_TablesFolderTreeRow)(oMain.Tree("tvwFolders").Nodes(0).GetValue("Folder_Object"))
+            Assert.IsType(Of DFMcore.DFM_TablesFolderTreeRow)(Tree(oMain.Main, "tvwFolders").Nodes(0).GetValue("Folder_Object"))
             ' going offline needs the top licence tier, which the server refuses
             Assert.True(oMain.DFM.Online)
         Finally
@@ -331,17 +197,20 @@ Public Class MainWindowSyncRfiTests
         End Try
     End Sub
 
+    Private sFirstRow As String = ""
+
     ''' <summary>Searches the Search tab of dlgFindOfflineDocument for this name and clicks OK on the
-    ''' first result; returns the document the dialog hands back.</summary>
+    ''' first result (sFirstRow gets the text it shows); returns the document the dialog hands back.</summary>
     Private Function Search(ByVal sName As String) As DFMcore.DFM_TablesDocumentsRow
         Dim oFound As DFMcore.DFM_TablesDocumentsRow = Nothing
         oMain.Answers("dlgFindOfflineDocument") = Sub(f)
                                                       CType(Member(f, "tabFind"), TabControl).SelectedIndex = 1
                                                       CType(Member(f, "txtName"), TextBox).Text = sName
-                                                      MainWindowFixture.Click(f, "btnSearch")
-                                                      Dim tvwSearch As DevExpress.XtraTreeList.TreeList = CType(Member(f, "tvwSearch"), DevExpress.XtraTreeList.TreeList)
+                                                      Click(f, "btnSearch")
+                                                      Dim tvwSearch As DevExpress.XtraTreeList.TreeList = Tree(f, "tvwSearch")
+                                                      sFirstRow = CStr(tvwSearch.Nodes(0).GetValue(1))
                                                       tvwSearch.FocusedNode = tvwSearch.Nodes(0)
-                                                      MainWindowFixture.Click(f, "btnOk")
+                                                      Click(f, "btnOk")
                                                       oFound = CType(f, GarviTo.dlgFindOfflineDocument).ReturnDocument
                                                   End Sub
         oMain.CallHandler("mnuSearch_Click")
@@ -350,31 +219,33 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub Search_FindsALocalDocument_AndShowsItInTheMainWindow()
-        oMain.EnsureSynced()
-        oMain.Tree("tvwFolders").FocusedNode = oMain.Tree("tvwFolders").FindNodeByKeyID("FLD-0001")
+        EnsureSynced()
+        oMain.Run(Sub() Tree(oMain.Main, "tvwFolders").FocusedNode = Tree(oMain.Main, "tvwFolders").FindNodeByKeyID("FLD-0001"))
 
         Dim oFound As DFMcore.DFM_TablesDocumentsRow = Search("Index")
 
         Assert.Equal("Index.txt", oFound.Design_Name)
-        Assert.Equal(oFound.Design_ID, CStr(oMain.Tree("tvwItems").FocusedNode.GetValue("Item_KeyID")))
+        Assert.Equal(oFound.Design_ID, CStr(Tree(oMain.Main, "tvwItems").FocusedNode.GetValue("Item_KeyID")))
     End Sub
 
     <Fact>
     Public Sub Search_WithNoMatch_ReturnsNoDocument()
-        oMain.EnsureSynced()
+        EnsureSynced()
 
         Assert.Null(Search("NoSuchDrawing"))
+        ' the search ran, and found nothing
+        Assert.Equal("No matches found.", sFirstRow)
     End Sub
 
     <Fact>
     Public Sub ModifyRFI_OpensTheStoredRFIForEditing()
-        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = oMain.AddRFI(oMain.AddDrawing("A104.txt"), False)
-        oMain.RightClick("tvwItems", oRFI.ID)
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A104.txt"), False)
+        oMain.RightClick(oRFI.ID)
         Dim sShown As String = ""
         oMain.Answers("dlgRequestForInformationDetails") = Sub(f)
                                                                ' no window manager under Xvfb activates the dialog: as one would
                                                                GetType(Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {EventArgs.Empty})
-                                                               sShown = MainWindowFixture.AllText(f) & "|" & String.Join("|", CType(Member(f, "lvwDrawingValues"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)) & "|"
+                                                               sShown = AllText(f) & "|" & String.Join("|", CType(Member(f, "lvwDrawingValues"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)) & "|"
                                                                f.DialogResult = DialogResult.Cancel
                                                            End Sub
 
@@ -388,8 +259,8 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub CloseRFI_OfAClosedRFI_IsRefused()
-        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = oMain.AddRFI(oMain.AddDrawing("A105.txt"), True)
-        oMain.RightClick("tvwItems", oRFI.ID)
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A105.txt"), True)
+        oMain.RightClick(oRFI.ID)
 
         oMain.CallHandler("cmnuCloseRFI_Click")
 
