@@ -157,19 +157,26 @@ Public Class MainWindowFixture
             End Sub)
     End Sub
 
-    ''' <summary>On the window's thread: waits until the window's timer has nothing left to do.</summary>
+    ''' <summary>On the window's thread: waits until the window takes new work (its timer idle, or only watching for
+    ''' pending documents).</summary>
     Public Sub WaitIdle()
-        WaitFor(Function() Member(Main, "TimerState").ToString() = "Idle")
+        WaitFor(Function() {"Idle", "WaitingPendingToActive"}.Contains(Member(Main, "TimerState").ToString()))
     End Sub
 
     ''' <summary>Another user checks a new document into the Drawings folder (FLD-0002); the window does not list
-    ''' it yet.</summary>
-    Public Function AddDocument(ByVal sName As String) As PelnoRa.DORVODOR_LANLAREL_FolderItem3
+    ''' it yet. A ".png" is a blank square page, iPageSide pixels wide.</summary>
+    Public Function AddDocument(ByVal sName As String, Optional ByVal iPageSide As Integer = 110) As PelnoRa.DORVODOR_LANLAREL_FolderItem3
         Dim oLoose As GarviTo.DFM_Loose = Server.Client()
         Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
         Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes(oFolder.ParentInfo.Owner_ID, 4, 2, "SYS_ITEMTYPE_DOCUMENT")
         Dim sFile As String = Path.Combine(Server.NewFolder(), sName)
-        File.WriteAllText(sFile, "content of " & sName)
+        If sName.EndsWith(".png") Then
+            Using oPage As New Bitmap(iPageSide, iPageSide)
+                oPage.Save(sFile, Imaging.ImageFormat.Png)
+            End Using
+        Else
+            File.WriteAllText(sFile, "content of " & sName)
+        End If
         Return oLoose.CheckIn(sFile, "Active", True, oTypes.Row(1), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder)
     End Function
 

@@ -88,6 +88,28 @@ Public Class MainWindowDocumentTests
     End Sub
 
     <Fact>
+    Public Sub DropOfAFolderOnAFolder_UploadsItAsABatch_ButADriveRootIsRefused()
+        oWindow.Run(Sub()
+                        Dim sPlans As String = Path.Combine(oWindow.Server.NewFolder(), "Plans")
+                        Directory.CreateDirectory(sPlans)
+                        File.WriteAllText(Path.Combine(sPlans, "East.txt"), "e")
+                        File.WriteAllText(Path.Combine(sPlans, "Roof.txt"), "r")
+                        Dim tvwFolders As TreeList = Tree(oMain, "tvwFolders")
+                        tvwFolders.FocusedNode = tvwFolders.FindNodeByKeyID("FLD-0002")
+                        oWindow.WaitIdle()
+                        ' dropped outside any row: the focused folder takes them
+                        For Each sDropped As String In New String() {"/", sPlans}
+                            GetType(Control).GetMethod("OnDragDrop", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tvwFolders, New Object() {New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {sDropped}), 0, -1, -1, DragDropEffects.Copy, DragDropEffects.Copy)})
+                            oWindow.WaitIdle()
+                        Next
+                        Assert.Contains(oWindow.Dialogs, Function(s) s.Contains("|/ is not a valid selection for batch upload."))
+                        ' a subfolder of that name, with the folder's files as its documents
+                        Dim oPlans As PelnoRa.DORVODOR_LANLAREL_Folder = CType(tvwFolders.FocusedNode.Nodes.Cast(Of TreeListNode)().Single(Function(n) n.GetValue("Folder_Object").DisplayName = "Plans").GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder)
+                        Assert.Equal(New String() {"East.txt", "Roof.txt"}, oWindow.DFM.Remote.GetFolderContents3(oPlans).Cast(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)().Select(Function(o) o.DisplayName).OrderBy(Function(s) s).ToArray())
+                    End Sub)
+    End Sub
+
+    <Fact>
     Public Sub EditChangeSubmit_GivesVersion2()
         oWindow.Run(Sub()
                         RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Beam.txt", "beam 1")))
@@ -109,15 +131,20 @@ Public Class MainWindowDocumentTests
     End Sub
 
     <Fact>
-    Public Sub UndoCheckOut_EndsTheChange()
+    Public Sub UndoCheckOut_WithDelete_EndsTheChange_AndRemovesTheEditFolder()
         oWindow.Run(Sub()
                         RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Column.txt", "column")))
                         oWindow.Answers("frmCheckOut") = AddressOf FinishCheckOut
                         Click(oMain, "cmnuEdit")
                         Assert.Equal("UnderChangeUnavailable", ServerItem("Column.txt").UnderChangeStatus)
+                        ' the user changes the copy, then undoes the check-out and deletes the changes (the first answer)
+                        Dim sEdited As String = Directory.GetFiles(oWindow.DFM.Settings.Core.DesignSpacePath, "Edit of Column.txt", SearchOption.AllDirectories).Single()
+                        File.WriteAllText(sEdited, "column 2")
                         RightClick(Tree(oMain, "tvwItems"), ItemNode("Column.txt"))
                         Click(oMain, "cmnuUndoCheckOut")
                         Assert.Equal("NotUnderChange", ServerItem("Column.txt").UnderChangeStatus)
+                        Assert.Contains(oWindow.Dialogs, Function(s) s.Contains("Would you like to delete these changes or export the file?"))
+                        Assert.False(Directory.Exists(Path.GetDirectoryName(sEdited)))
                     End Sub)
     End Sub
 
@@ -194,25 +221,31 @@ Public Class MainWindowDocumentTests
     End Sub
 
     <Fact>
-    Public Sub Link_PicksTheDocument_AndNeedsPrintableFormats()
+    Public Sub Link_OfTwoImages_ChecksInTheirCombinedTIFF_LinkedToThePickedDocument()
+        Dim oQuestion As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oWindow.AddDocument("Question.png")
+        oWindow.RightClick(oWindow.AddDocument("Answer.png").ID)
         oWindow.Run(Sub()
-                        Paste(NewFile("Question.txt", "q"))
-                        RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Answer.txt", "a")))
                         ' the document to link to, picked in the project's tree
                         oWindow.Answers("frmRemoteSelectByType") = Sub(oForm)
                                                                        Dim tvwPickFolders As TreeList = Tree(oForm, "tvwFolders")
                                                                        tvwPickFolders.FocusedNode = tvwPickFolders.Nodes(0).Nodes.Cast(Of TreeListNode)().First(Function(n) n.GetValue("Folder_Object").DisplayName = "Drawings")
                                                                        Dim tvwPickItems As TreeList = Tree(oForm, "tvwItems")
-                                                                       tvwPickItems.FocusedNode = tvwPickItems.Nodes.Cast(Of TreeListNode)().First(Function(n) n.GetValue("Item_Object").DisplayName = "Question.txt")
+                                                                       tvwPickItems.FocusedNode = tvwPickItems.Nodes.Cast(Of TreeListNode)().First(Function(n) n.GetValue("Item_Object").DisplayName = "Question.png")
                                                                        tvwPickItems.Selection.Add(tvwPickItems.FocusedNode)
                                                                        Click(oForm, "btnSelect")
                                                                    End Sub
                         ' the menu item is hidden without the top licence tier
                         Handler(oMain, "cmnuLink_Click")
-                        ' LinkDocument combines the two printable formats; a shared file has none
                         Assert.Contains(oWindow.Dialogs, Function(s) s.StartsWith("frmRemoteSelectByType: Select LANLAREL Document"))
-                        Assert.Contains(oWindow.Dialogs, Function(s) s.EndsWith("|Answer.txt does not have a printable format"))
                     End Sub)
+        ' the two printable formats, combined into one TIFF, checked in as the next version of the right-clicked one
+        Dim oLoose As GarviTo.DFM_Loose = oWindow.Server.Client()
+        Dim oCombined As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oLoose.Remote.GetFolderContents3(CType(Tree(oMain, "tvwFolders").FocusedNode.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder)).Cast(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)().Single(Function(o) o.DisplayName = "Answer.png (Combined)")
+        Assert.Equal(oQuestion.ID, oLoose.Remote.GetAllChildLinks(oCombined.ID, "RFI", True).Row(1).ObjectId)
+        oLoose.ReferenceOut(oCombined, GarviTo.DFM_Loose.GetAction.Design, True)
+        Using oTiff As New Bitmap(Path.Combine(oLoose.Tables.Design.DesignPath.Replace("\", "/"), "Answer.png"))
+            Assert.Equal(2, oTiff.GetFrameCount(Imaging.FrameDimension.Page))
+        End Using
     End Sub
 
     <Fact>

@@ -100,24 +100,69 @@ Public Class MainWindowJobsTests
         Assert.Equal(2, oWindow.Dialogs.Where(Function(s) s.StartsWith("dlgItemProperties: Properties of Beam.txt")).Count)
     End Sub
 
+    ''' <summary>Right-clicks the folder with this ID in the main window's folder tree.</summary>
+    Private Sub RightClickFolder(ByVal sFolderID As String)
+        oWindow.Run(Sub() RightClick(Tree(oWindow.Main, "tvwFolders"), Tree(oWindow.Main, "tvwFolders").FindNodeByKeyID(sFolderID)))
+    End Sub
+
+    ''' <summary>A subfolder of Drawings made with the folder menu's Add Subfolder; answers its ID.</summary>
+    Private Function AddSubFolder(ByVal sName As String) As String
+        RightClickFolder("FLD-0002")
+        oWindow.Answers("frmInputBox") = Sub(oForm) Answer(oForm, sName)
+        oWindow.CallHandler("cmnuAddSubFolder_Click")
+        Return CStr(Tree(oWindow.Main, "tvwFolders").FindNodeByKeyID("FLD-0002").Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().Single(Function(n) n.GetValue("Folder_Object").DisplayName = sName).GetValue("Folder_Object").ID)
+    End Function
+
+    ''' <summary>The rows of the transaction log that a Transactions menu item shows.</summary>
+    Private Function Transactions(ByVal sHandler As String) As String
+        Dim sRows As String = ""
+        oWindow.Answers("dlgTransactions") = Sub(oForm)
+                                                 For Each oNode As DevExpress.XtraTreeList.Nodes.TreeListNode In Tree(oForm, "tvwTransactions").Nodes
+                                                     For iColumn As Integer = 0 To Tree(oForm, "tvwTransactions").Columns.Count - 1
+                                                         sRows &= oNode.GetValue(iColumn) & "|"
+                                                     Next
+                                                 Next
+                                                 oForm.DialogResult = DialogResult.Cancel
+                                             End Sub
+        oWindow.CallHandler(sHandler)
+        Return sRows
+    End Function
+
     <Fact>
-    Public Sub FolderTransactions_ShowTheFolderLog()
-        RightClickNewDocument("Column.txt")
-        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = CType(Tree(oWindow.Main, "tvwFolders").FocusedNode.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder)
-        oWindow.Server.Client().Remote.CreateAuditLogEntryExtended2("Drawings reviewed", "Drawings", "Review", "GarraRio", oFolder.ID, "Folder", "", "", "", "GarraRio", "1.0")
+    Public Sub FolderAndProjectTransactions_ListTheFolderChangesJustMade()
+        Dim sFolderID As String = AddSubFolder("Survey")
+        RightClickFolder(sFolderID)
+        oWindow.Answers("frmInputBox") = Sub(oForm) Answer(oForm, "Site Survey")
+        oWindow.CallHandler("cmnuRenameFolder_Click")
 
-        oWindow.CallHandler("cmnuTransactionsFolder_Click")
+        RightClickFolder(sFolderID)
+        Dim sFolderRows As String = Transactions("cmnuTransactionsFolder_Click")
+        Dim sProjectRows As String = Transactions("cmnuTransactionsProject_Click")
 
-        Assert.DoesNotContain("(rows=0)", Dialog("dlgTransactions: Drawings [Transaction Log]"))
+        For Each sRows As String In New String() {sFolderRows, sProjectRows}
+            Assert.Contains("Folder Survey created in Drawings", sRows)
+            Assert.Contains("Folder Survey renamed to Site Survey", sRows)
+        Next
     End Sub
 
     <Fact>
-    Public Sub ProjectTransactions_ShowTheProjectLog()
-        oWindow.Server.Client().Remote.CreateAuditLogEntryExtended2("Harbour Bridge opened", "Harbour Bridge", "Review", "GarraRio", "PRJ-0001", "Project", "", "", "", "GarraRio", "1.0")
+    Public Sub EditFolder_SavesTheNameStatusAndStyle_ShownInTheNextTree()
+        Dim sFolderID As String = AddSubFolder("Borings")
+        RightClickFolder(sFolderID)
+        oWindow.Answers("dlgEditFolder") = Sub(oForm)
+                                               CType(Member(oForm, "txtDisplayName"), TextBox).Text = "Bore Holes"
+                                               CType(Member(oForm, "cmbStatus"), ComboBox).SelectedItem = "Draft"
+                                               CType(Member(oForm, "cmbChangeStyle"), ComboBox).SelectedItem = "AllVersions"
+                                               Click(oForm, "btnOk")
+                                           End Sub
 
-        oWindow.CallHandler("cmnuTransactionsProject_Click")
+        oWindow.CallHandler("cmnuEditFolder_Click")
+        oWindow.CallHandler("cmnuRefreshFolders_Click")
 
-        Assert.DoesNotContain("(rows=0)", Dialog("dlgTransactions: Harbour Bridge [Transaction Log]"))
+        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = CType(Tree(oWindow.Main, "tvwFolders").FindNodeByKeyID(sFolderID).GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder)
+        Assert.Equal("Bore Holes", oFolder.DisplayName)
+        Assert.Equal("Draft", oFolder.Status)
+        Assert.Equal("AllVersions", oFolder.ContentChangeStyle)
     End Sub
 
     <Fact>

@@ -237,17 +237,29 @@ Public Class MainWindowSyncRfiTests
         Assert.Equal("No matches found.", sFirstRow)
     End Sub
 
-    <Fact>
-    Public Sub ModifyRFI_OpensTheStoredRFIForEditing()
-        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A104.txt"), False)
-        oMain.RightClick(oRFI.ID)
-        Dim sShown As String = ""
+    Private sShown As String = ""
+
+    ''' <summary>Answers the RFI dialog: shown (no window manager under Xvfb activates it: as one would), its texts
+    ''' and drawings noted in sShown, then the change fEdit makes, if any, and its Modify / Close RFI button.</summary>
+    Private Sub SubmitRFIDialog(Optional ByVal fEdit As Action(Of Form) = Nothing)
         oMain.Answers("dlgRequestForInformationDetails") = Sub(f)
-                                                               ' no window manager under Xvfb activates the dialog: as one would
                                                                GetType(Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {EventArgs.Empty})
                                                                sShown = AllText(f) & "|" & String.Join("|", CType(Member(f, "lvwDrawingValues"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)) & "|"
-                                                               f.DialogResult = DialogResult.Cancel
+                                                               If fEdit IsNot Nothing Then fEdit(f)
+                                                               Click(f, "btnSubmit")
                                                            End Sub
+    End Sub
+
+    Private Function DrawingsFolder() As IEnumerable(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)
+        Dim oRemote As DFMcore.DFM_Remote = oMain.DFM.Remote
+        Return oRemote.GetFolderContents3(oRemote.GetProductFolderTree(oRemote.GetProductList("").Row(1)).Item("FLD-0002")).Cast(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)()
+    End Function
+
+    <Fact>
+    Public Sub ModifyRFI_ShowsTheStoredRFI_AndSavesTheAnswer()
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A104.txt"), False)
+        oMain.RightClick(oRFI.ID)
+        SubmitRFIDialog(Sub(f) CType(Member(f, "txtAnswer"), TextBox).Text = "Use a W12 beam")
 
         oMain.CallHandler("cmnuModifyRFI_Click")
 
@@ -255,6 +267,44 @@ Public Class MainWindowSyncRfiTests
         Assert.Contains("|042|", sShown)
         Assert.Contains("|Beam size|", sShown)
         Assert.Contains("|A104.txt|", sShown)
+        ' read back as the RFI dialog reads it
+        Dim oBack As New GarviTo.RequestForInformation
+        oBack.AttributesToRFI(oMain.DFM.Remote.GetItemDetails(oRFI.ID).Attributes)
+        Assert.Equal("Use a W12 beam", oBack.Answer)
+    End Sub
+
+    <Fact>
+    Public Sub CloseRFI_OverAnImage_ClosesTheRFI_AndChecksInTheDrawingWithTheRFI()
+        ' a drawing sheet at least as large as the RFI's page (3400 x 4400), which is stacked onto it
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A106.png", 4400), False)
+        oMain.RightClick(oRFI.ID)
+        SubmitRFIDialog()
+        ' the folder for the new revision
+        oMain.Answers("frmRemoteSelectByType") = Sub(f)
+                                                     Dim tvwFolders As DevExpress.XtraTreeList.TreeList = Tree(f, "tvwFolders")
+                                                     tvwFolders.FocusedNode = tvwFolders.FindNodeByKeyID("FLD-0002")
+                                                     Click(f, "btnSelect")
+                                                 End Sub
+
+        oMain.CallHandler("cmnuCloseRFI_Click")
+
+        Assert.Contains(oMain.Dialogs, Function(s) s.Contains("The RFI has been submitted to be closed"))
+        Assert.Equal("-1", oMain.DFM.Remote.GetItemDetails(oRFI.ID).Attributes.Item("SYS_ATTR182").Value)
+        Assert.Contains(DrawingsFolder(), Function(o) o.DisplayName = "A106.png (RFI)")
+    End Sub
+
+    <Fact>
+    Public Sub CloseRFI_OverADocumentWithoutAPrintableFormat_StopsThere()
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("A107.txt")
+        oMain.RightClick(AddRFI(oDrawing, False).ID)
+        SubmitRFIDialog()
+
+        oMain.CallHandler("cmnuCloseRFI_Click")
+
+        Assert.Contains(oMain.Dialogs, Function(s) s.Contains("A107.txt Does not have a printable format"))
+        Assert.DoesNotContain(oMain.Dialogs, Function(s) s.Contains("The RFI has been submitted to be closed"))
+        Assert.Equal("1", oMain.DFM.Remote.GetItemDetails(oDrawing.ID).Version)
+        Assert.DoesNotContain(DrawingsFolder(), Function(o) o.DisplayName = "A107.txt (RFI)")
     End Sub
 
     <Fact>

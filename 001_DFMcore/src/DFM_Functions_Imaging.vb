@@ -12,6 +12,8 @@ Public Class DFM_Functions_Imaging
     Public Sub SaveG4Tiff(ByVal sPath As String, ByVal oPages As IList(Of Bitmap))
         Dim oData As BitmapData
         Dim baRow() As Byte
+        ' the temp folder it is written to may not be there yet
+        System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(sPath))
         Using oTiff As Tiff = Tiff.Open(sPath, "w")
             If oTiff Is Nothing Then Throw New System.IO.IOException("Can not create the TIFF file " & sPath)
             For Each oPage As Bitmap In oPages

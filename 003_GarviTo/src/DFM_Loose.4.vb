@@ -199,6 +199,7 @@ Partial Public NotInheritable Class DFM_Loose
             ' checked in.
             ReferenceOut(BaseItem, GetAction.Printable, False)
             sDesignFolder = Functions.CombinePath(Tables.Design.DesignPath, Tables.Design.PrintableFormat)
+            sTempPrintable = Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), Tables.Design.PrintableFormat)
             If File.Exists(sDesignFolder) Then
                 asOutItems(0) = sDesignFolder
             Else

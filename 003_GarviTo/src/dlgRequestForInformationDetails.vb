@@ -499,6 +499,7 @@ Public Class dlgRequestForInformationDetails
                             saTIFFs.SetValue(sPrintablePath, i)
                             If nIndex = 1 Then
                                 sTopItemPath = DFM_Core.Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), m_RFI.DFM.Tables.Design.PrintableFormat)
+                                sFolderDisplayName = m_RFI.DFM.Tables.Design.Design_Name & " (RFI)"
                             End If
                         Else
                             Call DFM_Core.Functions.ShowAlert(m_RFI.DFM.Tables.Design.Design_Name & " Does not have a printable format", "GarraRio")
