@@ -129,20 +129,24 @@ Public Class MainWindowJobsTests
     End Function
 
     <Fact>
-    Public Sub FolderAndProjectTransactions_ListTheFolderChangesJustMade()
+    Public Sub FolderAndProjectTransactions_ListTheFolderChangesJustMade_CreateRenameAndDelete()
         Dim sFolderID As String = AddSubFolder("Survey")
         RightClickFolder(sFolderID)
         oWindow.Answers("frmInputBox") = Sub(oForm) Answer(oForm, "Site Survey")
         oWindow.CallHandler("cmnuRenameFolder_Click")
-
         RightClickFolder(sFolderID)
         Dim sFolderRows As String = Transactions("cmnuTransactionsFolder_Click")
+        ' Delete, confirmed (the alert's first button)
+        RightClickFolder(sFolderID)
+        oWindow.CallHandler("cmnuDeleteFolder_Click")
         Dim sProjectRows As String = Transactions("cmnuTransactionsProject_Click")
 
         For Each sRows As String In New String() {sFolderRows, sProjectRows}
             Assert.Contains("Folder Survey created in Drawings", sRows)
             Assert.Contains("Folder Survey renamed to Site Survey", sRows)
         Next
+        Assert.Contains("Folder Site Survey deleted", sProjectRows)
+        Assert.Null(Tree(oWindow.Main, "tvwFolders").FindNodeByKeyID(sFolderID))
     End Sub
 
     <Fact>
