@@ -167,7 +167,7 @@ Public Class MainWindowFixture
     ''' it yet. A ".png" is a blank square page, iPageSide pixels wide.</summary>
     Public Function AddDocument(ByVal sName As String, Optional ByVal iPageSide As Integer = 110) As PelnoRa.DORVODOR_LANLAREL_FolderItem3
         Dim oLoose As GarviTo.DFM_Loose = Server.Client()
-        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
+        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = DrawingsFolder(oLoose.Remote)
         Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes(oFolder.ParentInfo.Owner_ID, 4, 2, "SYS_ITEMTYPE_DOCUMENT")
         Dim sFile As String = Path.Combine(Server.NewFolder(), sName)
         If sName.EndsWith(".png") Then
@@ -242,6 +242,11 @@ Public Module MainWindowAccess
             .DesignSpacePath = sDesignSpacePath
         End With
     End Sub
+
+    ''' <summary>The project's Drawings folder (FLD-0002) as this client's remote gives it.</summary>
+    Public Function DrawingsFolder(ByVal oRemote As DFMcore.DFM_Remote) As PelnoRa.DORVODOR_LANLAREL_Folder
+        Return oRemote.GetProductFolderTree(oRemote.GetProductList("").Row(1)).Item("FLD-0002")
+    End Function
 
     ''' <summary>Calls a form's own event handler by name.</summary>
     Public Sub Handler(ByVal oForm As Object, ByVal sName As String, Optional ByVal oSender As Object = Nothing)

@@ -59,6 +59,19 @@ Public Class MainWindowDocumentTests
         Click(oForm, "btnFinish")
     End Sub
 
+    ''' <summary>Pastes a new document, checks it out with Edit (now under change), has the user change the copy
+    ''' the edit opened, and right-clicks the document again; answers the changed copy's path.</summary>
+    Private Function EditAndChange(ByVal sName As String, ByVal sContent As String, ByVal sChanged As String) As String
+        RightClick(Tree(oMain, "tvwItems"), Paste(NewFile(sName, sContent)))
+        oWindow.Answers("frmCheckOut") = AddressOf FinishCheckOut
+        Click(oMain, "cmnuEdit")
+        Assert.Equal("UnderChangeUnavailable", ServerItem(sName).UnderChangeStatus)
+        Dim sEdited As String = Directory.GetFiles(oWindow.DFM.Settings.Core.DesignSpacePath, "Edit of " & sName, SearchOption.AllDirectories).Single()
+        File.WriteAllText(sEdited, sChanged)
+        RightClick(Tree(oMain, "tvwItems"), ItemNode(sName))
+        Return sEdited
+    End Function
+
     ''' <summary>Answers the file dialog with this file.</summary>
     Private Function DesignFile(ByVal sName As String) As String
         Return File.ReadAllText(Directory.GetFiles(oWindow.DFM.Settings.Core.DesignSpacePath, sName, SearchOption.AllDirectories).Single())
@@ -112,15 +125,8 @@ Public Class MainWindowDocumentTests
     <Fact>
     Public Sub EditChangeSubmit_GivesVersion2()
         oWindow.Run(Sub()
-                        RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Beam.txt", "beam 1")))
-                        oWindow.Answers("frmCheckOut") = AddressOf FinishCheckOut
-                        Click(oMain, "cmnuEdit")
+                        Dim sEdited As String = EditAndChange("Beam.txt", "beam 1", "beam 2")
                         Dim sOldID As String = Item("Beam.txt").ID
-                        Assert.Equal("UnderChangeUnavailable", oWindow.DFM.Remote.GetItemDetails(sOldID).UnderChangeStatus)
-                        ' the user changes the copy the edit opened
-                        Dim sEdited As String = Directory.GetFiles(oWindow.DFM.Settings.Core.DesignSpacePath, "Edit of Beam.txt", SearchOption.AllDirectories).Single()
-                        File.WriteAllText(sEdited, "beam 2")
-                        RightClick(Tree(oMain, "tvwItems"), ItemNode("Beam.txt"))
                         Click(oMain, "cmnuSubmit")
                         Click(oMain, "cmnuRefreshItems")
                         Dim oVersion2 As PelnoRa.DORVODOR_LANLAREL_Item_Heavy = ServerItem("Beam.txt")
@@ -133,14 +139,8 @@ Public Class MainWindowDocumentTests
     <Fact>
     Public Sub UndoCheckOut_WithDelete_EndsTheChange_AndRemovesTheEditFolder()
         oWindow.Run(Sub()
-                        RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Column.txt", "column")))
-                        oWindow.Answers("frmCheckOut") = AddressOf FinishCheckOut
-                        Click(oMain, "cmnuEdit")
-                        Assert.Equal("UnderChangeUnavailable", ServerItem("Column.txt").UnderChangeStatus)
-                        ' the user changes the copy, then undoes the check-out and deletes the changes (the first answer)
-                        Dim sEdited As String = Directory.GetFiles(oWindow.DFM.Settings.Core.DesignSpacePath, "Edit of Column.txt", SearchOption.AllDirectories).Single()
-                        File.WriteAllText(sEdited, "column 2")
-                        RightClick(Tree(oMain, "tvwItems"), ItemNode("Column.txt"))
+                        Dim sEdited As String = EditAndChange("Column.txt", "column", "column 2")
+                        ' then undoes the check-out and deletes the changes (the first answer)
                         Click(oMain, "cmnuUndoCheckOut")
                         Assert.Equal("NotUnderChange", ServerItem("Column.txt").UnderChangeStatus)
                         Assert.Contains(oWindow.Dialogs, Function(s) s.Contains("Would you like to delete these changes or export the file?"))
@@ -201,7 +201,7 @@ Public Class MainWindowDocumentTests
     Public Sub DragOntoAFolder_AddsTheDocumentThere()
         ' a folder under Drawings to drag onto, shown after Refresh Folders
         Dim oRemote As DFMcore.DFM_Remote = oWindow.Server.Client().Remote
-        oRemote.CreateSubFolder(oRemote.GetProductFolderTree(oRemote.GetProductList("").Row(1)).Item("FLD-0002"), "Sketches")
+        oRemote.CreateSubFolder(DrawingsFolder(oRemote), "Sketches")
         oWindow.CallHandler("cmnuRefreshFolders_Click")
         oWindow.Run(Sub()
                         Dim tvwFolders As TreeList = Tree(oMain, "tvwFolders")

@@ -53,7 +53,7 @@ Public Class MainWindowSyncRfiTests
             oPage.Save(sFile, Imaging.ImageFormat.Png)
         End Using
         Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes("SYSTEM", 32, 2, "SYS_ITEMTYPE_RFI")
-        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = oLoose.Remote.GetProductFolderTree(oLoose.Remote.GetProductList("").Row(1)).Item("FLD-0002")
+        Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = DrawingsFolder(oLoose.Remote)
         Return oLoose.CheckIn(sFile, "Active", True, oTypes.Item("SYS_ITEMTYPE_RFI"), oTypes.LookupLists, GarviTo.DFM_Loose.CheckInAction.OnlineNormal, oFolder, oManifest)
     End Function
 
@@ -250,9 +250,8 @@ Public Class MainWindowSyncRfiTests
                                                            End Sub
     End Sub
 
-    Private Function DrawingsFolder() As IEnumerable(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)
-        Dim oRemote As DFMcore.DFM_Remote = oMain.DFM.Remote
-        Return oRemote.GetFolderContents3(oRemote.GetProductFolderTree(oRemote.GetProductList("").Row(1)).Item("FLD-0002")).Cast(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)()
+    Private Function DrawingsDocuments() As IEnumerable(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)
+        Return oMain.DFM.Remote.GetFolderContents3(DrawingsFolder(oMain.DFM.Remote)).Cast(Of PelnoRa.DORVODOR_LANLAREL_FolderItem3)()
     End Function
 
     <Fact>
@@ -290,7 +289,7 @@ Public Class MainWindowSyncRfiTests
 
         Assert.Contains(oMain.Dialogs, Function(s) s.Contains("The RFI has been submitted to be closed"))
         Assert.Equal("-1", oMain.DFM.Remote.GetItemDetails(oRFI.ID).Attributes.Item("SYS_ATTR182").Value)
-        Assert.Contains(DrawingsFolder(), Function(o) o.DisplayName = "A106.png (RFI)")
+        Assert.Contains(DrawingsDocuments(), Function(o) o.DisplayName = "A106.png (RFI)")
     End Sub
 
     <Fact>
@@ -304,7 +303,7 @@ Public Class MainWindowSyncRfiTests
         Assert.Contains(oMain.Dialogs, Function(s) s.Contains("A107.txt Does not have a printable format"))
         Assert.DoesNotContain(oMain.Dialogs, Function(s) s.Contains("The RFI has been submitted to be closed"))
         Assert.Equal("1", oMain.DFM.Remote.GetItemDetails(oDrawing.ID).Version)
-        Assert.DoesNotContain(DrawingsFolder(), Function(o) o.DisplayName = "A107.txt (RFI)")
+        Assert.DoesNotContain(DrawingsDocuments(), Function(o) o.DisplayName = "A107.txt (RFI)")
     End Sub
 
     <Fact>
