@@ -164,14 +164,14 @@ Public Class MainWindowFixture
     End Sub
 
     ''' <summary>Another user checks a new document into the Drawings folder (FLD-0002); the window does not list
-    ''' it yet. A ".png" is a blank square page, iPageSide pixels wide.</summary>
-    Public Function AddDocument(ByVal sName As String, Optional ByVal iPageSide As Integer = 110) As PelnoRa.DORVODOR_LANLAREL_FolderItem3
+    ''' it yet. A ".png" is a blank square page, 110 pixels wide.</summary>
+    Public Function AddDocument(ByVal sName As String) As PelnoRa.DORVODOR_LANLAREL_FolderItem3
         Dim oLoose As GarviTo.DFM_Loose = Server.Client()
         Dim oFolder As PelnoRa.DORVODOR_LANLAREL_Folder = DrawingsFolder(oLoose.Remote)
         Dim oTypes As PelnoRa.DORVODOR_LANLAREL_ItemTypeList = oLoose.Remote.GetItemTypes(oFolder.ParentInfo.Owner_ID, 4, 2, "SYS_ITEMTYPE_DOCUMENT")
         Dim sFile As String = Path.Combine(Server.NewFolder(), sName)
         If sName.EndsWith(".png") Then
-            Using oPage As New Bitmap(iPageSide, iPageSide)
+            Using oPage As New Bitmap(110, 110)
                 oPage.Save(sFile, Imaging.ImageFormat.Png)
             End Using
         Else

@@ -274,8 +274,7 @@ Public Class MainWindowSyncRfiTests
 
     <Fact>
     Public Sub CloseRFI_OverAnImage_ClosesTheRFI_AndChecksInTheDrawingWithTheRFI()
-        ' a drawing sheet at least as large as the RFI's page (3400 x 4400), which is stacked onto it
-        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A106.png", 4400), False)
+        Dim oRFI As PelnoRa.DORVODOR_LANLAREL_Item_Base = AddRFI(oMain.AddDocument("A106.png"), False)
         oMain.RightClick(oRFI.ID)
         SubmitRFIDialog()
         ' the folder for the new revision

@@ -236,10 +236,10 @@ Partial Public NotInheritable Class DFM_Loose
 
         'Add the margin distance to the base frame
         If ImagesToCombine(lIndexOfSquarest).Width > ImagesToCombine(lIndexOfSquarest).Height Then
-            ' Landscape base: the other frames are to sit side by side, so each one's width is
-            ' taken from the base side. What remains is the spare margin.
+            ' Landscape base: frames 1 onward are to sit side by side on page two, so each one's
+            ' width is taken from the base side. What remains is the spare margin.
             For lFrame = 0 To FrameList.Length - 1
-                If lFrame = lIndexOfSquarest Then
+                If lFrame = 0 Then
                     ' don't add margin
                 Else
                     lTotalMarginDistance = lTotalMarginDistance - ImagesToCombine(lFrame).Width
@@ -248,10 +248,10 @@ Partial Public NotInheritable Class DFM_Loose
             ' A spare margin of zero or more means frames 1 onward all fit together on one page.
             If lTotalMarginDistance >= 0 Then bolIsCombined = True
         Else
-            ' Portrait or square base: the other frames are stacked, so their heights are
+            ' Portrait or square base: frames 1 onward are stacked, so their heights are
             ' subtracted instead.
             For lFrame = 0 To FrameList.Length - 1
-                If lFrame = lIndexOfSquarest Then
+                If lFrame = 0 Then
                     'don't add margin 
                 Else
                     lTotalMarginDistance = lTotalMarginDistance - ImagesToCombine(lFrame).Height
