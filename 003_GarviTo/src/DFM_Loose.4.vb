@@ -188,9 +188,6 @@ Partial Public NotInheritable Class DFM_Loose
         If File.Exists(Tables.Design.DesignPath & "\Design.xml") Then FileOps.LoadDesignXML(BaseItem.ID)
         sDesignFolder = Functions.CombinePath(Tables.Design.DesignPath, Tables.Design.PrintableFormat)
 
-        ' Built from the base item's PrintableFormat before Tables.Design is cleared for the
-        ' linked item, so the combined file keeps the base item's format name.
-        Dim sTempPrintable As String = Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), Tables.Design.PrintableFormat)
         If File.Exists(sDesignFolder) Then
             asOutItems(0) = sDesignFolder
         Else
@@ -199,7 +196,6 @@ Partial Public NotInheritable Class DFM_Loose
             ' checked in.
             ReferenceOut(BaseItem, GetAction.Printable, False)
             sDesignFolder = Functions.CombinePath(Tables.Design.DesignPath, Tables.Design.PrintableFormat)
-            sTempPrintable = Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), Tables.Design.PrintableFormat)
             If File.Exists(sDesignFolder) Then
                 asOutItems(0) = sDesignFolder
             Else
@@ -207,6 +203,9 @@ Partial Public NotInheritable Class DFM_Loose
                 Exit Sub
             End If
         End If
+        ' Built from the base item's PrintableFormat before Tables.Design is cleared for the
+        ' linked item, so the combined file keeps the base item's format name.
+        Dim sTempPrintable As String = Functions.CombinePath(IO.Path.Combine(IO.Path.GetTempPath(), "DFM Storage", "Temp"), Tables.Design.PrintableFormat)
         sDesignFolder = ""
 
         'Print Linked if it does not exist in the design folder
