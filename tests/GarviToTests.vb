@@ -115,7 +115,8 @@ Public Class GarviToTests
         Dim saFrames(1) As String
         For iFrame As Integer = 0 To 1
             saFrames(iFrame) = Path.Combine(sFolder, "Frame" & iFrame & ".png")
-            Using oFrame As New Bitmap(40, 60), oGraphics As Graphics = Graphics.FromImage(oFrame)
+            ' Frames of crossing orientation: 60 x 40, then 40 x 60. Every page is 60 x 60.
+            Using oFrame As New Bitmap(60 - 20 * iFrame, 40 + 20 * iFrame), oGraphics As Graphics = Graphics.FromImage(oFrame)
                 oGraphics.Clear(Color.Black)
                 oFrame.Save(saFrames(iFrame), Imaging.ImageFormat.Png)
             End Using
@@ -126,7 +127,9 @@ Public Class GarviToTests
 
         Using oTiff As New Bitmap(sTiff)
             Assert.Equal(2, oTiff.GetFrameCount(Imaging.FrameDimension.Page))
-            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 30).ToArgb())
+            Assert.Equal(60, oTiff.Height)
+            ' Frame 0 is centred on page one, from y = 10 to 49.
+            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 45).ToArgb())
         End Using
     End Sub
 

@@ -170,6 +170,8 @@ Partial Public NotInheritable Class DFM_Loose
         Dim lTotalMarginDistance As Integer = 0
         Dim lIndexOfSquarest As Integer = -1
         Dim lCurrentMargin As Integer = 0
+        Dim lMaxWidth As Integer = 0
+        Dim lMaxHeight As Integer = 0
         Dim lFrame As Integer
 
         EncoderPlaceHolder = Nothing
@@ -212,9 +214,12 @@ Partial Public NotInheritable Class DFM_Loose
             Try
                 ' lTotalMarginDistance keeps the largest value seen so far: the width, or else the
                 ' height when the width did not beat it. lIndexOfSquarest is the frame that set it
-                ' and gives the size of every page. It starts at 0, so the first frame that loads
-                ' always sets it.
+                ' and is the base of the margin below. It starts at 0, so the first frame that loads
+                ' always sets it. lMaxWidth and lMaxHeight give the size of each page canvas, so
+                ' every frame fits on its page.
                 ImagesToCombine(lFrame) = New Bitmap(FrameList(lFrame).Replace("\"c, Path.DirectorySeparatorChar), False)
+                lMaxWidth = Math.Max(lMaxWidth, ImagesToCombine(lFrame).Width)
+                lMaxHeight = Math.Max(lMaxHeight, ImagesToCombine(lFrame).Height)
                 'Adding squaring capability
                 If ImagesToCombine(lFrame).Width > lTotalMarginDistance Then
                     lIndexOfSquarest = lFrame
@@ -270,12 +275,12 @@ Partial Public NotInheritable Class DFM_Loose
         ' disposes the canvases and the loaded frames.
         Try
             ' Frame 0 is used directly as page one only when it is both the base frame and already
-            ' 1bpp. Otherwise it is centred on a blank 1bpp canvas the size of the base frame, so
-            ' page one has the base size.
+            ' 1bpp. Otherwise it is centred on a blank 1bpp canvas as wide as the widest frame and
+            ' as tall as the tallest.
             If (lIndexOfSquarest = 0) AndAlso (ImagesToCombine(0).PixelFormat = System.Drawing.Imaging.PixelFormat.Format1bppIndexed) Then
                 EncoderPlaceHolder = ImagesToCombine(lIndexOfSquarest)
             Else
-                EncoderPlaceHolder = New Bitmap(ImagesToCombine(lIndexOfSquarest).Width, ImagesToCombine(lIndexOfSquarest).Height, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
+                EncoderPlaceHolder = New Bitmap(lMaxWidth, lMaxHeight, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
                 EncoderPlaceHolder.SetResolution(ImagesToCombine(lIndexOfSquarest).HorizontalResolution, ImagesToCombine(lIndexOfSquarest).VerticalResolution)
                 'Clear the bitmap to avoid stray memory pixels (these should be 0 per MS).
                 ClearBitmap(EncoderPlaceHolder)
@@ -294,7 +299,7 @@ Partial Public NotInheritable Class DFM_Loose
             If bolIsCombined = True Then
                 'Adding squaring capability
                 'Prepare image to hold other pages so that we don't have to reallocate them each time
-                ImagesToDispose = New Bitmap(ImagesToCombine(lIndexOfSquarest).Width, ImagesToCombine(lIndexOfSquarest).Height, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
+                ImagesToDispose = New Bitmap(lMaxWidth, lMaxHeight, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
                 ImagesToDispose.SetResolution(ImagesToCombine(lIndexOfSquarest).HorizontalResolution, ImagesToCombine(lIndexOfSquarest).VerticalResolution)
                 ClearBitmap(ImagesToDispose)
             End If
@@ -310,9 +315,9 @@ Partial Public NotInheritable Class DFM_Loose
                     End If
                 Else
 
-                    ' Frames that do not fit together each get their own page, the size of the
-                    ' base frame, with the frame centred on it.
-                    ImagesToDispose = New Bitmap(ImagesToCombine(lIndexOfSquarest).Width, ImagesToCombine(lIndexOfSquarest).Height, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
+                    ' Frames that do not fit together each get their own page, as wide as the widest
+                    ' frame and as tall as the tallest, with the frame centred on it.
+                    ImagesToDispose = New Bitmap(lMaxWidth, lMaxHeight, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
                     ImagesToDispose.SetResolution(ImagesToCombine(lIndexOfSquarest).HorizontalResolution, ImagesToCombine(lIndexOfSquarest).VerticalResolution)
                     ClearBitmap(ImagesToDispose)
                     ConvertToG4Tiff(ImagesToCombine(lFrame), ImagesToDispose, True, (ImagesToDispose.Width - ImagesToCombine(lFrame).Width) \ 2, (ImagesToDispose.Height - ImagesToCombine(lFrame).Height) \ 2)
