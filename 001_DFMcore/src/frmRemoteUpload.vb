@@ -388,8 +388,9 @@ Friend Class frmRemoteUpload
             bFormCalcelled = True
         End If
 
-        ' Closing from inside Load ends ShowDialog, which returns control to the caller.
-        Me.Close()
+        ' Setting the result from inside Load ends ShowDialog, which returns control to the caller.
+        ' (Mono ignores Close while another modal form, such as the RFI dialog, is still the active one.)
+        Me.DialogResult = DialogResult.Cancel
 
     End Sub
 
