@@ -108,7 +108,13 @@ Public Class MainWindowFixture
     Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs)
         ' Only the newest dialog (one opened from another's Load comes first), answered after this tick: an answer
         ' that opens the next dialog must not hold the timer.
-        Dim oForm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not {"frmRemoteUpload", "frmRemoteDownload"}.Contains(f.GetType().Name))
+        Dim oForm As Form
+        Try
+            oForm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not {"frmRemoteUpload", "frmRemoteDownload"}.Contains(f.GetType().Name))
+        Catch ex As InvalidOperationException
+            ' a form opened or closed meanwhile on the test's own thread (a check-in's upload dialog): the next tick looks again
+            Exit Sub
+        End Try
         If oForm Is Nothing OrElse lstAnswered.Contains(oForm) Then Exit Sub
         lstAnswered.Add(oForm)
         Dialogs.Add(oForm.GetType().Name & ": " & AllText(oForm))
