@@ -412,7 +412,8 @@ CleanUp:
             bFormCalcelled = True
         End If
 
-        Me.Close()
+        ' As in frmRemoteUpload: Mono ignores Close while another modal form is still the active one.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
     ''' <summary>
     ''' The form is shown and painted before DownloadFile runs, because the download blocks inside
