@@ -116,8 +116,10 @@ Public Class GarviToTests
         For iFrame As Integer = 0 To 1
             saFrames(iFrame) = Path.Combine(sFolder, "Frame" & iFrame & ".png")
             ' Frames of crossing orientation: 60 x 40, then 40 x 60. Every page is 60 x 60.
+            ' Each frame is black above y = 20 and white below it.
             Using oFrame As New Bitmap(60 - 20 * iFrame, 40 + 20 * iFrame), oGraphics As Graphics = Graphics.FromImage(oFrame)
-                oGraphics.Clear(Color.Black)
+                oGraphics.Clear(Color.White)
+                oGraphics.FillRectangle(Brushes.Black, 0, 0, oFrame.Width, 20)
                 oFrame.Save(saFrames(iFrame), Imaging.ImageFormat.Png)
             End Using
         Next
@@ -128,8 +130,9 @@ Public Class GarviToTests
         Using oTiff As New Bitmap(sTiff)
             Assert.Equal(2, oTiff.GetFrameCount(Imaging.FrameDimension.Page))
             Assert.Equal(60, oTiff.Height)
-            ' Frame 0 is centred on page one, from y = 10 to 49.
-            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 45).ToArgb())
+            ' Frame 0 is centred on page one, from y = 10 to 49, as drawn.
+            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 15).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), oTiff.GetPixel(20, 45).ToArgb())
         End Using
     End Sub
 

@@ -285,9 +285,11 @@ skip_permissions:
             End If
 
             bitmap_data0 = BitmapIn.LockBits(New Rectangle(0, 0, BitmapIn.Width, BitmapIn.Height), ImageLockMode.ReadOnly, BitmapIn.PixelFormat)
-            ' The region (x, y, input width, input height) must lie fully inside BitmapOut, or
-            ' LockBits throws.
-            bitmap_data1 = BitmapOut.LockBits(New Rectangle(x, y, BitmapIn.Width, BitmapIn.Height), ImageLockMode.ReadWrite, BitmapOut.PixelFormat)
+            ' The whole page is locked and x, y are added to each write, since libgdiplus writes
+            ' a locked 1bpp sub-rectangle back to the wrong place. The region (x, y, input width,
+            ' input height) must still lie fully inside BitmapOut: CreateMultiPageTIF's pages hold
+            ' every frame, and the RFI sheet is converted at 0, 0.
+            bitmap_data1 = BitmapOut.LockBits(New Rectangle(0, 0, BitmapOut.Width, BitmapOut.Height), ImageLockMode.ReadWrite, BitmapOut.PixelFormat)
 
             If BitmapIn.PixelFormat = PixelFormat.Format1bppIndexed Then
                 ' Shortcut
@@ -321,12 +323,12 @@ skip_permissions:
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 2), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 1), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 0)).GetBrightness < 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                                 ' Set pixel to 0 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                             Else
                                 ' Set pixel to 1 if black
@@ -334,12 +336,12 @@ skip_permissions:
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 2), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 1), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 0)).GetBrightness > 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                                 ' Set pixel to 1 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                             End If
                         ' Alpha is not read for these formats, so pre-multiplied colour is
@@ -352,24 +354,24 @@ skip_permissions:
                                 If Color.FromArgb(Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 2), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 1), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 0)).GetBrightness < 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                                 ' Set pixel to 0 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                             Else
                                 ' Set pixel to 1 if black
                                 If Color.FromArgb(Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 2), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 1), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 0)).GetBrightness > 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                                 ' Set pixel to 1 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                             End If
                         ' Rows are padded to Stride, so the index uses Stride rather than
@@ -382,24 +384,24 @@ skip_permissions:
                                 If Color.FromArgb(Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 2), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 1), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 0)).GetBrightness < 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                                 ' Set pixel to 0 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                             Else
                                 ' Set pixel to 1 if black
                                 If Color.FromArgb(Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 2), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 1), _
                                                   Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex + 0)).GetBrightness > 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                                 ' Set pixel to 1 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                             End If
                         Case PixelFormat.Format8bppIndexed
@@ -408,22 +410,22 @@ skip_permissions:
                             If PaintBlackOnWhite Then
                                 ' Set pixel to 0 if white
                                 If BitmapIn.Palette.Entries(Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex)).GetBrightness < 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                                 ' Set pixel to 0 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                             Else
                                 ' Set pixel to 1 if black
                                 If BitmapIn.Palette.Entries(Marshal.ReadByte(bitmap_data0.Scan0, ByteIndex)).GetBrightness > 0.5 Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                                 ' Set pixel to 1 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                             End If
                         ' An even column is in the high nibble. For column 5, the byte is 5\2
@@ -438,35 +440,35 @@ skip_permissions:
                                 If (ScanLinePixel And 1) = 1 Then
                                     ' Read low nibble of source byte
                                     If BitmapIn.Palette.Entries(ImageByte And &HF).GetBrightness < 0.5 Then
-                                        SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                        SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                     End If
                                 Else
                                     ' Read high nibble of source byte
                                     If BitmapIn.Palette.Entries(ImageByte >> 4).GetBrightness < 0.5 Then
-                                        SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                        SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                     End If
                                 End If
                                 ' Set pixel to 0 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, False)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, False)
                                 End If
                             Else
                                 If (ScanLinePixel And 1) = 1 Then
                                     ' Read low nibble of source byte
                                     If BitmapIn.Palette.Entries(ImageByte And &HF).GetBrightness > 0.5 Then
-                                        SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                        SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                     End If
                                 Else
                                     ' Read high nibble of source byte
                                     If BitmapIn.Palette.Entries(ImageByte >> 4).GetBrightness > 0.5 Then
-                                        SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                        SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                     End If
                                 End If
                                 ' Set pixel to 1 if transparent
                                 If (x <> 0 OrElse y <> 0) AndAlso (ScanLinePixel = 0 OrElse ScanLine = 0 OrElse _
                                         ScanLinePixel = BitmapIn.Width - 1 OrElse ScanLine = BitmapIn.Height - 1) Then
-                                    SetIndexedPixel(ScanLinePixel, ScanLine, bitmap_data1, True)
+                                    SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, True)
                                 End If
                             End If
                         Case Else
