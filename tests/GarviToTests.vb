@@ -115,12 +115,19 @@ Public Class GarviToTests
         Dim saFrames(1) As String
         For iFrame As Integer = 0 To 1
             saFrames(iFrame) = Path.Combine(sFolder, "Frame" & iFrame & ".png")
-            ' Frames of crossing orientation: 60 x 40, then 40 x 60. Every page is 60 x 60.
-            ' Each frame is black above y = 20 and white below it.
-            Using oFrame As New Bitmap(60 - 20 * iFrame, 40 + 20 * iFrame), oGraphics As Graphics = Graphics.FromImage(oFrame)
-                oGraphics.Clear(Color.White)
-                oGraphics.FillRectangle(Brushes.Black, 0, 0, oFrame.Width, 20)
-                oFrame.Save(saFrames(iFrame), Imaging.ImageFormat.Png)
+            ' Frames of crossing orientation: 100 x 40, then 40 x 100. Every page is 100 x 100.
+            ' Each frame is black above y = 20 and white below it. Frame 1 is saved as a 1-bit
+            ' image, whose stride differs from the page's.
+            Using oFrame As New Bitmap(100 - 60 * iFrame, 40 + 60 * iFrame)
+                Using oGraphics As Graphics = Graphics.FromImage(oFrame)
+                    oGraphics.Clear(Color.White)
+                    oGraphics.FillRectangle(Brushes.Black, 0, 0, oFrame.Width, 20)
+                End Using
+                ' libgdiplus gives a new bitmap no resolution, which the 1-bit copy takes on.
+                oFrame.SetResolution(96, 96)
+                Dim oSaved As Bitmap = If(iFrame = 0, oFrame, Nothing)
+                If oSaved Is Nothing Then oDFM.ConvertToG4Tiff(oFrame, oSaved, False)
+                oSaved.Save(saFrames(iFrame), Imaging.ImageFormat.Png)
             End Using
         Next
         Dim sTiff As String = Path.Combine(sFolder, "Combined.tif")
@@ -129,10 +136,14 @@ Public Class GarviToTests
 
         Using oTiff As New Bitmap(sTiff)
             Assert.Equal(2, oTiff.GetFrameCount(Imaging.FrameDimension.Page))
-            Assert.Equal(60, oTiff.Height)
-            ' Frame 0 is centred on page one, from y = 10 to 49, as drawn.
-            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 15).ToArgb())
-            Assert.Equal(Color.White.ToArgb(), oTiff.GetPixel(20, 45).ToArgb())
+            Assert.Equal(100, oTiff.Height)
+            ' Frame 0 is centred on page one, from y = 30 to 69, as drawn.
+            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(20, 35).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), oTiff.GetPixel(20, 60).ToArgb())
+            ' Frame 1 sits on page two from x = 30 to 69, as drawn.
+            oTiff.SelectActiveFrame(Imaging.FrameDimension.Page, 1)
+            Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(40, 15).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), oTiff.GetPixel(40, 45).ToArgb())
         End Using
     End Sub
 

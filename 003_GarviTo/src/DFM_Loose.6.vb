@@ -286,15 +286,13 @@ skip_permissions:
 
             bitmap_data0 = BitmapIn.LockBits(New Rectangle(0, 0, BitmapIn.Width, BitmapIn.Height), ImageLockMode.ReadOnly, BitmapIn.PixelFormat)
             ' The whole page is locked and x, y are added to each write, since libgdiplus writes
-            ' a locked 1bpp sub-rectangle back to the wrong place. The 1bpp shortcut below swaps in
-            ' the input's own bits, so it keeps the lock of the input's size. The region (x, y,
-            ' input width, input height) must still lie fully inside BitmapOut: CreateMultiPageTIF's
-            ' pages hold every frame, and the RFI sheet is converted at 0, 0.
-            bitmap_data1 = BitmapOut.LockBits(If(BitmapIn.PixelFormat = PixelFormat.Format1bppIndexed, New Rectangle(x, y, BitmapIn.Width, BitmapIn.Height), New Rectangle(0, 0, BitmapOut.Width, BitmapOut.Height)), ImageLockMode.ReadWrite, BitmapOut.PixelFormat)
+            ' a locked 1bpp sub-rectangle back to the wrong place. The region (x, y, input width,
+            ' input height) must still lie fully inside BitmapOut: CreateMultiPageTIF's pages hold
+            ' every frame, and the RFI sheet is converted at 0, 0.
+            bitmap_data1 = BitmapOut.LockBits(New Rectangle(0, 0, BitmapOut.Width, BitmapOut.Height), ImageLockMode.ReadWrite, BitmapOut.PixelFormat)
 
             If BitmapIn.PixelFormat = PixelFormat.Format1bppIndexed Then
                 ' Shortcut
-                bitmap_data1.Scan0 = bitmap_data0.Scan0
                 If (x <> 0) Then
                     For ScanLinePixel = 0 To BitmapIn.Width - 1
                         SetIndexedPixel(ScanLinePixel, 0, bitmap_data0, False)
@@ -307,6 +305,12 @@ skip_permissions:
                         SetIndexedPixel(BitmapIn.Width - 1, ScanLine, bitmap_data0, False)
                     Next
                 End If
+                For ScanLine = 0 To BitmapIn.Height - 1
+                    For ScanLinePixel = 0 To BitmapIn.Width - 1
+                        ImageByte = Marshal.ReadByte(bitmap_data0.Scan0, ScanLine * bitmap_data0.Stride + (ScanLinePixel >> 3))
+                        SetIndexedPixel(x + ScanLinePixel, y + ScanLine, bitmap_data1, (ImageByte And (&H80 >> (ScanLinePixel And &H7))) <> 0)
+                    Next
+                Next
                 Exit Sub
             End If
 
