@@ -436,6 +436,9 @@ End Class
     ''' assigned from the source as they are, not rebuilt field by field.
     ''' </summary>
     Friend Sub SetObject(ByVal oCoreSettings As DFM_CoreSettings)
+        If oCoreSettings Is Me Then Exit Sub
+        Me.DORVODOR_Servers = New PelnoRa.DORVODOR_Servers
+        Me.ProxySettings = New PelnoRa.DORVODOR_ProxySettings()
         Me.ClearAll()
         Me.DORVODOR_Servers = oCoreSettings.DORVODOR_Servers
         Me.DesignSpacePath = oCoreSettings.DesignSpacePath
