@@ -106,6 +106,7 @@ Public Class DFM_Exception
         frmEx.Message = sMessage
         frmEx.Details = sDetails
         frmEx.ShowDialog()
+        frmEx.Dispose()
 
     End Sub
     ''' <summary>
