@@ -275,7 +275,7 @@ Public Class DFM_Functions
             End If
         End While
 
-        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") Then
+        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") AndAlso Not TargetDrive.DriveFormat.ToUpper.Contains("EXFAT") Then
             If SourceFile.Length > 4294967295 Then
                 DFM_Core.Functions.ShowAlert(SourceFile.Name & " is too large to fit on drive " & TargetDrive.Name & " because FAT drives have a maximum file size of 4GB.", "File too large.")
                 Return False
@@ -302,7 +302,7 @@ Public Class DFM_Functions
             End If
         End While
 
-        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") Then
+        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") AndAlso Not TargetDrive.DriveFormat.ToUpper.Contains("EXFAT") Then
             If SourceSize > 4294967295 Then
                 DFM_Core.Functions.ShowAlert("The file is too large to fit on drive " & TargetDrive.Name & " because FAT drives have a maximum file size of 4GB.", "File too large.")
                 Return False
@@ -662,6 +662,7 @@ Public Class DFM_Functions
 
         If bModal Then
             frmMessage.ShowDialog()
+            frmMessage.Dispose()
         Else
             frmMessage.Show()
         End If
@@ -758,12 +759,12 @@ Public Class DFM_Functions
         Dim sTranslatedValue As String = ""
 
         Select Case sConstantValue
-            Case 2 : sTranslatedValue = "Active"
-            Case 8 : sTranslatedValue = "Deleted"
-            Case 1 : sTranslatedValue = "Draft"
-            Case 4 : sTranslatedValue = "InActive"
-            Case 16 : sTranslatedValue = "UnderChange_Available"
-            Case 32 : sTranslatedValue = "UnderChange_Unavailable"
+            Case "2" : sTranslatedValue = "Active"
+            Case "8" : sTranslatedValue = "Deleted"
+            Case "1" : sTranslatedValue = "Draft"
+            Case "4" : sTranslatedValue = "InActive"
+            Case "16" : sTranslatedValue = "UnderChange_Available"
+            Case "32" : sTranslatedValue = "UnderChange_Unavailable"
             Case Else
                 sTranslatedValue = sConstantValue
 
@@ -991,7 +992,7 @@ Public Class DFM_Functions
                     isRemark = sReadLine.Trim.StartsWith("'")
                     If iEndPos <> -1 And Not isRemark Then
                         sScope = sReadLine.Substring(0, iEndPos)
-                        iStartPos = "Public Const ".Length
+                        iStartPos = iEndPos + " Const ".Length
                         iEndPos = sReadLine.IndexOf(" ", iStartPos)
 
                         sConstant = sReadLine.Substring(iStartPos, iEndPos - iStartPos)
