@@ -1176,6 +1176,7 @@ Public Class DFM_Functions_UI
 
         '//open drawing in binary mode for READ access
         FileOpen(ff, sFullDWGPath, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
+        Try
 
         '//get the header address 
         Seek(ff, 14)
@@ -1299,6 +1300,9 @@ Public Class DFM_Functions_UI
 
             End If
         End If
+        Finally
+            FileClose(ff)
+        End Try
 
     End Function
 
@@ -1327,8 +1331,10 @@ Public Class DFM_Functions_UI
                 ' block can dispose the fresh one without touching the cache. When the read
                 ' returns Nothing, Clone raises, control passes to the Catch, and the cache
                 ' stays unchanged.
+                Dim oOldCachedBitmap As Bitmap = CachedBitmap
                 CachedBitmap = CType(myBitmap.Clone(), Bitmap)
                 CachedBitmapPath = sFullDWGPath
+                If Not oOldCachedBitmap Is Nothing Then oOldCachedBitmap.Dispose()
             End If
 
             'Paint bitmap, with or without resizing 
@@ -1381,6 +1387,7 @@ Public Class DFM_Functions_UI
                 myThumb = Img.GetThumbnailImage(iWidth, iHeight, myCallBack, MyIntPtr)
                 myThumb.Save(sTargetFileName, Imaging.ImageFormat.Jpeg)
                 'Release resources
+                myThumb.Dispose()
                 myThumb = Nothing
                 MyIntPtr = Nothing
                 myCallBack = Nothing
