@@ -299,13 +299,14 @@ Partial Public Class DFM_Remote
                             ' no index above zero.
                             iRoleIndex = oRoleList.RowIndexByID(oEntry.Value)
                             If iRoleIndex > 0 Then
-                                ' Every matching entry overwrites this, so after the loop it holds
-                                ' the last match in list order, not the first.
+                                ' The loop stops at the first matching entry, so after the loop
+                                ' this holds the first match in list order.
                                 sRoleNameMatched = oRoleList.Row(iRoleIndex).DisplayName
                             Else
                                 iRoleIndex = oRoleList.RowIndexByDisplayName(oEntry.Value)
                                 If iRoleIndex > 0 Then sRoleNameMatched = oRoleList.Row(iRoleIndex).DisplayName
                             End If
+                            If sRoleNameMatched <> "" Then Exit For
                         Next
                         ' This was reset just before the loop, so an empty value still means none
                         ' of the listed roles belongs to the user.
@@ -339,6 +340,7 @@ Partial Public Class DFM_Remote
                                     iRoleIndex = oRoleList.RowIndexByDisplayName(oEntry.Value)
                                     If iRoleIndex > 0 Then sRoleNameMatched = oRoleList.Row(iRoleIndex).DisplayName
                                 End If
+                                If sRoleNameMatched <> "" Then Exit For
                             Next
                             If sRoleNameMatched <> "" Then
                                 'At least one role exists, so return the opposite of the default's opposite boolean default.
