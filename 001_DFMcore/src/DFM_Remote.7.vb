@@ -631,7 +631,7 @@ FuncExit:
 
     ''' <summary>
     ''' Returns True only for an OK reply, or for a proxy-authentication reply when that is allowed.
-    ''' Any exception, including an unreachable host, returns False.
+    ''' Any other failure, including an unreachable host, returns False.
     ''' </summary>
     Public Function TestDORVODORPresence(Optional ByVal sURL As String = "", Optional ByVal bIgnoreProxyAuthenticationError As Boolean = True) As Boolean
         Dim wrq As WebRequest = Nothing
@@ -663,6 +663,16 @@ FuncExit:
                     TestDORVODORPresence = False
             End Select
             whr.Close()
+        Catch wex As WebException
+            whr = TryCast(wex.Response, HttpWebResponse)
+            If Not IsNothing(whr) AndAlso whr.StatusCode = HttpStatusCode.ProxyAuthenticationRequired Then
+                TestDORVODORPresence = bIgnoreProxyAuthenticationError
+            Else
+                TestDORVODORPresence = False
+            End If
+            If Not IsNothing(whr) Then
+                whr.Close()
+            End If
         Catch ex As Exception
             TestDORVODORPresence = False
         Finally
