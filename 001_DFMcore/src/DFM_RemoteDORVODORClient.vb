@@ -61,6 +61,7 @@ Public Class DFM_RemoteDORVODORClient
 		Catch ex As Exception
 			Return ""
 		Finally
+			webClient.Dispose()
 			webClient = Nothing
 		End Try
 	End Function
