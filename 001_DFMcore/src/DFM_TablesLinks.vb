@@ -104,7 +104,8 @@ Public Class DFM_TablesLinks
         End Get
     End Property
     Public Sub Remove(ByVal sLinkID As String, ByVal sRelationShip As String)
-        Call dtLinks.Rows.Remove(ItemAsDataRow(sLinkID, sRelationShip))
+        Dim oTableRow As System.Data.DataRow = ItemAsDataRow(sLinkID, sRelationShip)
+        If Not oTableRow Is Nothing Then Call dtLinks.Rows.Remove(oTableRow)
     End Sub
     ''' <summary>
     ''' Removes links in both directions, whether the object loaded them or is their target,
