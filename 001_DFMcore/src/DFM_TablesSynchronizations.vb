@@ -74,7 +74,8 @@ Public Class DFM_TablesSynchronizations
         End Get
     End Property
     Public Sub Remove(ByVal sObjectID As String)
-        Call dtSyncs.Rows.Remove(Me.ItemAsDataRow(sObjectID))
+        Dim oTableRow As System.Data.DataRow = Me.ItemAsDataRow(sObjectID)
+        If Not oTableRow Is Nothing Then Call dtSyncs.Rows.Remove(oTableRow)
     End Sub
     ''' <summary>
     ''' One-based, like DFM_TablesLinks.Row.
