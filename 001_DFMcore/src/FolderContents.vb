@@ -131,7 +131,10 @@ Public Class DFM_TablesFolderContents
 			aoDataRows = Nothing
 		Else
 			'Remove only a single occurence of the ItemID in the specified folder
-			dtFolderContents.Rows.Remove(ItemAsDataRow(sItemID, sFolderID))
+			Dim oFoundDrow As DataRow = ItemAsDataRow(sItemID, sFolderID)
+			If Not oFoundDrow Is Nothing Then
+				dtFolderContents.Rows.Remove(oFoundDrow)
+			End If
 		End If
 	End Sub
 
