@@ -78,11 +78,13 @@ Partial Public Class dlgAttributes
     If oAttDef Is Nothing Then
       DFM_Core.Functions.ShowAlert("Invalid use of AttributeDefinition property.", "Invalid Input", "OK", "", "", 1, 0, False)
       Me.DialogResult = Windows.Forms.DialogResult.Cancel
+      Exit Sub
     End If
 
     If oList Is Nothing Then
       DFM_Core.Functions.ShowAlert("Invalid use of ComboList property.", "Invalid Input", "OK", "", "", 1, 0, False)
       Me.DialogResult = Windows.Forms.DialogResult.Cancel
+      Exit Sub
     End If
 
     '------------------------------------------------------
@@ -249,7 +251,9 @@ Partial Public Class dlgAttributes
               ' Cancelling Validating keeps focus in the box until the entry is valid. Empty text
               ' passes here, and a required value is enforced only by OK.
               AddHandler txtField.Validating, AddressOf ValidateDate
-            Case "Integer", "Double"
+            Case "Integer"
+              AddHandler txtField.Validating, AddressOf ValidateInteger
+            Case "Double"
               AddHandler txtField.Validating, AddressOf ValidateNumber
           End Select
       End Select
@@ -263,6 +267,7 @@ Partial Public Class dlgAttributes
         iPos += 32
       End If
     Next
+    builder.Dispose()
 
     '------------------------------------------------------
     'do we need to add the draft/active radio buttons?
@@ -302,6 +307,17 @@ Partial Public Class dlgAttributes
       CType(sender, Control).BackColor = Color.FromKnownColor(KnownColor.Window)
     Else
       ' These handlers are only attached to TextBoxes, so the cast holds.
+      CType(sender, TextBox).SelectAll()
+      CType(sender, Control).BackColor = Color.FromKnownColor(KnownColor.InactiveCaptionText)
+      e.Cancel = True
+    End If
+  End Sub
+
+  Private Sub ValidateInteger(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Dim sText As String = CType(sender, Control).Text
+    If sText = "" OrElse (IsNumeric(sText) AndAlso CDbl(sText) = Math.Truncate(CDbl(sText))) Then
+      CType(sender, Control).BackColor = Color.FromKnownColor(KnownColor.Window)
+    Else
       CType(sender, TextBox).SelectAll()
       CType(sender, Control).BackColor = Color.FromKnownColor(KnownColor.InactiveCaptionText)
       e.Cancel = True
