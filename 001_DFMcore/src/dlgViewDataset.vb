@@ -205,7 +205,7 @@ Public Class dlgViewDataset
             sSearchField = objHitInfo.Column.Caption
 
             'Get the value to search for
-            sSearchValue = CStr(objHitInfo.Node.GetValue(sSearchField))
+            sSearchValue = Convert.ToString(objHitInfo.Node.GetValue(sSearchField))
 
             'Ensure a value was returned
             If sSearchValue.Trim = "" Then
@@ -218,12 +218,12 @@ Public Class dlgViewDataset
             '  '"Tom's Disk"', which is invalid, and would cause the Tom's Disk record not to be 
             '  returned.  By passing '"Tom''s Disk"' DataTable.Select will return the correct record
             '  for a value of "Tom's Disk".
-            sSearchValue = sSearchValue.Replace("'", "''")
+            sSearch = EscapeLikeValue(sSearchValue)
 
             ' Builds a contains match for DataTable.Select. The brackets allow column names with
             ' spaces, and the asterisks match any text on both sides. For example, Message and
             ' Tom's give "[Message] like '*Tom''s*'".
-            sSearch = "[" & sSearchField & "] like '*" & sSearchValue & "*'"
+            sSearch = "[" & sSearchField & "] like '*" & sSearch & "*'"
 
             If oSourceDataset IsNot Nothing Then
 
@@ -309,11 +309,11 @@ Public Class dlgViewDataset
             '  '"Tom's Disk"', which is invalid, and would cause the Tom's Disk record not to be 
             '  returned.  By passing '"Tom''s Disk"' DataTable.Select will return the correct record
             '  for a value of "Tom's Disk".
-            sSearchValue = sSearchValue.Replace("'", "''")
+            sSearch = sSearchValue.Replace("'", "''")
 
             ' Same contains expression as Filter by Selection, built from the typed value instead
             ' of the cell value.
-            sSearch = "[" & sSearchField & "] like '*" & sSearchValue & "*'"
+            sSearch = "[" & sSearchField & "] like '*" & sSearch & "*'"
 
             If oSourceDataset IsNot Nothing Then
 
@@ -717,6 +717,25 @@ Public Class dlgViewDataset
         End Try
 
     End Sub
+
+    Private Function EscapeLikeValue(ByVal sValue As String) As String
+
+        Dim sb As New System.Text.StringBuilder()
+
+        For Each c As Char In sValue
+            Select Case c
+                Case "*"c, "%"c, "["c, "]"c
+                    sb.Append("["c).Append(c).Append("]"c)
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+
+        Return sb.ToString()
+
+    End Function
 
     Private Sub tvwDataset_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvwDataset.MouseDown
 
