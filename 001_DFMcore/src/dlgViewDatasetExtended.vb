@@ -197,11 +197,11 @@ Partial Public Class dlgViewDatasetExtended
                 Select Case CType(tvwDataset.DataSource, DataTable).Rows.Count
                     Case dsSourceDataset.Tables(0).Rows.Count
                         dtTempResults = dsSourceDataset.Tables(0)
-                    Case dtFiltedData.Rows.Count
+                    Case If(dtFiltedData Is Nothing, -1, dtFiltedData.Rows.Count)
                         dtTempResults = dtFiltedData
                     Case dtQuickSearchResults.Rows.Count
-                        ' Clone copies the schema only, so this source has no rows.
-                        dtTempResults = dtQuickSearchResults.Clone
+                        ' Copy takes the rows as well, because dtQuickSearchResults is disposed below.
+                        dtTempResults = dtQuickSearchResults.Copy
                     Case Else
                         MsgBox("Bind the Source or Filtered Data before filtering by selection", MsgBoxStyle.Information, "Error Applying Quick Search")
                         Exit Sub
@@ -400,7 +400,7 @@ Partial Public Class dlgViewDatasetExtended
                     Case dsSourceDataset.Tables(0).Rows.Count
                         ' The source dataset is written as is and is not copied.
                         dsTemp = dsSourceDataset
-                    Case dtFiltedData.Rows.Count
+                    Case If(dtFiltedData Is Nothing, -1, dtFiltedData.Rows.Count)
                         ' The rows are copied into a fresh table, so the form's own table is never
                         ' added to dsTemp.
                         dsTemp = New DataSet
@@ -748,6 +748,7 @@ Partial Public Class dlgViewDatasetExtended
     ''' </summary>
     Private Sub FormatUI_Not_Supported()
 
+        tvwDataset.Columns.Clear()
         Dim tlcMessage As DevExpress.XtraTreeList.Columns.TreeListColumn = tvwDataset.Columns.Add
 
         UI.InitializeTreeListColumn_Shared(tlcMessage, False)
@@ -854,6 +855,7 @@ Partial Public Class dlgViewDatasetExtended
 
         End If
 
+        frmList.Dispose()
         Return strFieldName
 
     End Function
