@@ -267,6 +267,7 @@ Friend Class frmCheckOut
         '*****************************************************************************************************
         Dim bPostUnderChangeAvailable As Boolean
         Dim bDownloadOK As Boolean
+        Dim bMarkedUnderChange As Boolean = False
         Dim oItemFromDB As PelnoRa.DORVODOR_LANLAREL_Item_Heavy = Nothing
         Dim sReturnMessage, sCachedFile As String
         Dim sDocumentChangeScript As String = ""
@@ -321,6 +322,7 @@ Friend Class frmCheckOut
             ' A non-empty return is treated as "a Design Format was found" and is passed on as the
             ' download queue input. The untrimmed comment text is what gets stored.
             sReturnMessage = ParentClass.UpdateItemUnderChange(oFolderItem.ID, True, bPostUnderChangeAvailable, txtUnderChangeComment.Text, False, sDocumentChangeScript)
+            bMarkedUnderChange = True
 
             ' When this flag is off, nothing is downloaded and sCachedFile stays empty, but the
             ' item is still marked under change.
@@ -386,6 +388,7 @@ Friend Class frmCheckOut
 
             'Close the form
             Me.Cursor = Cursors.Default
+            sDummy = DFM_Core.Functions.ShowAlert(sMyMsg, "Document Change", "OK", "", "", 1, 0, False)
             ' Closing a modal dialog does not dispose it: its results are read through
             ' CheckOutResult.
             Me.Close()
@@ -394,6 +397,14 @@ Friend Class frmCheckOut
             Me.Cursor = Cursors.Default
             DFM_Core.Functions.ShowMessage("Document Change Error", "Could not complete Document Change", "Contact your administrator." & vbNewLine & vbNewLine & DFMex.FormatMessage(ex.Message), ex.ToString, True, 0, False)
             ' Any failure is reported and then handled as a cancel.
+            If bMarkedUnderChange Then
+                bMarkedUnderChange = False
+                Try
+                    'Set the item back to not under change
+                    sReturnMessage = ParentClass.UpdateItemUnderChange(oFolderItem.ID, False, True, "", False, "DFM Document Change Cancelled")
+                Catch
+                End Try
+            End If
             Me.btnCancel.PerformClick()
         Finally
             oItemFromDB = Nothing
