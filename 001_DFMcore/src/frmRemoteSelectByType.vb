@@ -416,7 +416,7 @@ Friend Class frmRemoteSelectByType
             Me.Close()
 
         Else
-            If TypeOf (Me.tvwFolders.FocusedNode.GetValue("Folder_Object")) Is DORVODOR_LANLAREL_Folder Then
+            If Not IsNothing(Me.tvwFolders.FocusedNode) AndAlso TypeOf (Me.tvwFolders.FocusedNode.GetValue("Folder_Object")) Is DORVODOR_LANLAREL_Folder Then
                 If CType(Me.tvwFolders.FocusedNode.GetValue("Folder_Object"), DORVODOR_LANLAREL_Folder).ParentFolderId = "" Then
                     sDummy = DFM_Core.Functions.ShowAlert("Invalid selection." + vbCrLf + "You must select a non-root folder.", "Invalid Selection", "OK", "", "", 1, 0, False)
                     Exit Sub
