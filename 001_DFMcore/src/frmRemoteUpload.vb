@@ -168,6 +168,10 @@ Friend Class frmRemoteUpload
 
                             'Move the file to the processing queue
                             bSuccess = oSSAclient.FileUpload.FinalizeUpload(oFileInfo, oUser)
+                            If Not bSuccess Then
+                                sErrorMsg = "Error finializing upload on remote server."
+                                Exit Try
+                            End If
 
                             'If we get this far, it's all ok to continue
                             bFormCalcelled = False
