@@ -126,16 +126,19 @@ Friend Class frmShowAlert
 
         oGrfx = btn1.CreateGraphics
         iTextWidth = CInt(oGrfx.MeasureString(btn1.Text, btn1.Font).Width)
+        oGrfx.Dispose()
         ' This adds 20 px to the measured caption, so a 50-px caption gives a 70-px button and an
         ' empty one gives 20.
         btn1.Width = iTextWidth + iFudge
 
         oGrfx = btn2.CreateGraphics
         iTextWidth = CInt(oGrfx.MeasureString(btn2.Text, btn2.Font).Width)
+        oGrfx.Dispose()
         btn2.Width = iTextWidth + iFudge
 
         oGrfx = btn3.CreateGraphics
         iTextWidth = CInt(oGrfx.MeasureString(btn3.Text, btn3.Font).Width)
+        oGrfx.Dispose()
         btn3.Width = iTextWidth + iFudge
 
     End Sub
@@ -254,6 +257,7 @@ Friend Class frmShowAlert
         ' client area width.
 
         lTop = CInt(oGrfx.MeasureString(txtPrompt.Text, txtPrompt.Font, txtPrompt.Width).Height + lScale)
+        oGrfx.Dispose()
 
         ' Make window that big unless it's too big for the screen.
         If lTop < scr.WorkingArea.Height * 0.8 Then
