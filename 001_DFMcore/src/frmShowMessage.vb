@@ -143,6 +143,7 @@ Friend Class frmShowMessage
             ' There is a bug in Measure String. Must account for the false bottom presented by an empty line
             iRqdHeight = CInt(grMeasureText.MeasureString(txtDetails.Text, txtDetails.Font, txtDetails.Width).Height + _
                 txtDetails.Top + Me.Height - GetMDIScaleHeight(Me) + 25)
+            grMeasureText.Dispose()
             ' If the required height is less than 80% of the screen, resize to the required height.
             If iRqdHeight < scrDetails.WorkingArea.Height * 0.8 Then
                 ' Required height is the wrapped text height, plus txtDetails.Top, plus the form's
@@ -213,6 +214,7 @@ Friend Class frmShowMessage
             ' Measured as one unwrapped line. The automatic width is capped at 60%, with a 250 px
             ' minimum for the message box.
             Dim TempWidth As Integer = CInt(grMeasureText.MeasureString(txtMessage.Text, txtMessage.Font).Width)
+            grMeasureText.Dispose()
             If TempWidth > (scrMessage.WorkingArea.Width * 0.6) Then
                 Me.Width = CInt(scrMessage.WorkingArea.Width * 0.6)
             ElseIf TempWidth < 250 Then
