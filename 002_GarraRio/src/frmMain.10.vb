@@ -132,7 +132,7 @@ Partial Public Class frmMain
                             ' Check to see if another version is being changed - allow Admin to Override check out ONLY
                             Dim vItem As DORVODOR_LANLAREL_Item_Heavy
                             ' Any exception inside this block, including a failed server call, is
-                            ' swallowed by the bare Catch, and the edit continues. The Finally
+                            ' reported and the edit stops. The Finally
                             ' still runs when one of the Exit Sub statements leaves early.
                             Try
                                 Dim UserFirstName As String = ""
@@ -239,8 +239,10 @@ Partial Public Class frmMain
                                         End If
                                     Next
                                 End If
-                            Catch
-                                ' no error handling for these checks
+                            Catch ex As Exception
+                                DFMcore.DFM_Core.Functions.ShowMessage("Server Error", "Cannot Verify the Edit Status", oDFM.DFMex.FormatMessage(ex.Message), _
+                                                                       Now.ToString & vbCrLf & ex.ToString, True, 0, True)
+                                Exit Sub
                             Finally
                                 vItem = Nothing
                             End Try
@@ -625,7 +627,7 @@ Partial Public Class frmMain
                                 nItem.SourceApplication, nItem.SourceType, _
                                 DFMcore.DFM_Core.Functions.UI.ItemHasImages.Images(0), bmpEditFile}, placement)
                             If placement > -1 Then
-                                tvwItems.Nodes(placement).Expanded = True
+                                tvwItems.FindNodeByID(placement).Expanded = True
                             End If
                             tvwItems.BestFitColumns()
                             nItem = Nothing
@@ -726,6 +728,10 @@ Partial Public Class frmMain
                     "Unhandled exception in cmnuEdit_Click", Application.ProductName, Application.ProductVersion, "", "")
             Catch
             End Try
+            DFMcore.DFM_Core.Functions.ShowMessage("Error", "Cannot Edit the Document", oDFM.DFMex.FormatMessage(ex.Message), _
+                                                   Now.ToString & vbCrLf & ex.ToString, True, 0, True)
+        Finally
+            process.Dispose()
         End Try
     End Sub
 

@@ -368,6 +368,13 @@ Namespace DevExpress.XtraTreeList
             Return Nothing
         End Function
 
+        Public Function FindNodeByID(ByVal nodeID As Integer) As TreeListNode
+            For Each oNode As TreeListNode In AllNodes()
+                If oNode.Id = nodeID Then Return oNode
+            Next
+            Return Nothing
+        End Function
+
         ''' <summary>
         ''' Moves a node to position iIndex among its siblings.
         ''' </summary>
