@@ -207,7 +207,7 @@ Partial Public Class frmMain
                             Functions.ShowAlert("This server does not support UpdateFolderContentChangeStyle.", "Incompatible Server", "OK", "", "", 1, 0, False)
                         End If
                     End If
-                    If oFolder.Status <> dlgFolder.cmbStatus.SelectedItem.ToString Then
+                    If dlgFolder.cmbStatus.SelectedItem IsNot Nothing AndAlso oFolder.Status <> dlgFolder.cmbStatus.SelectedItem.ToString Then
                         If oDFM.Remote.FunctionalityExists("UpdateFolderStatus") Then
                             Try
                                 oDFM.Remote.UpdateFolderStatus(oFolder.ID, dlgFolder.cmbStatus.SelectedItem.ToString)
@@ -220,6 +220,7 @@ Partial Public Class frmMain
                         End If
                     End If
                 End If
+                dlgFolder.Dispose()
             Else
                 'this is not a folder - folder is not allowed
                 Functions.ShowAlert("This is not a folder so 'Edit' is not allowed.", oDFM.ApplicationName, "OK", "", "", 1, 0, False)
@@ -302,15 +303,17 @@ Partial Public Class frmMain
                                     ' extracted, and the alert lists the item as canceled.
                                     sExtractFile = "CANCEL"
                                     sFileList = sFileList & oItem.Design_Name & " was Canceled" & vbCrLf
+                                    dlgChooser.Dispose()
                                     Exit For
                                 End If
                                 dlgChooser.Dispose()
                             End If
                         End If
 
-                        Dim foFile As New FileInfo(sExtractFile)
+                        Dim foFile As FileInfo = Nothing
+                        If sExtractFile.Trim <> "" Then foFile = New FileInfo(sExtractFile)
 
-                        If foFile.Exists Then
+                        If foFile IsNot Nothing AndAlso foFile.Exists Then
 
                             ' CopyTo is called without overwrite, so a file of the same name
                             ' already in the target folder throws. That ends the whole extract
