@@ -166,7 +166,8 @@ Public Class MainWindowDocumentTests
         oWindow.Run(Sub()
                         RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Deck.txt", "deck")))
                         Click(oMain, "cmnuOpen")
-                        Assert.Equal("Open Complete", CType(Member(oMain, "staStatus"), Control).Text)
+                        ' no program here opens a text file, and the status says so
+                        Assert.StartsWith("Open Failed for: '", CType(Member(oMain, "staStatus"), Control).Text)
                         Assert.Equal("deck", DesignFile("Deck.txt"))
                     End Sub)
     End Sub

@@ -376,6 +376,7 @@ Partial Public Class frmMain
                                     If oProcess.StartInfo.Verbs.Length = 0 Then oProcess.StartInfo.ErrorDialog = True
                                     oProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                                     oProcess.Start()
+                                    Me.staStatus.Text = "Open Complete"
                                 Catch ex As Exception
                                     Try
                                         Me.oDFM.Remote.CreateExceptionLogEntry(DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf) & vbCrLf & _
@@ -384,7 +385,6 @@ Partial Public Class frmMain
                                     End Try
                                     Me.staStatus.Text = "Open Failed for: '" & sPath & "'"
                                 End Try
-                                Me.staStatus.Text = "Open Complete"
                             ElseIf sPath = "CANCEL" Then
                                 Me.staStatus.Text = "Download Canceled"
                             Else
