@@ -97,7 +97,6 @@ Partial Public Class frmMain
             frmProperties.AddSetting("Document Type", oItem.ItemTypeName)
 
             frmProperties.ShowDialog()
-            frmProperties.Dispose()
 
 
         Catch ex As Exception
@@ -116,6 +115,10 @@ Partial Public Class frmMain
             End Try
 
         Finally
+
+            If Not frmProperties Is Nothing Then
+                frmProperties.Dispose()
+            End If
 
             Me.Cursor = Cursors.Default
 
