@@ -39,14 +39,15 @@ Partial Public Class frmMain
                 End If
 
                 Try
-                    ' If this call throws, dorvodorChildItems keeps the empty collection created in its
-                    ' declaration, not Nothing, so the check below still lets the dialog open.
+                    ' If this call throws, dorvodorChildItems is set to Nothing, so the check below
+                    ' skips the dialog.
                     dorvodorChildItems = Me.oDFM.Remote.GetFolderContents(dorvodorFolder)
                 Catch ex As Exception
                     DFM_Core.Functions.ShowMessage("Server Error", _
                     "Cannot Retrieve the Document List", _
                     Me.oDFM.DFMex.FormatMessage(ex.Message), _
                     Now.ToString & Chr(13) & Chr(10) & ex.ToString, True, 0, True)
+                    dorvodorChildItems = Nothing
                 End Try
                 If Not dorvodorChildItems Is Nothing Then
 
@@ -81,9 +82,6 @@ Partial Public Class frmMain
                         End Try
                     End If
                 End If
-                ' Reached only on the normal path. The Exit Sub branches above and any exception
-                ' bypass this call.
-                dlgChildItems.Dispose()
             Else
                 DFM_Core.Functions.ShowAlert("This is not a folder so it cannot be resequenced.", Me.oDFM.ApplicationName, "OK", "", "", 1, 0, False)
             End If
@@ -95,6 +93,8 @@ Partial Public Class frmMain
             Catch ex2 As Exception
                 '<do nothing>
             End Try
+        Finally
+            dlgChildItems.Dispose()
         End Try
     End Sub
 
@@ -184,8 +184,8 @@ Partial Public Class frmMain
                                     Now.ToString & Chr(13) & Chr(10) & ex.ToString, True, 0, True)
                             Else
                                 ' Only DORVODOR_009 is shown to the user. Any other failure goes to the
-                                ' outer Catch, which logs it to the server and shows nothing, and
-                                ' dlg.Dispose below is skipped.
+                                ' outer Catch, which logs it to the server and shows nothing; the
+                                ' outer Finally disposes dlg.
                                 Throw
                             End If
                         End Try
@@ -202,6 +202,8 @@ Partial Public Class frmMain
             Catch ex2 As Exception
                 '<do nothing>
             End Try
+        Finally
+            dlg.Dispose()
         End Try
     End Sub
 
