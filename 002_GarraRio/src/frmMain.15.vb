@@ -35,6 +35,7 @@ Partial Public Class frmMain
         Dim oItem As New DORVODOR_LANLAREL_FolderItem3()
         Dim FileToCheckIn As String = ""
         Dim EditChangedFilename As String = ""
+        Dim LockClaimed As Boolean = False
         Try
 
             If Not oDFM.Online Then
@@ -62,6 +63,7 @@ Partial Public Class frmMain
                 Exit Sub
             End If
             TimerState = ProgramState.ProcessingBatchUpload
+            LockClaimed = True
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             ' If EditGUID equals Design_ID, this record is itself the edit copy. Otherwise
@@ -309,6 +311,7 @@ Partial Public Class frmMain
                 ' the lookup near the top expects it.
                 oTempFile.MoveTo(Path.Combine(oTempFile.DirectoryName, "Edit of " & oTempFile.Name))
                 Core.Functions.ShowAlert("The Check In Failed.  Please contact your LANLAREL Administrator.", "Check In Failed")
+                ReleaseTimerLock()
                 Exit Sub
             End If
 
@@ -334,7 +337,7 @@ Partial Public Class frmMain
                 oDFM.LoadDesignIndexHelper()
             End If
             ' These lines assume the index holds an entry for this design. A missing key throws
-            ' and is only logged by the outer Catch.
+            ' and is handled by the outer Catch.
             oDFM.Tables.DesignIndex.Documents.Item(oDFM.Tables.Design.Design_ID).Design_Status = PreviousItem.Status
             oDFM.Tables.DesignIndex.Documents.Item(oDFM.Tables.Design.Design_ID).Design_Name = oTempFile.Name
             ' The previous version is released from "under change" only if it is listed in the
@@ -368,8 +371,8 @@ Partial Public Class frmMain
             ' update the file list to show the updated item, using pending if available
             If Not Me.tvwFolders.FocusedNode Is Nothing Then
                 ' A node is added straight to the list only when the focused folder is the one the
-                ' item was submitted to. In every case the item is queued as pending, and the
-                ' timer starts only in that branch.
+                ' item was submitted to. In every case the item is queued as pending. That branch
+                ' starts the timer itself; otherwise ReleaseTimerLock below starts it.
                 If TypeOf Me.tvwFolders.FocusedNode.GetValue("Folder_Object") Is DORVODOR_LANLAREL_Folder Then
                     If CType(Me.tvwFolders.FocusedNode.GetValue("Folder_Object"), DORVODOR_LANLAREL_Folder).ID = oFolder.ID Then
                         ' yep, we're in the correct folder - insert a node into the list, using Pending if available
@@ -411,6 +414,7 @@ Partial Public Class frmMain
                 If oPendingItemCollection Is Nothing Then oPendingItemCollection = New DORVODOR_LANLAREL_FolderItemCollection3
                 oPendingItemCollection.Add(oItem)
             End If
+            If TimerState = ProgramState.ProcessingBatchUpload Then ReleaseTimerLock()
             Me.tvwItems.BestFitColumns()
             Me.staStatus.Text = "Finished Submitting " & oTempFile.Name
             Me.staStatus.Refresh()
@@ -421,6 +425,8 @@ Partial Public Class frmMain
             Catch ex2 As Exception
                 'Failure is currently ignored
             End Try
+            If LockClaimed AndAlso TimerState = ProgramState.ProcessingBatchUpload Then ReleaseTimerLock()
+            Core.Functions.ShowAlert("The Submit could not be completed.  Please contact your LANLAREL Administrator." & ControlChars.NewLine & ControlChars.NewLine & ex.Message, "Submit Failed")
         Finally
             ' This runs on every exit path except End, so the wait cursor never stays on after an
             ' alert or an error.
