@@ -265,10 +265,15 @@ Partial Public Class frmMain
                 ' nothing is copied.
                 sUnderEditAction = DFMcore.DFM_Core.Functions.GetDirectory("Choose an Export Directory")
                 If (sUnderEditAction <> "") AndAlso (oFileInfo Is Nothing = False) Then
-                    ' FileInfo.CopyTo without overwrite throws when the target file exists. This
-                    ' is outside any Try, so the exception goes to the click handler's log, and
-                    ' the edit folder is not deleted.
-                    oFileInfo.CopyTo(DFMcore.DFM_Core.Functions.CombinePath(sUnderEditAction, oFileInfo.Name))
+                    ' FileInfo.CopyTo without overwrite throws when the target file exists. The
+                    ' user is told and may cancel, which keeps the edit folder in place.
+                    Try
+                        oFileInfo.CopyTo(DFMcore.DFM_Core.Functions.CombinePath(sUnderEditAction, oFileInfo.Name))
+                    Catch ex As Exception
+                        If DFMcore.DFM_Core.Functions.ShowAlert("Unable to export the edit file:" & vbCrLf & oFileInfo.FullName & vbCrLf & "Its changes will be lost if you continue." & vbCrLf & vbCrLf & DFMcore.DFM_Core.Functions.BuildExceptionMessage(ex), oDFM.ApplicationName, "Continue", "Cancel", "", 2) = "Cancel" Then
+                            Exit Sub
+                        End If
+                    End Try
                 End If
             End If
 
