@@ -317,15 +317,14 @@ goodExit:
                             If objFileInfo.Exists Then
                                 staStatus.Text += " - " & objFileInfo.Name
                                 staStatus.Refresh()
-                                ' Contains tests the extension, without its dot, as a substring of
-                                ' the whole uppercase setting. A file with no extension gives an
-                                ' empty string, which Contains always matches. Because of the
-                                ' ElseIf, a file rejected by the allow list is never tested
-                                ' against the block list.
-                                If AllowByExtension.Trim <> "" AndAlso AllowByExtension.ToUpper <> "ALL" AndAlso Not AllowByExtension.Contains(objFileInfo.Extension.ToUpper().Replace(".", "")) Then
+                                ' The extension, without its dot, is compared with each entry of
+                                ' the uppercase setting. A file with no extension matches no
+                                ' entry. Because of the ElseIf, a file rejected by the allow list
+                                ' is never tested against the block list.
+                                If AllowByExtension.Trim <> "" AndAlso AllowByExtension.ToUpper <> "ALL" AndAlso Not ExtensionInList(AllowByExtension, objFileInfo.Extension.ToUpper().Replace(".", "")) Then
                                     strAllOK &= objFileInfo.Name & vbCrLf
                                 ElseIf BlockByExtension.Trim <> "" Then
-                                    If BlockByExtension.Contains(objFileInfo.Extension.ToUpper().Replace(".", "")) OrElse BlockByExtension.ToUpper = "ALL" Then
+                                    If ExtensionInList(BlockByExtension, objFileInfo.Extension.ToUpper().Replace(".", "")) OrElse BlockByExtension.ToUpper = "ALL" Then
                                         StrExtNotOK &= objFileInfo.Name & vbCrLf
                                     End If
                                 End If
@@ -525,12 +524,15 @@ goodExit:
 
             End If
         Catch ex As Exception
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+            ReleaseTimerLock()
             Try 'try to catch and fail gracefully
                 ' A failure while logging is swallowed so the handler itself never throws.
                 oDFM.Remote.CreateExceptionLogEntry(DFM_Core.Functions.BuildExceptionMessage(ex), ex.ToString, "Unhandled exception in cmnuUploadFiles_Click", Application.ProductName, Application.ProductVersion)
             Catch Exx As Exception
 
             End Try
+            DFM_Core.Functions.ShowMessage("Server Error", "Batch Upload Error", oDFM.DFMex.FormatMessage(ex.Message), (Now.ToString & vbCrLf & ex.ToString), True)
             Return
         Finally
             If FolderDesired_DocAttributes Is Nothing = False Then
@@ -549,6 +551,14 @@ goodExit:
         End Try
 
     End Sub
+
+    Private Function ExtensionInList(ByVal ExtList As String, ByVal Ext As String) As Boolean
+        If Ext = "" Then Return False
+        For Each strItem As String In ExtList.Split(New Char() {"|"c, ","c, ";"c, " "c})
+            If strItem.Trim.TrimStart("."c) = Ext Then Return True
+        Next
+        Return False
+    End Function
 
 #End Region
 
