@@ -249,7 +249,7 @@ Partial Public Class frmMain
     ''' Returns the chosen status, or "" on cancel or on any error.
     ''' </summary>
     Private Function GetStatus(ByVal sPrompt As String, ByVal sSelectedItem As String) As String
-        Dim ofrmListChooser As DfmCore.dlgListChooser
+        Dim ofrmListChooser As DfmCore.dlgListChooser = Nothing
         Dim oIcon As Bitmap
 
         Try
@@ -262,6 +262,7 @@ Partial Public Class frmMain
             oIcon = CType(DFMcore.DFM_Core.Functions.UI.ItemImages.Images(oHitInfoItem.Node.ImageIndex), Bitmap)
 
             ofrmListChooser.Icon = System.Drawing.Icon.FromHandle(oIcon.GetHicon)
+            oIcon.Dispose()
             ofrmListChooser.lstList.Items.Add("Draft")
             ofrmListChooser.lstList.Items.Add("Active")
 
@@ -299,7 +300,6 @@ Partial Public Class frmMain
             Else
                 GetStatus = ""
             End If
-            ofrmListChooser.Dispose()
         Catch ex As Exception
             Try
                 oDFM.Remote.CreateExceptionLogEntry(DfmCore.DFM_Core.Functions.BuildExceptionMessage(ex, ControlChars.NewLine), _
@@ -308,6 +308,10 @@ Partial Public Class frmMain
 
             End Try
             Return ""
+        Finally
+            If Not ofrmListChooser Is Nothing Then
+                ofrmListChooser.Dispose()
+            End If
         End Try
     End Function
 
@@ -413,7 +417,7 @@ Partial Public Class frmMain
                     iLastProject = iEx
                 End If
             Next
-            cboProjects.Properties.EndUpdate()
+            cboProjects.Properties.Items.EndUpdate()
         End If
 
         If cboProjects.Properties.Items.Count > 0 Then
@@ -473,6 +477,7 @@ Partial Public Class frmMain
             ofrmLocalDocuments = New dlgFindOfflineDocument(oDFM, CType(cboProjects.EditValue, PelnoRa.DORVODOR_LANLAREL_ProductInfo).Id, Me.Size, Me.Location)
             ofrmLocalDocuments.Text = "Search for Documents (in " & oDFM.Settings.Core.LANLAREL_Display_Name & ")"
         Else
+            If cboProjects.SelectedItem Is Nothing Then Exit Sub
             ofrmLocalDocuments = New dlgFindOfflineDocument(oDFM, CType(CType(cboProjects.SelectedItem, DevExpress.XtraEditors.Controls.ImageComboBoxItem).Value, DFM_ListItem).ID, Me.Size, Me.Location)
             ofrmLocalDocuments.Text = "Search for Documents (all Offline)"
         End If
