@@ -64,6 +64,9 @@ Partial Public Class frmMain
                 mnuListView.Checked = False
                 ' Base images are rescaled to the current oThumbnailSize each time thumbnail view
                 ' is applied.
+                If bmpMissingThumbnail IsNot Nothing Then bmpMissingThumbnail.Dispose()
+                If bmpUnknownFile IsNot Nothing Then bmpUnknownFile.Dispose()
+                If bmpEditFile IsNot Nothing Then bmpEditFile.Dispose()
                 bmpMissingThumbnail = New Bitmap(DFMcore.DFM_Core.Functions.UI.ThumbnailImages.Images(0), oThumbnailSize)
                 bmpUnknownFile = New Bitmap(DFMcore.DFM_Core.Functions.UI.ThumbnailImages.Images(1), oThumbnailSize)
                 bmpEditFile = New Bitmap(DFMcore.DFM_Core.Functions.UI.ThumbnailImages.Images(5), oThumbnailSize)
