@@ -18,6 +18,7 @@ Partial Public Class frmMain
     Private Sub PasteOrDrop(ByVal FileList() As String, Optional ByVal PreviousItem As DORVODOR_LANLAREL_FolderItem3 = Nothing)
 
         Dim uFileCount As Integer
+        Dim uCheckedInCount As Integer
         Dim oFolder As DORVODOR_LANLAREL_Folder
         Dim oParentNode As TreeListNode
         Dim oSSADFSFolderItem As DORVODOR_LANLAREL_FolderItem3 = New DORVODOR_LANLAREL_FolderItem3
@@ -358,19 +359,19 @@ Partial Public Class frmMain
 
                     Dim fInfo As New FileInfo(FileList(0))
                     If Not vvalue.Trim = "" AndAlso Not vvalue.ToUpper = "ALL" Then
-                        ' This is a plain substring search on the pipe-joined list, not a match on
-                        ' each entry. A file with no extension searches for an empty string, which
-                        ' always matches, so it passes any allow list.
-                        If vvalue.IndexOf(fInfo.Extension.ToUpper.Replace(".", "")) = -1 Then
+                        ' The extension is matched against each whole entry of the pipe-joined
+                        ' list. A file with no extension matches no entry, so it fails any allow
+                        ' list.
+                        If Not ExtensionInList(vvalue, fInfo.Extension.ToUpper.Replace(".", "")) Then
                             Functions.ShowAlert("Uploading documents has been restricted by the LANLAREL Administrator (at the " & sAllowString & "level." & ControlChars.CrLf & _
                                                 "Only files with these extensions may be uploaded:" & vvalue.Replace("|", " ."), "Uploads limited by extension")
                             Exit Sub
                         End If
                     End If
                     ' And binds tighter than Or, so a block list of ALL rejects the file even when
-                    ' the other tests fail. A file with no extension matches any non-blank block
+                    ' the other tests fail. A file with no extension matches no entry of the block
                     ' list.
-                    If Not sBlockString.Trim = "" And sBlockString.IndexOf(fInfo.Extension.ToUpper.Replace(".", "")) > -1 Or sBlockString.ToUpper = "ALL" Then
+                    If Not sBlockString.Trim = "" And ExtensionInList(sBlockString, fInfo.Extension.ToUpper.Replace(".", "")) Or sBlockString.ToUpper = "ALL" Then
                         Functions.ShowAlert("Uploading documents has been restricted by the LANLAREL Administrator (at the " & sBlockLevel & "level." & ControlChars.CrLf & _
                                             "Files with these extensions are not allowed:" & sBlockString.Replace("|", " ."), "Uploads limited by extension")
 
@@ -378,13 +379,13 @@ Partial Public Class frmMain
                     End If
                     fInfo = New FileInfo(FileList(1))
                     If Not vvalue.Trim = "" AndAlso Not vvalue.ToUpper = "ALL" Then
-                        If vvalue.IndexOf(fInfo.Extension.ToUpper.Replace(".", "")) = -1 Then
+                        If Not ExtensionInList(vvalue, fInfo.Extension.ToUpper.Replace(".", "")) Then
                             Functions.ShowAlert("Uploading documents has been restricted by the LANLAREL Administrator (at the " & sAllowString & "level." & ControlChars.CrLf & _
                                                 "Only files with these extensions may be uploaded:" & vvalue.Replace("|", " ."), "Uploads limited by extension")
                             Exit Sub
                         End If
                     End If
-                    If Not sBlockString.Trim = "" And sBlockString.IndexOf(fInfo.Extension.ToUpper.Replace(".", "")) > -1 Or sBlockString.ToUpper = "ALL" Then
+                    If Not sBlockString.Trim = "" And ExtensionInList(sBlockString, fInfo.Extension.ToUpper.Replace(".", "")) Or sBlockString.ToUpper = "ALL" Then
                         Functions.ShowAlert("Uploading documents has been restricted by the LANLAREL Administrator (at the " & sBlockLevel & "level." & ControlChars.CrLf & _
                                             "Files with these extensions are not allowed:" & sBlockString.Replace("|", " ."), "Uploads limited by extension")
 
@@ -453,6 +454,7 @@ Partial Public Class frmMain
                             oPendingItemCollection = New DORVODOR_LANLAREL_FolderItemCollection3
                         End If
                         oPendingItemCollection.Add(oSSADFSFolderItem)
+                        uCheckedInCount += 1
 
                     End If
 
@@ -470,7 +472,7 @@ Partial Public Class frmMain
 
                             staStatus.Text &= " - " & uFile.Name
                             staStatus.Refresh()
-                            If Not vvalue.Trim = "" And Not vvalue.ToUpper = "ALL" And vvalue.IndexOf(uFile.Extension.ToUpper.Replace(".", "")) = -1 Then
+                            If Not vvalue.Trim = "" And Not vvalue.ToUpper = "ALL" And Not ExtensionInList(vvalue, uFile.Extension.ToUpper.Replace(".", "")) Then
                                 sMsg = "Uploading documents has been restricted by the LANLAREL Administrator"
                                 If Not sAllowString = "" Then
                                     sMsg &= " (at the " & sAllowString & " level)."
@@ -484,9 +486,9 @@ Partial Public Class frmMain
                                     Exit For
                                 End If
                             End If
-                            ' The same empty-extension rule applies here: a file with no extension
-                            ' is rejected by any non-blank block list.
-                            If Not sBlockString.Trim = "" And (sBlockString.IndexOf(uFile.Extension.ToUpper.Replace(".", "")) > -1 Or sBlockString.ToUpper = "ALL") Then
+                            ' The same whole-entry rule applies here: a file with no extension
+                            ' matches no entry of the block list.
+                            If Not sBlockString.Trim = "" And (ExtensionInList(sBlockString, uFile.Extension.ToUpper.Replace(".", "")) Or sBlockString.ToUpper = "ALL") Then
                                 sMsg = "Uploading documents has been restricted by the LANLAREL Administrator"
                                 If Not sBlockLevel = "" Then
                                     sMsg &= " (at the " & sBlockLevel & " level)."
@@ -526,6 +528,7 @@ Partial Public Class frmMain
                                 oPendingItemCollection = New DORVODOR_LANLAREL_FolderItemCollection3
                             End If
                             oPendingItemCollection.Add(oSSADFSFolderItem)
+                            uCheckedInCount += 1
 
                         Else
                             staStatus.Text &= " - Directory [" & FileList(uFileCount) & "]"
@@ -553,6 +556,7 @@ Partial Public Class frmMain
                                 oPendingItemCollection = New DORVODOR_LANLAREL_FolderItemCollection3
                             End If
                             oPendingItemCollection.Add(oSSADFSFolderItem)
+                            uCheckedInCount += 1
 
                         End If
 
@@ -571,10 +575,9 @@ Partial Public Class frmMain
                     ' The interval is 5000 ms, which is 5 seconds.
                     tmrNewItems.Interval = 5000
                     tmrNewItems.Start()
-                    ' After a loop that runs to the end, uFileCount is one past the last index, so
-                    ' three files give 3. After Exit For it holds the index where the loop
-                    ' stopped, and on the two-file path it stays 0.
-                    staStatus.Text = "Successful Check in " & uFileCount & " file to " & oDFM.Settings.Core.LANLAREL_Display_Name & " via " & oDFM.Settings.Core.DORVODOR_Display_Name
+                    ' uCheckedInCount counts the items listed as pending by this drop; a matched
+                    ' pair checked in together counts as one.
+                    staStatus.Text = "Successful Check in " & uCheckedInCount & " file to " & oDFM.Settings.Core.LANLAREL_Display_Name & " via " & oDFM.Settings.Core.DORVODOR_Display_Name
 
                 End If
 
