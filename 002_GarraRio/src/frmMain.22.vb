@@ -163,7 +163,7 @@ Partial Public Class frmMain
                         If MessageBoxResult = "Yes" Then
                             Try
                                 'open
-                                Dim ProcessInformation As New System.Diagnostics.Process
+                                Using ProcessInformation As New System.Diagnostics.Process
 
                                 If sDirectoryResult = "Browse..." Then
 
@@ -184,6 +184,7 @@ Partial Public Class frmMain
                                 End If
                                 ProcessInformation.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                                 ProcessInformation.Start()
+                                End Using
                             Catch ex As Exception
 
                             End Try
@@ -357,12 +358,15 @@ Partial Public Class frmMain
             ' below.
             TimerState = ProgramState.ProcessingDownload
 
-            Cursor.Current = Cursors.WaitCursor
+            Try
+                Cursor.Current = Cursors.WaitCursor
 
-            Dim RefOutResult As GarviTo.DFM_ReferenceOutResult = oDFM.ReferenceOut(LANLAREL_Item, Action, BatchMode, HeavyItem)
-            TimerState = PrevTimerState
+                Dim RefOutResult As GarviTo.DFM_ReferenceOutResult = oDFM.ReferenceOut(LANLAREL_Item, Action, BatchMode, HeavyItem)
 
-            Return RefOutResult
+                Return RefOutResult
+            Finally
+                TimerState = PrevTimerState
+            End Try
 
         Finally
             ' The cursor is reset to Default, not to whatever it was before the call.
