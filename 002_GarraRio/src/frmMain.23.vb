@@ -466,7 +466,7 @@ Partial Public Class frmMain
             TimerState = ProgramState.WaitingForTimer
             tmrNewItems.Interval = 250
             tmrNewItems.Start()
-        ElseIf e.Data.GetDataPresent(GetType(LANLAREL.UITools.Common.DragNDrop.Items)) AndAlso (oHitInfo.HitInfoType = HitInfoType.Empty Or Not oNode Is Nothing) Then
+        ElseIf e.Data.GetDataPresent(GetType(LANLAREL.UITools.Common.DragNDrop.Items)) AndAlso Not oNode Is Nothing Then
             Dim oToFolderInfo As DORVODOR_LANLAREL_Folder = CType(oNode.GetValue("Folder_Object"), DORVODOR_LANLAREL_Folder)
             Dim oDragPub As Object = e.Data.GetData(GetType(LANLAREL.UITools.Common.DragNDrop.Items))
             Dim oDragItems As LANLAREL.UITools.Common.DragNDrop.Items = CType(oDragPub, LANLAREL.UITools.Common.DragNDrop.Items)
