@@ -148,7 +148,7 @@ Partial Public Class frmMain
     ''' shell's file association.
     ''' </summary>
     Private Sub tvwMyPc_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvwMyPc.DoubleClick
-        Dim oProcess As Process
+        Dim oProcess As Process = Nothing
 
         If tvwMyPc.FocusedNode.GetDisplayText("Type") = "File" Then
             Try
@@ -164,6 +164,10 @@ Partial Public Class frmMain
                 oProcess.Start()
             Catch ex As Exception
                 'Not a valid document to run (Notepad would not run a .doc file)
+            Finally
+                If oProcess IsNot Nothing Then
+                    oProcess.Dispose()
+                End If
             End Try
         End If
 
@@ -192,7 +196,7 @@ Partial Public Class frmMain
         'first and last position should always be hidden
         For i = 0 To alstVisible.Count - 1
             miMenu = CType(alstVisible.Item(i), MenuItem)
-            If i = 0 Then
+            If i = 0 OrElse Not CType(alstVisible.Item(i - 1), MenuItem).Visible Then
                 If miMenu.Text = "-" Then
                     miMenu.Visible = False
                 End If
