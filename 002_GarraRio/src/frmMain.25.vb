@@ -260,6 +260,7 @@ Partial Public Class frmMain
                 oDFM.Remote.CreateExceptionLogEntry(DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, "Unhandled exception in cmnuSyncOffline_Click", Application.ProductName, Application.ProductVersion, "", "")
             Catch exLog As System.Exception
             End Try
+            DFM_Core.Functions.ShowMessage(oDFM.ApplicationName, "Synchronize Error", DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, True, 0, False)
         Finally
             ' Restores the cursor on every exit path, including the early Exit Sub calls.
             Cursor = Cursors.Default
@@ -286,12 +287,13 @@ Partial Public Class frmMain
                     ManageSynchronizations.Text = "Synchronizations for " & oDFM.Settings.Core.LANLAREL_Display_Name
                     ManageSynchronizations.ShowDialog()
                     ' Edits are written to disk only when the dialog returns OK. Any exception in
-                    ' this block is swallowed, and Using disposes the dialog either way.
+                    ' this block is shown to the user, and Using disposes the dialog either way.
                     If ManageSynchronizations.DialogResult = System.Windows.Forms.DialogResult.OK Then
                         oDFM.FileOps.SaveDesignIndexXML()
                     End If
 
                 Catch ex As System.Exception
+                    DFM_Core.Functions.ShowMessage(oDFM.ApplicationName, "Synchronizations Error", DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, True, 0, False)
                 End Try
             End Using
         Else
@@ -393,7 +395,7 @@ Partial Public Class frmMain
                                 Case Else
                                     ' An unknown type is an ArgumentException, not an
                                     ' ApplicationException. The whole run stops before any
-                                    ' download, and the error is only logged.
+                                    ' download, and the error is logged and shown.
                                     Throw New System.ArgumentException("Unknown Sync Type: " & oDesignIndexTableRowSync.SyncType)
                             End Select
 
@@ -509,6 +511,7 @@ Partial Public Class frmMain
                 oDFM.Remote.CreateExceptionLogEntry(DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, "Unhandled exception in mnuSynchronize_Click", Application.ProductName, Application.ProductVersion, "", "")
             Catch exLog As System.Exception
             End Try
+            DFM_Core.Functions.ShowMessage(oDFM.ApplicationName, "Full Synchronize Error", DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, True, 0, False)
         Finally
             Cursor = Cursors.Default
         End Try
