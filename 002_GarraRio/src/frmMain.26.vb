@@ -58,6 +58,7 @@ Partial Public Class frmMain
           End If
         Catch ex As Exception
           DFM_Core.Functions.ShowMessage("Server Error", "Cannot Retrieve the Document List", oDFM.DFMex.FormatMessage(ex.Message), Now.ToString & vbCrLf & ex.ToString, True, 0, True)
+          FolderList.Remove(Folder.ID)
           ' Exit Sub also skips recursion into this folder's children.
           Exit Sub
         End Try
