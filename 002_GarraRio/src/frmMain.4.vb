@@ -50,8 +50,8 @@ Partial Public Class frmMain
 
         '   show the connecting form
         If m_frmConnecting Is Nothing Then
-            ' The dialog is created only when none exists. The second Finally sets the field to
-            ' Nothing so the next call builds a fresh one.
+            ' The dialog is created only when none exists. Each Finally that disposes it sets the
+            ' field to Nothing so the next call builds a fresh one.
             m_frmConnecting = New GarviTo.dlgConnecting(bLookLikeContractor)
             m_frmConnecting.Show()
         End If
@@ -206,6 +206,7 @@ Partial Public Class frmMain
             If bAbort Then
                 m_frmConnecting.Hide()
                 m_frmConnecting.Dispose()
+                m_frmConnecting = Nothing
             End If
             ' These status filters are read by PopulatePortalsComboBox, through mnuStatus.Visible,
             ' and by later list loading, so they must be set before any list is fetched.
@@ -294,7 +295,7 @@ Partial Public Class frmMain
                         oDFM.CompanyCache = oCompanyList
 
                         '   save this locally
-                        If oCompanyList.Count > 0 Then
+                        If oCompanyList.Count > 0 AndAlso oProjectList.Count > 0 Then
                             oDFM.FileOps.SaveCompanyList(oProjectList.Row(1).ParentInfo.Library_ID, oCompanyList)
                         End If
                     End If
@@ -306,7 +307,7 @@ Partial Public Class frmMain
                     oDFM.OwnerCache = oOwnerList
 
                     '   save this locally
-                    If oOwnerList.Count > 0 Then
+                    If oOwnerList.Count > 0 AndAlso oProjectList.Count > 0 Then
                         oDFM.FileOps.SaveOwnerList(oProjectList.Row(1).ParentInfo.Library_ID, oOwnerList)
                     End If
                 End If
