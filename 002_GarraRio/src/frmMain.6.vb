@@ -24,6 +24,7 @@ Partial Public Class frmMain
         Dim oFoldersLoaded As New Collections.Hashtable
         Dim iFoldersLoaded As Integer = 1
         Dim bFolderOKtoLoad As Boolean
+        Dim bUnboundLoading As Boolean = False
 
         Try
 
@@ -175,6 +176,7 @@ Partial Public Class frmMain
                 'Add the Nodes To The Treeview Control
 
                 tvwFolders.BeginUnboundLoad()
+                bUnboundLoading = True
 
                 For Each remoteFolder In remoteFolders
 
@@ -465,20 +467,21 @@ Partial Public Class frmMain
 
                 End If
 
+                bUnboundLoading = False
                 tvwFolders.EndUnboundLoad()
 
                 'Enable Auto Expand Option in SetTreeNodeExpandBehaviour()
                 If GarviTo.DFM_Settings.AutoExpandFolders = True Then
                     tvwFolders.ExpandAll()
                 Else
-                    If sCommandEntityID = "" Then
+                    If sCommandEntityID = "" AndAlso tvwFolders.Nodes.Count > 0 Then
 
                         tvwFolders.Nodes(0).Expanded = True
 
                     End If
                 End If
 
-                If oHitInfoFolder Is Nothing Then
+                If oHitInfoFolder Is Nothing AndAlso tvwFolders.Nodes.Count > 0 Then
                     If tvwFolders.Selection.Contains(tvwFolders.Nodes(0)) Then
                         oHitInfoFolder = tvwFolders.CalcHitInfo(New System.Drawing.Point(60, 10))
                     End If
@@ -581,7 +584,13 @@ Partial Public Class frmMain
             Catch ex2 As Exception
             End Try
 
+            DFM_Core.Functions.ShowMessage("Error", "Cannot Load Folders", oDFM.DFMex.FormatMessage(ex.Message), Now.ToString & vbCrLf & ex.ToString, True, 0, True)
+
         Finally
+
+            If bUnboundLoading Then
+                tvwFolders.EndUnboundLoad()
+            End If
 
             Me.Cursor = Cursors.Default
 
