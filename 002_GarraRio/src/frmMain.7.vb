@@ -677,7 +677,7 @@ Partial Public Class frmMain
                                 For Each oNode In tvwItems.Nodes
                                     'status on form
                                     If Not m_frmConnecting Is Nothing Then
-                                        m_frmConnecting.lblStatus.Text = "Processing Thumbnail " & iItemNumber.ToString & " of " & oFolderContents.Count.ToString
+                                        m_frmConnecting.lblStatus.Text = "Processing Thumbnail " & iItemNumber.ToString & " of " & tvwItems.Nodes.Count.ToString
                                         'refresh screen
                                         m_frmConnecting.Refresh()
                                     Else
@@ -912,6 +912,7 @@ Partial Public Class frmMain
                                     End If
 
                                     If Not oThumbnail Is Nothing Then oNode.SetValue("Thumbnail", New Bitmap(oThumbnail, oThumbnailSize))
+                                    If Not oThumbnail Is bmpMissingThumbnail Then oThumbnail.Dispose()
                                 End If
                             End If
 
