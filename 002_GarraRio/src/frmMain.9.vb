@@ -360,6 +360,7 @@ Partial Public Class frmMain
                 End If
             End If
         Catch ex As Exception
+            Functions.ShowMessage("Server Error", "Cannot Add Format", oDFM.DFMex.FormatMessage(ex.Message), Now.ToString() & vbNewLine & ex.ToString(), True, 0, True)
             Try
                 oDFM.Remote.CreateExceptionLogEntry(Functions.BuildExceptionMessage(ex, vbNewLine), ex.ToString, "Unhandled exception in cmnuAddViewableFormat_Click", _
                                             Application.ProductName, Application.ProductVersion, "", "")
