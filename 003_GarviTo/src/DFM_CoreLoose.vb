@@ -386,6 +386,7 @@ Partial Public NotInheritable Class DFM_Loose
 			If GetFileShareDefaultYesNo("ALLOWGETNONDESIGNFORMATS", sType, sRole, ParentInfo) Then
 				'ok
 			Else
+				sLevel = sType
 				If sLevel = "" AndAlso sRole = "" Then
 					Functions.ShowAlert("There was no Design File Format associated with the selected Document." & vbCrLf & vbCrLf & _
 										"Additionally, Gets of non-Design Format have not been enabled by the LANLAREL Administrator.", _
