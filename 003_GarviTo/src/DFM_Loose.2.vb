@@ -178,7 +178,7 @@ Partial Public NotInheritable Class DFM_Loose
                                     ' any version can stop the check-in.
                                     If itmVersion.NextVersionId = "" Then
                                         oManifest.Source_Item_ID = oItem.SourceItemId
-                                        oManifest.Previous_Version_ID = oItem.ID
+                                        oManifest.Previous_Version_ID = itmVersion.ID
                                         bNextVersion = True
                                     End If
                                     'If item is under change then show a warning before allowing user to check in document.
@@ -361,7 +361,7 @@ Partial Public NotInheritable Class DFM_Loose
             If Not oZipFile Is Nothing AndAlso oZipFile.Exists Then
                 oManifest.Electronic_FileName = oZipFile.Name
                 If oManifest.Item_Description.Trim = "" Then
-                    oManifest.Item_Description = oFile.Name.TrimEnd(oFile.Extension.ToCharArray) _
+                    oManifest.Item_Description = Path.GetFileNameWithoutExtension(oFile.Name) _
                         & " (" & oFile.Extension & " & " & oZipFile.Extension & ")"
                 End If
             Else
@@ -456,8 +456,8 @@ Partial Public NotInheritable Class DFM_Loose
             oManifest.Design_ID = Functions.GetGUID
         End If
 
-        ' A document with no earlier version found by the folder search is its own source item.
-        If Not bNextVersion Then
+        ' A document with no known earlier version is its own source item.
+        If Not bNextVersion AndAlso oManifest.Previous_Version_ID.Trim = "" Then
             oManifest.Source_Item_ID = oManifest.Design_ID
         End If
 
@@ -649,7 +649,7 @@ Partial Public NotInheritable Class DFM_Loose
             Tables.Design.Previous_Version_ID = oManifest.Previous_Version_ID
 
             If oDirectory.Exists Then
-                oFile = New FileInfo(Functions.CombinePath(sConsolidateDir, "\CheckIn\", oDirectory.Name & ".zip", "", "", "", "", ""))
+                oFile = New FileInfo(Functions.CombinePath(sConsolidateDir, "UploadRoot", "CheckIn", oDirectory.Name & ".zip", "", "", "", ""))
                 If oFile.Exists Then
                     oFile.MoveTo(Functions.CombinePath(sConsolidateDir, oDirectory.Name & ".zip", "", "", "", "", "", ""))
                     Tables.Design.DesignFormatFullPath = Functions.CombinePath(sConsolidateDir, oDirectory.Name & ".zip", "", "", "", "", "", "")
