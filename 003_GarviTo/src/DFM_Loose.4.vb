@@ -239,7 +239,10 @@ Partial Public NotInheritable Class DFM_Loose
 
             oNewItemType = Remote.SelectDocumentType("DFM_FILESHARING", BaseItem.ParentInfo, oDocTypeList, BaseItem.ParentInfo.Type_ID)
             ' An empty type ID means no document type was chosen, and no new version is created.
-            If oNewItemType.ID = "" Then Exit Sub
+            If oNewItemType.ID = "" Then
+                DeleteROFile(sTempPrintable)
+                Exit Sub
+            End If
             ' The combined file is checked in as the next version of the base item.
             oManifest.Previous_Version_ID = BaseItem.ID
             oManifest.Item_Name = BaseItem.DisplayName + " (Combined)"
