@@ -95,9 +95,9 @@ Debug.IndentLevel = 1
 			If .DesignFormatZip <> "" Then
 				'check for file revisions, if cached ZIP doesn't match format revision then do not want to use cached ZIP
 				LastGrabbed = Split(.DesignFormatZip, "|")
-				If File.Exists(LastGrabbed(0)) Then
+				If File.Exists(String.Concat(Tables.Design.DesignPath, "\", LastGrabbed(0).Trim)) Then
 					Dim tmpHash() As String = Split(.DesignFormatZipHASH, "|")
-					If DFMcore.DFM_Core.Functions.GetFileHash(LastGrabbed(0)) = tmpHash(0) Then
+					If DFMcore.DFM_Core.Functions.GetFileHash(String.Concat(Tables.Design.DesignPath, "\", LastGrabbed(0).Trim)) = tmpHash(0) Then
 					Else
 						.DesignFormatZip = ""
 						.DesignFormatZipHASH = ""
@@ -146,6 +146,7 @@ Debug.IndentLevel = 1
                     ' and the result becomes "CANCEL".
                     If FormatChoice.lstList.Items.Count > 0 Then
                         If FormatChoice.ShowDialog() <> DialogResult.OK Then
+                            FormatChoice.Dispose()
                             Return Nothing
                         Else
                             ' Choosing a format replaces the Design bit with Viewable or
@@ -217,7 +218,7 @@ Debug.IndentLevel = 1
                                         ' between base name and extension, so "Part.dwg" becomes
                                         ' something like "Part45123.5417.dwg". A name with no dot
                                         ' makes Substring throw, which lands in the Catch below.
-                                        FI_SingleFile.MoveTo(DFMcore.DFM_Core.Functions.CombinePath(Tables.Design.DesignPath, "HASH Backups", String.Concat(FI_SingleFile.Name.Substring(0, FI_SingleFile.Name.LastIndexOf(".")), CType(Now.ToOADate(), String), FI_SingleFile.Extension), "", "", "", "", ""))
+                                        FI_SingleFile.CopyTo(DFMcore.DFM_Core.Functions.CombinePath(Tables.Design.DesignPath, "HASH Backups", String.Concat(FI_SingleFile.Name.Substring(0, FI_SingleFile.Name.LastIndexOf(".")), CType(Now.ToOADate(), String), FI_SingleFile.Extension), "", "", "", "", ""))
                                         LogLocal(String.Concat(FI_SingleFile.Name, " copied to 'HASH Backups' to avoid overwrite. [Backup-UnZip]"))
                                         FI_SingleFile.Attributes = FI_SingleFile.Attributes And Not FileAttributes.ReadOnly
                                         FI_SingleFile.Delete()
@@ -310,7 +311,7 @@ Debug.IndentLevel = 1
                 ' When Design was requested, CachedPath already holds the design result, so other
                 ' file names are not appended. Otherwise names are joined with "|", e.g. "a.pdf"
                 ' then "a.pdf|a.dwf".
-                If ((Action And GetAction.Design) <> GetAction.Design) Then
+                If ((Action And GetAction.Design) <> GetAction.Design) AndAlso ReturnValue.CachedPath <> "CANCEL" Then
                     If ReturnValue.CachedPath <> "" AndAlso ReturnValue.CachedPath.EndsWith("|") = False Then
                         ReturnValue.CachedPath &= "|"
                     End If
@@ -325,7 +326,7 @@ Debug.IndentLevel = 1
         'STEP 1.2: Download the Viewable (in the same manner, with the same restrictions, as the Printable format above - i.e. ignore the 'Status' check & 'Contractor Hidden' check for now)
         If ((Action And GetAction.Viewable) = GetAction.Viewable) AndAlso IHeavy.DefaultViewableFormatId <> "" Then
             If Me.DownloadFormat(IHeavy.DefaultViewableFormatId, IHeavy, "Download Viewable for " & IHeavy.DisplayName, Tables.Design.ViewableFormat, Tables.Design.ViewableFormatHASH, LastGrabbedFile, BytesBeforeAction, BatchMode) = True Then
-                If ((Action And GetAction.Design) <> GetAction.Design) Then
+                If ((Action And GetAction.Design) <> GetAction.Design) AndAlso ReturnValue.CachedPath <> "CANCEL" Then
                     If ReturnValue.CachedPath <> "" AndAlso ReturnValue.CachedPath.EndsWith("|") = False Then
                         ReturnValue.CachedPath &= "|"
                     End If
@@ -340,7 +341,7 @@ Debug.IndentLevel = 1
         'STEP 1.4: Download the Markup format for editing by the calling application.
         If (Action And GetAction.Markup) = GetAction.Markup AndAlso LANLAREL_Item.DefaultMarkupFormatID <> "" Then
             If Me.DownloadFormat(LANLAREL_Item.DefaultMarkupFormatID, IHeavy, "Download Markup for " & IHeavy.DisplayName, Tables.Design.MarkupFormat, Tables.Design.MarkupFormatHASH, LastGrabbedFile, BytesBeforeAction, BatchMode = True) = True Then
-                If ((Action And GetAction.Design) <> GetAction.Design) Then
+                If ((Action And GetAction.Design) <> GetAction.Design) AndAlso ReturnValue.CachedPath <> "CANCEL" Then
                     If ReturnValue.CachedPath <> "" AndAlso ReturnValue.CachedPath.EndsWith("|") = False Then
                         ReturnValue.CachedPath &= "|"
                     End If
