@@ -19,7 +19,12 @@
     Public Sub Add(ByVal oRow As LANLAREL_LibraryRow)
         If bNotLoaded = True Then LoadLibraries()
         Me.InnerList.Add(oRow)
-        SaveLibraries()
+        Try
+            SaveLibraries()
+        Catch
+            Me.InnerList.RemoveAt(Me.InnerList.Count - 1)
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
