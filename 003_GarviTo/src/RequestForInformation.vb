@@ -726,9 +726,6 @@ Public Class RequestForInformation
         Dim sLines() As String
         Dim sContent As String = ""
 
-        ' The target file is opened and truncated here, before any content is built.
-        Dim oWriter As New System.IO.StreamWriter(sRFIPath, False)
-
         Dim oAttribute As PelnoRa.DORVODOR_LANLAREL_Attribute_2
         Dim oLinkInfo As PelnoRa.DORVODOR_LANLAREL_LinkInfo
         Dim sProjectName As String = ""
@@ -787,7 +784,7 @@ Public Class RequestForInformation
         ' Every field value passes through EncodeHtmlText, while fixed labels are written as they
         ' are.
         sbTemp = sbTemp.Append("<title>LANLAREL Request for Information " & EncodeHtmlText(Number) & "</title>" & vbCrLf)
-        sbTemp = sbTemp.Append("<meta http-equiv=`Content-Type` content=`text/html; charset=iso-8859-1`>" & vbCrLf)
+        sbTemp = sbTemp.Append("<meta http-equiv=`Content-Type` content=`text/html; charset=utf-8`>" & vbCrLf)
         sbTemp = sbTemp.Append("<style type=`text/css`>" & vbCrLf)
         sbTemp = sbTemp.Append(".bodyText {" & vbCrLf)
         sbTemp = sbTemp.Append("	font-family: Arial, Helvetica, sans-serif;" & vbCrLf)
@@ -1062,8 +1059,13 @@ Public Class RequestForInformation
         ' turned their backticks into &#96;. Any value appended without that encoding would have
         ' its backticks rewritten as well.
         sContent = sContent.Replace("`", Chr(34))
-        oWriter.Write(sContent)
-        oWriter.Close()
+        ' The target file is opened and truncated only once the content has been built.
+        Dim oWriter As New System.IO.StreamWriter(sRFIPath, False)
+        Try
+            oWriter.Write(sContent)
+        Finally
+            oWriter.Close()
+        End Try
 
     End Sub
 
@@ -1600,8 +1602,8 @@ Public Class RequestForInformation
         For iCounter = 1 To Links.Count
 
             oRow = oDS.Tables("Links").NewRow()
-            ' Design_ID is written from ItemGUID, and LoadRFIXML does not read it back.
-            oRow.Item("Design_ID") = ItemGUID
+            ' Design_ID is written from the saved row's ItemGUID, and LoadRFIXML does not read it back.
+            oRow.Item("Design_ID") = oDS.Tables("RequestForInformation").Rows(0).Item("ItemGUID")
             oRow.Item("ID") = Links.Row(iCounter).ID
             oRow.Item("LinkType") = Links.Row(iCounter).LinkType
             oRow.Item("LoadingObjectID") = Links.Row(iCounter).LoadingObjectID
