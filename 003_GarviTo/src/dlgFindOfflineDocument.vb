@@ -495,6 +495,7 @@ Public Class dlgFindOfflineDocument
             Next
 
             Me.tvwFind.EndSort()
+            oReg.Close()
         End If
 
     End Sub
@@ -531,8 +532,12 @@ Public Class dlgFindOfflineDocument
         ' entries behind.
         Using oClientReg As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\\VB and VBA Program Settings\\Garvador DFM\\DFM_LooseFileClient", True)
             'Delete the FindDialogTree key if it exists
-            If oClientReg IsNot Nothing AndAlso oClientReg.OpenSubKey("FindDialogTree") IsNot Nothing Then
-                oClientReg.DeleteSubKey("FindDialogTree")
+            If oClientReg IsNot Nothing Then
+                Dim oTreeReg As Microsoft.Win32.RegistryKey = oClientReg.OpenSubKey("FindDialogTree")
+                If oTreeReg IsNot Nothing Then
+                    oTreeReg.Close()
+                    oClientReg.DeleteSubKey("FindDialogTree")
+                End If
             End If
         End Using
 
@@ -542,6 +547,7 @@ Public Class dlgFindOfflineDocument
             ' Stores text such as "Document|Ascending", which LoadColumnSortOrder splits on "|".
             oReg.SetValue(i.ToString(), oSortCol.Caption & "|" & oSortCol.SortOrder.ToString)
         Next
+        oReg.Close()
     End Sub
 
 
