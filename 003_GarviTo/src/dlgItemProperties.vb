@@ -53,7 +53,7 @@ Public Class dlgItemProperties
     Private Sub dlgItemProperties_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim n, ofmNode, ofNode, ocNode As TreeListNode
         Dim nlItem As PelnoRa.DORVODOR_LANLAREL_LinkList
-        Dim iColWidth As Integer = 0
+        Dim iColWidth As Long = 0
         Dim AttItem As PelnoRa.DORVODOR_LANLAREL_Attribute
         Dim ComponentAttItem As PelnoRa.DORVODOR_LANLAREL_Attribute
         Dim linkinfo As PelnoRa.DORVODOR_LANLAREL_LinkInfo
@@ -156,7 +156,7 @@ Public Class dlgItemProperties
                 For Each oItemInfo As PelnoRa.DORVODOR_LANLAREL_ItemInfo In oItemList
                     ' "»" marks the row for the version this dialog shows. The marker column is
                     ' drawn red and large and is fixed at 7 pixels wide after loading.
-                    If oItemInfo.ID = oHeavyItem.ID Then sMarker = "»" Else sMarker = ""
+                    If Not oHeavyItem Is Nothing AndAlso oItemInfo.ID = oHeavyItem.ID Then sMarker = "»" Else sMarker = ""
                     sSummary = ""
                     ' Each date line ends in vbCrLf and goes into the Preview column, which shows
                     ' below the row. Example: a version with only a create date gets "Create Date:
@@ -292,7 +292,7 @@ Public Class dlgItemProperties
                                     Else
                                         tvwFormats.AppendNode(New Object() {ComponentAttItem.DisplayName, ComponentAttItem.Value}, n.Id)
                                     End If
-                                    If ComponentAttItem.ID = "DFM_ATTR003" Then iColWidth += CInt(ComponentAttItem.Value)
+                                    If ComponentAttItem.ID = "DFM_ATTR003" AndAlso IsNumeric(ComponentAttItem.Value) Then iColWidth += CLng(ComponentAttItem.Value)
                                 Next
                             End If
                         Next
@@ -752,7 +752,7 @@ Public Class dlgItemProperties
             ' for the version this dialog already shows, because it would open the same item
             ' again. It stays visible when Prompt For GUID is on, since the user may then type a
             ' different ID.
-            If CType(oHitInfoItem.Node.GetValue(6), String) = oHeavyItem.ID AndAlso Not cmnuPromptForGUID.Checked Then
+            If Not oHeavyItem Is Nothing AndAlso CType(oHitInfoItem.Node.GetValue(6), String) = oHeavyItem.ID AndAlso Not cmnuPromptForGUID.Checked Then
                 cmnuProperties.Visible = False
             Else
                 cmnuProperties.Visible = True
@@ -1017,6 +1017,7 @@ Public Class dlgItemProperties
 
                 Try
                     'Get the item.
+                    oHeavyItem = Nothing
                     oHeavyItem = oParent.Remote.GetItemDetails(sItemCode)
                     ' The full version list is passed along so that the child dialog can fill its
                     ' own Versions tab and mark its current row.
@@ -1330,6 +1331,7 @@ Public Class dlgItemProperties
                                 DFMcore.DFM_Core.Functions.ShowMessage("Server Error", "Cannot Load Audit Log for " & oFolderItem3.DisplayName, oParent.DFMex.FormatMessage(exx.Message), exx.ToString, True, 0, False)
                             End Try
 
+                            If oTransactions Is Nothing Then Exit Try
                             tvwTransactions.BeginUnboundLoad()
                             For Each oTLEntry As PelnoRa.DORVODOR_LANLAREL_AuditLogEntry In oTransactions
                                 tvwTransactions.AppendNode(New Object() {oTLEntry.EntityDisplayName, _
@@ -1387,6 +1389,7 @@ Public Class dlgItemProperties
                                 DFMcore.DFM_Core.Functions.ShowMessage("Server Error", "Cannot Load Access Log for " & oFolderItem3.DisplayName, oParent.DFMex.FormatMessage(exx.Message), Now.ToString & vbCrLf & exx.ToString, True, 0, True)
                             End Try
 
+                            If AccessLog Is Nothing Then Exit Try
                             tvwAccess.BeginUnboundLoad()
                             ' The rows come from the table named "Table" in the returned DataSet.
                             ' The six values follow the Access columns: User, Date / Time, Action,
@@ -1447,6 +1450,7 @@ Public Class dlgItemProperties
                                 DFMcore.DFM_Core.Functions.ShowMessage("Server Error", "Cannot Load Audit Log for " & oFolderItem3.DisplayName, oParent.DFMex.FormatMessage(exx.Message), Now.ToString & vbCrLf & exx.ToString, True, 0, True)
                             End Try
 
+                            If History Is Nothing Then Exit Try
                             tvwHistory.BeginUnboundLoad()
                             ' The eleven values follow the History columns in order, ending with
                             ' the two hidden status integers used for colouring.
