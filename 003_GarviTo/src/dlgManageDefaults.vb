@@ -101,6 +101,10 @@ Public Class dlgManageDefaults
                 DFM_Settings.AutoExpandFolders = chkAutoExpandFolders.Checked
             End If
 
+            If chkShowAllDocuments.Checked <> DFM_Settings.ShowAllDocuments Then
+                DFM_Settings.ShowAllDocuments = chkShowAllDocuments.Checked
+            End If
+
             'If the revise setting does not match the revise checkbox state, set it
             If chkRevise.Checked <> DFM_Settings.cMenuShowRevise Then
                 DFM_Settings.cMenuShowRevise = chkRevise.Checked
@@ -129,6 +133,10 @@ Public Class dlgManageDefaults
             If chkView.Checked <> DFM_Settings.cMenuShowView Then
                 DFM_Settings.cMenuShowView = chkView.Checked
             End If
+        End If
+
+        If cboThumbnailSize.SelectedItem IsNot Nothing AndAlso cboThumbnailSize.SelectedItem.ToString <> DFM_Settings.ThumbnailSize().ToString Then
+            DFM_Settings.ThumbnailSize = cboThumbnailSize.SelectedItem.ToString
         End If
 
         If cboViewableAction.SelectedItem.ToString <> DFM_Settings.ViewAction().ToString Then
@@ -160,7 +168,9 @@ Public Class dlgManageDefaults
         End If
 
         Dim iMaxErrors As Integer
-        If Integer.TryParse(cboErrorAbortLevel.SelectedItem.ToString, iMaxErrors) Then
+        If cboErrorAbortLevel.SelectedItem Is Nothing Then
+            ' Nothing is selected, so the stored value is kept.
+        ElseIf Integer.TryParse(cboErrorAbortLevel.SelectedItem.ToString, iMaxErrors) Then
             If iMaxErrors <> DFM_Settings.MaxErrors Then
                 DFM_Settings.MaxErrors = iMaxErrors
             End If
