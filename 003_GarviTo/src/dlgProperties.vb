@@ -12,7 +12,7 @@ Public Class dlgProperties
 
     Private myTabRect As RectangleF
     Private myTabArea As RectangleF
-    Private colData As Collection
+    Private colData As New Collection
     Private iPixelsColumn1 As Integer
     Private iPixelsColumn2 As Integer
 
@@ -114,7 +114,7 @@ Public Class dlgProperties
             End If
         Next
 
-        g.Dispose()
+        g = Nothing
         bkPen.Dispose()
         brhTabBack.Dispose()
         brhTabRect.Dispose()
