@@ -70,7 +70,13 @@ Public Class dlgRequestForInformation
     m_RFI.Comments = txtComments.Text
 
     'Generate an RFI number and save the RFI
-    m_RFI.AuthorRFINumber = "RFI " & Now.ToString("M-d-yyyy Hmm")
+    Dim rfiBase As String = "RFI " & Now.ToString("M-d-yyyy Hmm")
+    m_RFI.AuthorRFINumber = rfiBase
+    Dim rfiCopy As Integer = 1
+    While System.IO.File.Exists(m_RFI.DFM.DFMStoragePath & "\RFI\" & m_RFI.AuthorRFINumber & ".xml")
+      rfiCopy += 1
+      m_RFI.AuthorRFINumber = rfiBase & "-" & rfiCopy
+    End While
 
     ' The RFI folder is created on first save. The file name is the RFI number plus ".xml".
     If Not System.IO.Directory.Exists(m_RFI.DFM.DFMStoragePath & "\RFI") Then _
