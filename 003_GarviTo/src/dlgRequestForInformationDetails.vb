@@ -161,10 +161,10 @@ Public Class dlgRequestForInformationDetails
         m_RFI.Answer = txtAnswer.Text
         m_RFI.Suggestion = txtSuggestion.Text
         m_RFI.Comments = txtComments.Text
-        ' The author number doubles as the draft file name, and the "RFI " prefix makes every
-        ' draft match the "RFI*.xml" filter of Open. A blank box gets a name from the clock, where
-        ' 14:05 ends in "1405". The box itself is not updated, so later saves with it still blank
-        ' make new files.
+        ' The author number, less the characters a file name cannot hold, doubles as the draft
+        ' file name, and the "RFI " prefix makes every draft match the "RFI*.xml" filter of Open.
+        ' A blank box gets a name from the clock, where 14:05 ends in "1405". The box itself is not
+        ' updated, so later saves with it still blank make new files.
         If m_RFI.AuthorRFINumber = "" Then
             m_RFI.AuthorRFINumber = "RFI " & Now.ToString("M-d-yyyy Hmm")
         ElseIf Not m_RFI.AuthorRFINumber.StartsWith("RFI ") Then
@@ -173,7 +173,9 @@ Public Class dlgRequestForInformationDetails
         If Not System.IO.Directory.Exists(m_RFI.DFM.DFMStoragePath() & "\RFI") Then
             System.IO.Directory.CreateDirectory(m_RFI.DFM.DFMStoragePath() & "\RFI")
         End If
-        m_RFI.SaveRFIXML(m_RFI.DFM.DFMStoragePath() & "\RFI\" & m_RFI.AuthorRFINumber & ".xml")
+        Dim sDraftName As String = m_RFI.AuthorRFINumber
+        Call DFM_Core.Functions.RemoveIllegalCharacters(sDraftName)
+        m_RFI.SaveRFIXML(m_RFI.DFM.DFMStoragePath() & "\RFI\" & sDraftName & ".xml")
     End Sub
 
     Private Sub btnSubmit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
@@ -429,10 +431,13 @@ Public Class dlgRequestForInformationDetails
                 End If
 
                 ' Drafts are saved under AuthorRFINumber with the "RFI " prefix added by Save. A
-                ' draft reopened through Open shows that prefixed value, so this path matches the
+                ' draft name is built here the same way Save builds it, so this path matches the
                 ' file it came from.
-                If System.IO.File.Exists(m_RFI.DFM.DFMStoragePath & "\RFI\" & m_RFI.AuthorRFINumber & ".xml") Then
-                    m_RFI.DFM.DeleteROFile(m_RFI.DFM.DFMStoragePath & "\RFI\" & m_RFI.AuthorRFINumber & ".xml")
+                Dim sDraftName As String = m_RFI.AuthorRFINumber
+                Call DFM_Core.Functions.RemoveIllegalCharacters(sDraftName)
+                If Not sDraftName.StartsWith("RFI ") Then sDraftName = "RFI " & sDraftName
+                If System.IO.File.Exists(m_RFI.DFM.DFMStoragePath & "\RFI\" & sDraftName & ".xml") Then
+                    m_RFI.DFM.DeleteROFile(m_RFI.DFM.DFMStoragePath & "\RFI\" & sDraftName & ".xml")
                 End If
 
             ElseIf m_Mode = FormMode.Close Then
