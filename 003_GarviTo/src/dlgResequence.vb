@@ -120,22 +120,22 @@ Partial Public Class dlgResequence
             For nCounter2 = 0 To tvwItems.Nodes.Count - 1
                 If tvwItems.Nodes(nCounter2) Is tvwItems.Selection(nCounter) Then Exit For
             Next nCounter2
-            ' Each node is found by scanning the root nodes, then moved one place earlier. A node
-            ' at index 3 goes to 2.
-            tvwItems.SetNodeIndex(tvwItems.Selection(nCounter), nCounter2 - 1)
+            ' Each node is found by scanning the root nodes, then moved one place earlier, unless it
+            ' is first or the node above is selected too. A node at index 3 goes to 2.
+            If nCounter2 > 0 AndAlso Not tvwItems.Selection.Contains(tvwItems.Nodes(nCounter2 - 1)) Then tvwItems.SetNodeIndex(tvwItems.Selection(nCounter), nCounter2 - 1)
         Next nCounter
     End Sub
 
     Private Sub MoveDown()
         Dim nCounter As Integer, nCounter2 As Integer
 
-        For nCounter = 0 To tvwItems.Selection.Count - 1
+        For nCounter = tvwItems.Selection.Count - 1 To 0 Step -1
             For nCounter2 = 0 To tvwItems.Nodes.Count - 1
                 If tvwItems.Nodes(nCounter2) Is tvwItems.Selection(nCounter) Then Exit For
             Next nCounter2
-            ' Each node is found the same way and moved one place later. A node at index 3 goes to
-            ' 4.
-            tvwItems.SetNodeIndex(tvwItems.Selection(nCounter), nCounter2 + 1)
+            ' Each node is found the same way and moved one place later, unless it is last or the
+            ' node below is selected too. A node at index 3 goes to 4.
+            If nCounter2 < tvwItems.Nodes.Count - 1 AndAlso Not tvwItems.Selection.Contains(tvwItems.Nodes(nCounter2 + 1)) Then tvwItems.SetNodeIndex(tvwItems.Selection(nCounter), nCounter2 + 1)
         Next nCounter
     End Sub
 
@@ -213,6 +213,7 @@ Partial Public Class dlgResequence
     Private Sub tvwItems_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvwItems.DragDrop
         Dim nCounter As Integer, nNodeIndex As Integer
         Dim oNodeSort() As DevExpress.XtraTreeList.Nodes.TreeListNode
+        Dim nNodeRow() As Integer
         Dim nNodeSortCounter As Integer
         Dim oHitInfoItem As DevExpress.XtraTreeList.TreeListHitInfo
         Dim oNodeDrop As DevExpress.XtraTreeList.Nodes.TreeListNode
@@ -240,17 +241,21 @@ Partial Public Class dlgResequence
 
                 ' The array grows by one slot for each dragged node.
                 ReDim Preserve oNodeSort(nNodeSortCounter)
+                ReDim Preserve nNodeRow(nNodeSortCounter)
                 oNodeSort(nNodeSortCounter) = oSourceNode
+                nNodeRow(nNodeSortCounter) = tvwItems.GetNodeIndex(oSourceNode)
                 nNodeSortCounter += 1
             Loop
-            ' Dropped nodes are placed in node Id order, whatever order they were selected in.
-            Array.Sort(oNodeSort, New CompareNodeId)
+            ' Dropped nodes are placed in their current row order, whatever order they were
+            ' selected in.
+            Array.Sort(nNodeRow, oNodeSort)
 
             For nCounter = 0 To nNodeSortCounter - 1
+                Dim nSourceIndex As Integer = tvwItems.GetNodeIndex(oNodeSort(nCounter))
                 tvwItems.SetNodeIndex(oNodeSort(nCounter), nNodeIndex)
                 ' The insert index moves past each placed node so that the next one lands after
                 ' it.
-                If nNodeIndex < oNodeSort(nCounter).Id Then nNodeIndex += 1
+                If nNodeIndex < nSourceIndex Then nNodeIndex += 1
             Next nCounter
         End If
     End Sub

@@ -386,6 +386,14 @@ Namespace DevExpress.XtraTreeList
             LayoutChanged()
         End Sub
 
+        ''' <summary>
+        ''' Position of a node among its siblings.
+        ''' </summary>
+        Public Function GetNodeIndex(ByVal node As TreeListNode) As Integer
+            If node Is Nothing OrElse node.TreeList IsNot Me Then Return -1
+            Return HolderOf(node).List.IndexOf(node)
+        End Function
+
         Public Sub ExpandAll()
             For Each oNode As TreeListNode In AllNodes()
                 If oNode.HasChildren Then oNode.Expanded = True
