@@ -197,7 +197,9 @@ Public Class dlgResequenceFolders
                     Exit For
                 End If
             Next
-            tvwFolders.SetNodeIndex(tvwFolders.Selection.Item(indexSelection), indexNode - 1)
+            If indexNode > 0 AndAlso Not tvwFolders.Selection.Contains(tvwFolders.Nodes.Item(indexNode - 1)) Then
+                tvwFolders.SetNodeIndex(tvwFolders.Selection.Item(indexSelection), indexNode - 1)
+            End If
         Next
     End Sub
 
@@ -207,13 +209,15 @@ Public Class dlgResequenceFolders
         Dim indexSelection As Integer
         Dim indexNode As Integer
 
-        For indexSelection = 0 To tvwFolders.Selection.Count - 1
+        For indexSelection = tvwFolders.Selection.Count - 1 To 0 Step -1
             For indexNode = 0 To tvwFolders.Nodes.Count - 1
                 If tvwFolders.Nodes.Item(indexNode) Is tvwFolders.Selection.Item(indexSelection) Then
                     Exit For
                 End If
             Next
-            tvwFolders.SetNodeIndex(tvwFolders.Selection.Item(indexSelection), indexNode + 1)
+            If indexNode < tvwFolders.Nodes.Count - 1 AndAlso Not tvwFolders.Selection.Contains(tvwFolders.Nodes.Item(indexNode + 1)) Then
+                tvwFolders.SetNodeIndex(tvwFolders.Selection.Item(indexSelection), indexNode + 1)
+            End If
         Next
     End Sub
 
@@ -290,6 +294,8 @@ Public Class dlgResequenceFolders
         Dim indexPosition As Integer
         Dim selectionSource As DevExpress.XtraTreeList.TreeListMultiSelection
         Dim arrayNode() As DevExpress.XtraTreeList.Nodes.TreeListNode
+        Dim arrayRow() As Integer
+        Dim rowNode As Integer
         Dim index As Integer
         Dim countNode As Integer
 
@@ -311,20 +317,23 @@ Public Class dlgResequenceFolders
             countNode = 0
             For Each nodeVictim In selectionSource
                 ReDim Preserve arrayNode(countNode)
+                ReDim Preserve arrayRow(countNode)
                 arrayNode(countNode) = nodeVictim
+                arrayRow(countNode) = tvwFolders.GetNodeIndex(nodeVictim)
                 countNode = countNode + 1
             Next
 
-            'Sort the array based on .ID
-            Array.Sort(arrayNode, New CompareNodeId())
+            'Sort the array based on the current row
+            Array.Sort(arrayRow, arrayNode)
 
             'Drag the nodes to the target location
             For index = 0 To countNode - 1
                 ' Each dropped node goes to the running target index. The index moves on only
-                ' while it is below the node's Id, which decides whether later nodes stack under
-                ' earlier ones.
+                ' while it is below the node's row before the move, which decides whether later
+                ' nodes stack under earlier ones.
+                rowNode = tvwFolders.GetNodeIndex(arrayNode(index))
                 tvwFolders.SetNodeIndex(arrayNode(index), indexPosition)
-                If indexPosition < arrayNode(index).Id Then
+                If indexPosition < rowNode Then
                     indexPosition = indexPosition + 1
                 End If
             Next
