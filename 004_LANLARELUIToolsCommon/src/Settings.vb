@@ -61,7 +61,7 @@ Public Class Settings
         If UserId.Length = 0 Then UserId = "All"
         ' The XPath comparison on id is exact and case-sensitive, so "all" and "All" are different
         ' users. The same holds for the application, form and setting names matched below.
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
@@ -69,11 +69,11 @@ Public Class Settings
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
             ' The query finds the node just appended, since no user with this id matched before.
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -82,26 +82,26 @@ Public Class Settings
             xmlRoot.AppendChild(xmlNode)
             ' xmlRoot moves down to the application node, so the form lookup below is scoped to
             ' this application only.
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         ' SettingName is not defaulted to "All". An empty name is stored and matched as name="".
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -138,43 +138,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -201,43 +201,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -264,43 +264,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -329,44 +329,44 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
 
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -393,43 +393,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -461,43 +461,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -538,43 +538,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -600,43 +600,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -664,43 +664,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -728,43 +728,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -793,43 +793,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -864,43 +864,43 @@ Public Class Settings
         GetSettingsFile(xmlSettingsDoc)
 
         If UserId.Length = 0 Then UserId = "All"
-        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+        Dim xmlRoot As XmlNode = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         If xmlRoot Is Nothing Then
             Dim xmlUser As XmlNode = xmlSettingsDoc.CreateElement("user")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("id")
             xmlAttrib.Value = UserId
             xmlUser.Attributes.Append(xmlAttrib)
             xmlSettingsDoc.DocumentElement.AppendChild(xmlUser)
-            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id='" & UserId & "']")
+            xmlRoot = xmlSettingsDoc.DocumentElement.SelectSingleNode("user[@id=" & XPathLiteral(UserId) & "]")
         End If
 
         If ApplicationName.Length = 0 Then ApplicationName = "All"
-        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+        Dim xmlNode As XmlNode = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("application")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = ApplicationName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("application[@name='" & ApplicationName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("application[@name=" & XPathLiteral(ApplicationName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
         If FormName.Length = 0 Then FormName = "All"
-        xmlNode = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("form")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
             xmlAttrib.Value = FormName
             xmlNode.Attributes.Append(xmlAttrib)
             xmlRoot.AppendChild(xmlNode)
-            xmlRoot = xmlRoot.SelectSingleNode("form[@name='" & FormName & "']")
+            xmlRoot = xmlRoot.SelectSingleNode("form[@name=" & XPathLiteral(FormName) & "]")
         Else
             xmlRoot = xmlNode
         End If
 
-        xmlNode = xmlRoot.SelectSingleNode("setting[@name='" & SettingName & "']")
+        xmlNode = xmlRoot.SelectSingleNode("setting[@name=" & XPathLiteral(SettingName) & "]")
         If xmlNode Is Nothing Then
             xmlNode = xmlSettingsDoc.CreateElement("setting")
             Dim xmlAttrib As XmlAttribute = xmlSettingsDoc.CreateAttribute("name")
@@ -927,11 +927,20 @@ Public Class Settings
 
 #Region " Private funcions"
 
+    ''' <summary>
+    ''' Returns the value as an XPath string literal, quoted so that any apostrophe or double quote
+    ''' it holds is matched as text.
+    ''' </summary>
+    Private Shared Function XPathLiteral(ByVal Value As String) As String
+        If String.IsNullOrEmpty(Value) OrElse Value.IndexOf("'"c) < 0 Then Return "'" & Value & "'"
+        If Value.IndexOf(""""c) < 0 Then Return """" & Value & """"
+        Return "concat('" & Value.Replace("'", "',""'"",'") & "')"
+    End Function
 
     ''' <summary>
-    ''' Always hands back a loaded document with the LANLARELApplicationSettings root. The document is
+    ''' Hands back a loaded document with the LANLARELApplicationSettings root. The document is
     ''' created inside this method and returned through the ByRef parameter. A missing file is
-    ''' created, and an unreadable one is replaced.
+    ''' created, and an existing file that cannot be loaded is left as it is and the error is passed on.
     ''' </summary>
     Private Shared Sub GetSettingsFile(ByRef xmlSettingsDoc As XmlDocument)
         Try
@@ -951,9 +960,10 @@ Public Class Settings
             End If
         Catch ex As Exception
             ' Any failure while loading, such as malformed XML or an unreadable file, lands here.
-            ' The existing file is then overwritten with the empty skeleton, so every stored
-            ' setting for every user is lost. If the earlier Save is what failed, this Save is not
-            ' guarded, and its exception reaches the caller.
+            ' An existing file is then left untouched and the exception reaches the caller. If the
+            ' earlier Save is what failed, this Save is not guarded, and its exception reaches the
+            ' caller.
+            If System.IO.File.Exists(_LANLARELSettingsFile) Then Throw
             xmlSettingsDoc.LoadXml("<LANLARELApplicationSettings><user id='All'><application name='All'><form name='All'></form></application></user></LANLARELApplicationSettings>")
             xmlSettingsDoc.Save(_LANLARELSettingsFile)
         End Try
