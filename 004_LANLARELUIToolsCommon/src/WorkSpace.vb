@@ -153,9 +153,9 @@ Public Class WorkSpace
 #Region " Services "
     Public Shared Function GetTempWorkspaceDirectory() As String
       Dim strDir As String = String.Empty
-      ' One subfolder per call, named by DateTime.Now.Ticks. Two calls that read the same Ticks
-      ' value return the same folder.
-      strDir = Path.Combine(GetRootTempDirectory, DateTime.Now.Ticks.ToString)
+      ' One subfolder per call, named by DateTime.Now.Ticks plus a Guid, so two calls that read
+      ' the same Ticks value still get different folders.
+      strDir = Path.Combine(GetRootTempDirectory, DateTime.Now.Ticks.ToString & "_" & Guid.NewGuid().ToString("N"))
       If (Not Directory.Exists(strDir)) Then
         Directory.CreateDirectory(strDir)
       End If
