@@ -15,6 +15,9 @@ Public Class DORVODOR_LANLAREL_CompanyList
   Public Sub Remove(ByVal oRow As DORVODOR_LANLAREL_ProductInfo)
     MyBase.InnerList.Remove(oRow)
   End Sub
+  Public Sub Remove(ByVal oRow As DORVODOR_LANLAREL_CompanyInfo)
+    MyBase.InnerList.Remove(oRow)
+  End Sub
   Public Sub Remove(ByVal iIndex As Integer)
     MyBase.InnerList.RemoveAt(iIndex)
   End Sub
