@@ -909,7 +909,11 @@ Public Class DORVODOR_Manifest
             sHTML &= "    <TD><CENTER>" & System.Net.WebUtility.HtmlEncode(Me.ViewableFiles(i).Sheet_Number) & "</CENTER></TD>" & vbCrLf
             sHTML &= "    <TD>" & System.Net.WebUtility.HtmlEncode(Me.ViewableFiles(i).Sheet_Description) & "&nbsp</TD>" & vbCrLf
             sHTML &= "    <TD><CENTER><A TARGET='_blank' HREF='" & System.Net.WebUtility.HtmlEncode(Me.ViewableFiles(i).FileName) & "'>Sheet&nbsp" & System.Net.WebUtility.HtmlEncode(Me.ViewableFiles(i).Sheet_Number) & "</A></CENTER></TD>" & vbCrLf
-            sHTML &= "    <TD><CENTER><A TARGET='_blank' HREF='" & System.Net.WebUtility.HtmlEncode(Me.PrintableFiles(i).FileName) & "'>Sheet&nbsp" & System.Net.WebUtility.HtmlEncode(Me.ViewableFiles(i).Sheet_Number) & "</A></CENTER></TD>" & vbCrLf
+            If i <= Me.PrintableFiles.Count Then
+                sHTML &= "    <TD><CENTER><A TARGET='_blank' HREF='" & System.Net.WebUtility.HtmlEncode(Me.PrintableFiles(i).FileName) & "'>Sheet&nbsp" & System.Net.WebUtility.HtmlEncode(Me.ViewableFiles(i).Sheet_Number) & "</A></CENTER></TD>" & vbCrLf
+            Else
+                sHTML &= "    <TD>&nbsp</TD>" & vbCrLf
+            End If
             sHTML &= "  </TR>" & vbCrLf
         Next
 
