@@ -60,10 +60,10 @@
     End Enum
     Private mintColorMode As ColorModeEnum = ColorModeEnum.Grey
     ''' <summary>
-    ''' The 1 matches Grey, the field's initial value. Keep them in step so the designer omits the
+    ''' The default Grey matches the field's initial value. Keep them in step so the designer omits the
     ''' property when it is unchanged.
     ''' </summary>
-    <System.ComponentModel.DefaultValue(1)> Public Property ColorMode() As ColorModeEnum
+    <System.ComponentModel.DefaultValue(GetType(ColorModeEnum), "Grey")> Public Property ColorMode() As ColorModeEnum
         Get
             Return mintColorMode
         End Get
@@ -193,6 +193,8 @@
         End If
 
         e.Graphics.DrawString(Me.Text, Me.Font, brushText, rect, sfoText)
+        brushText.Dispose()
+        sfoText.Dispose()
 
         'If has focus paint dots around text (offset button size to show)
         If mblnHasFocus = True Then
@@ -201,6 +203,7 @@
             ' The insets are 9 left, 3 top, 9 right and 4 bottom. At 90 by 21 this gives a 72 by
             ' 14 rectangle at (9, 3).
             e.Graphics.DrawRectangle(pen, 9, 3, Me.Width - 9 - 9, Me.Height - 3 - 4)
+            pen.Dispose()
         End If
 
     End Sub
