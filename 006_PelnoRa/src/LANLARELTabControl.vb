@@ -55,14 +55,14 @@ Public Class LANLARELTabControl
         sfoText.Alignment = StringAlignment.Center
         sfoText.LineAlignment = StringAlignment.Center
 
-        ' This matches only when the state is exactly Selected. A state that combines Selected
-        ' with other flags takes the grey branch.
-        If e.State = DrawItemState.Selected Then
+        ' This matches whenever the state includes Selected, even combined with other flags
+        ' such as Focus.
+        If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
             'Draw the tab background using the selected image name tab
             e.Graphics.DrawImage(picBlueTab.Image, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
             'create font for when tab selected 
             fonText = New Font(Me.Font, FontStyle.Bold)
-        Else    ' Not e.State = DrawItemState.Selected 
+        Else    ' State does not include DrawItemState.Selected
             'Draw the tab background using the gray image (for inactive tabs)
             e.Graphics.DrawImage(picGrayTab.Image, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
             'create font for when tab NOT selected 
@@ -83,12 +83,19 @@ Public Class LANLARELTabControl
                 ' the tab line begins.
                 gfxTabBack.DrawImage(Me.picBackground.Image, New RectangleF(e.Bounds.X + e.Bounds.Width + 2, 0, Me.Width * 2, 19), New RectangleF(0, 0, 100, 19), GraphicsUnit.Pixel)
             Else
-                gfxTabBack.FillRectangle(New SolidBrush(Me.LANLARELBackColor), New RectangleF(e.Bounds.X + e.Bounds.Width + 2, 0, Me.Width * 2, 19))
+                Using brushBack As New SolidBrush(Me.LANLARELBackColor)
+                    gfxTabBack.FillRectangle(brushBack, New RectangleF(e.Bounds.X + e.Bounds.Width + 2, 0, Me.Width * 2, 19))
+                End Using
             End If
         End If
 
         'now add tabline
         gfxTabBack.DrawImage(picTabLine.Image, New RectangleF(0, 19, Me.Width, 3))
+
+        gfxTabBack.Dispose()
+        fonText.Dispose()
+        sfoText.Dispose()
+        brushText.Dispose()
 
     End Sub
 End Class
