@@ -568,7 +568,7 @@ Partial Public NotInheritable Class DFM_Loose
             End If
         End While
 
-        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") = True AndAlso SourceFile.Length > 4294967295L Then
+        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") = True AndAlso Not TargetDrive.DriveFormat.ToUpper.Contains("EXFAT") AndAlso SourceFile.Length > 4294967295L Then
             Functions.ShowAlert(SourceFile.Name & " is too large to fit on drive " & TargetDrive.Name & " because FAT drives have a maximum file size of 4GB.", "File too large.", "OK", "", "", 1, 0, False)
             Return False
         End If
@@ -600,7 +600,7 @@ Partial Public NotInheritable Class DFM_Loose
             End If
         End While
 
-        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") = True AndAlso SourceSize > 4294967295L Then
+        If TargetDrive.DriveFormat.ToUpper.Contains("FAT") = True AndAlso Not TargetDrive.DriveFormat.ToUpper.Contains("EXFAT") AndAlso SourceSize > 4294967295L Then
             Functions.ShowAlert("The file is too large to fit on drive " & TargetDrive.Name & " because FAT drives have a maximum file size of 4GB.", "File too large.", "OK", "", "", 1, 0, False)
             Return False
         End If
