@@ -706,6 +706,7 @@ FuncExit:
         Catch ex As Exception
             sResponse = ""
         Finally
+            wcl.Dispose()
             wcl = Nothing
         End Try
         Return sResponse
