@@ -105,7 +105,8 @@ Public Class DFM_TablesFolderTree
 	End Property
 
 	Public Sub Remove(ByVal sChildFolderID As String)
-		dtFolderTree.Rows.Remove(ItemAsDataRow(sChildFolderID))
+		Dim oFoundDrow As DataRow = ItemAsDataRow(sChildFolderID)
+		If Not oFoundDrow Is Nothing Then dtFolderTree.Rows.Remove(oFoundDrow)
 	End Sub
 
 	''' <summary>
