@@ -235,6 +235,9 @@ Public Class MainWindowSyncRfiTests
         Assert.Null(Search("NoSuchDrawing"))
         ' the search ran, and found nothing
         Assert.Equal("No matches found.", sFirstRow)
+        ' brackets and an asterisk in the name are searched for as they are
+        Assert.Null(Search("Index [A*]"))
+        Assert.Equal("No matches found.", sFirstRow)
     End Sub
 
     Private sShown As String = ""
