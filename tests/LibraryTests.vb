@@ -30,6 +30,32 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub Settings_NameWithApostropheIsReadBack()
+        LANLAREL.UITools.Common.Settings.SaveSetting("O'Brien", "App", "frmTest", "Last ""Job's"" Name", "Beam")
+        Dim sValue As String = ""
+        LANLAREL.UITools.Common.Settings.GetSetting("O'Brien", "App", "frmTest", "Last ""Job's"" Name", sValue)
+        Assert.Equal("Beam", sValue)
+    End Sub
+
+    <Fact>
+    Public Sub Settings_UnreadableFileIsKept()
+        LANLAREL.UITools.Common.Settings.SaveSetting("tester", "App", "frmTest", "Height", 480)
+        Dim sFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Garvador Systems", "LANLAREL", "Settings.xml")
+        Dim sSaved As String = File.ReadAllText(sFile)
+        ' A file caught half written.
+        File.WriteAllText(sFile, sSaved.Substring(0, sSaved.Length \ 2))
+        Dim iHeight As Integer
+        Try
+            Assert.ThrowsAny(Of Exception)(Sub() LANLAREL.UITools.Common.Settings.GetSetting("tester", "App", "frmTest", "Height", iHeight))
+            Assert.Equal(sSaved.Substring(0, sSaved.Length \ 2), File.ReadAllText(sFile))
+        Finally
+            File.WriteAllText(sFile, sSaved)
+        End Try
+        LANLAREL.UITools.Common.Settings.GetSetting("tester", "App", "frmTest", "Height", iHeight)
+        Assert.Equal(480, iHeight)
+    End Sub
+
+    <Fact>
     Public Sub URL_PDM_BuildsLinkFromIds()
         Dim oURL As New LANLAREL.UITools.Common.URL_PDM
         oURL.PortalID = "P1"
