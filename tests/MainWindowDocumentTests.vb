@@ -222,6 +222,19 @@ Public Class MainWindowDocumentTests
     End Sub
 
     <Fact>
+    Public Sub DragOntoTheEmptyAreaOfTheFolders_IsIgnored()
+        oWindow.Run(Sub()
+                        Dim tvwFolders As TreeList = Tree(oMain, "tvwFolders")
+                        Dim sID As String = Paste(NewFile("Nut.txt", "nut")).GetValue("Item_Object").ID
+                        ' below the last folder row: no node under the cursor
+                        Dim oPoint As Point = tvwFolders.PointToScreen(New Point(tvwFolders.Width \ 2, tvwFolders.Height - 4))
+                        Assert.Null(tvwFolders.CalcHitInfo(tvwFolders.PointToClient(oPoint)).Node)
+                        Dim oData As New DataObject(New LANLAREL.UITools.Common.DragNDrop.Items(New List(Of String) From {sID}))
+                        GetType(Control).GetMethod("OnDragDrop", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tvwFolders, New Object() {New DragEventArgs(oData, 0, oPoint.X, oPoint.Y, DragDropEffects.Copy, DragDropEffects.Copy)})
+                    End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Link_OfTwoImages_ChecksInTheirCombinedTIFF_LinkedToThePickedDocument()
         Dim oQuestion As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oWindow.AddDocument("Question.png")
         oWindow.RightClick(oWindow.AddDocument("Answer.png").ID)
