@@ -173,6 +173,21 @@ Public Class MainWindowDocumentTests
     End Sub
 
     <Fact>
+    Public Sub Open_AfterTheLocalCopyWasChanged_KeepsTheChangeInHashBackups()
+        oWindow.Run(Sub()
+                        RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Keel.txt", "keel")))
+                        Click(oMain, "cmnuOpen")
+                        Dim sLocal As String = Directory.GetFiles(oWindow.DFM.Settings.Core.DesignSpacePath, "Keel.txt", SearchOption.AllDirectories).Single()
+                        File.SetAttributes(sLocal, FileAttributes.Normal)
+                        File.WriteAllText(sLocal, "my change")
+                        RightClick(Tree(oMain, "tvwItems"), ItemNode("Keel.txt"))
+                        Click(oMain, "cmnuOpen")
+                        Assert.Equal("keel", DesignFile("Keel.txt"))
+                        Assert.Equal("my change", File.ReadAllText(Directory.GetFiles(Path.Combine(Path.GetDirectoryName(sLocal), "HASH Backups")).Single()))
+                    End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DoubleClick_ViewsTheDesignFormat()
         oWindow.Run(Sub()
                         RightClick(Tree(oMain, "tvwItems"), Paste(NewFile("Pier.txt", "pier")))
