@@ -109,6 +109,24 @@ Public Class GarviToTests
     End Sub
 
     <Fact>
+    Public Sub LibraryCache_AfterARefusedDuplicate_StillSavesTheNextLibrary()
+        Dim oDFM As GarviTo.DFM_Loose = NewLoose()
+        Dim oLibrary As New GarviTo.LANLAREL_LibraryRow
+        oLibrary.LibraryID = "LIB-1"
+        oDFM.LibraryCache.Add(oLibrary)
+        Dim oSameInOtherCase As New GarviTo.LANLAREL_LibraryRow
+        oSameInOtherCase.LibraryID = "lib-1"
+        Assert.ThrowsAny(Of Exception)(Sub() oDFM.LibraryCache.Add(oSameInOtherCase))
+
+        Dim oNext As New GarviTo.LANLAREL_LibraryRow
+        oNext.LibraryID = "LIB-2"
+        oDFM.LibraryCache.Add(oNext)
+        Dim oOther As New GarviTo.DFM_Loose
+        oOther.Settings.Core.DesignSpacePath = oDFM.Settings.Core.DesignSpacePath
+        Assert.True(oOther.LibraryCache.Contains("LIB-2"))
+    End Sub
+
+    <Fact>
     Public Sub CreateMultiPageTIF_WritesTheFramesAsPagesOfABilevelTiff()
         Dim oDFM As GarviTo.DFM_Loose = NewLoose()
         Dim sFolder As String = oServer.NewFolder()
