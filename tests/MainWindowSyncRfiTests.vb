@@ -77,6 +77,10 @@ Public Class MainWindowSyncRfiTests
 
         Assert.Contains(oMain.Dialogs, Function(s) s.Contains("The RFI has been saved locally."))
         Assert.Contains(RFIDrafts().Select(AddressOf File.ReadAllText), Function(s) s.Contains("Beam size") AndAlso s.Contains(oDrawing.ID))
+        ' the draft's link rows point at the draft's own request row
+        Dim oDraft As New System.Data.DataSet
+        oDraft.ReadXml(RFIDrafts().Single(Function(f) File.ReadAllText(f).Contains(oDrawing.ID)))
+        Assert.Equal(oDraft.Tables("RequestForInformation").Rows(0)("ItemGUID"), oDraft.Tables("Links").Rows(0)("Design_ID"))
     End Sub
 
     <Fact>
