@@ -234,6 +234,46 @@ Public Class GarviToTests
     End Sub
 
     <Fact>
+    Public Sub Resequence_MovesTwoRowsDownAsABlock_AndDropsThemInRowOrder()
+        Dim oItems As New PelnoRa.DORVODOR_LANLAREL_FolderItemCollection
+        For Each sName As String In New String() {"First", "Second", "Third"}
+            Dim oItem As New PelnoRa.DORVODOR_LANLAREL_FolderItem
+            oItem.ID = sName & "-ID"
+            oItem.DisplayName = sName
+            oItems.Add(oItem)
+        Next
+        Dim dlg As New GarviTo.dlgResequence
+        dlg.ItemCollection = oItems
+        dlg.Show()
+        Pump(300)
+        Dim tvw As TreeList = CType(dlg.Controls.Find("tvwItems", True)(0), TreeList)
+        Dim fOrder As Func(Of String) = Function() String.Join(",", Enumerable.Range(0, tvw.Nodes.Count).Select(Function(i) CType(tvw.Nodes(i).GetValue("Item_Object"), PelnoRa.DORVODOR_LANLAREL_FolderItem).DisplayName))
+
+        ' "First" and "Second", selected top-down, moved Down
+        tvw.Selection.Clear()
+        tvw.Selection.Add(tvw.Nodes(0))
+        tvw.Selection.Add(tvw.Nodes(1))
+        dlg.GetType().GetMethod("MoveDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(dlg, Nothing)
+        Assert.Equal("Third,First,Second", fOrder())
+
+        ' "Third" and "First" (rows 0 and 1) dropped on "Second" keep their row order
+        tvw.Selection.Clear()
+        tvw.Selection.Add(tvw.Nodes(0))
+        tvw.Selection.Add(tvw.Nodes(1))
+        Dim oTo As Point = RowPoint(tvw, tvw.Nodes(2))
+        dlg.GetType().GetMethod("tvwItems_DragDrop", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(dlg, New Object() {tvw, New DragEventArgs(New DataObject(tvw.Selection), 0, oTo.X, oTo.Y, DragDropEffects.Move, DragDropEffects.Move)})
+        Assert.Equal("Second,Third,First", fOrder())
+
+        ' the two bottom rows moved Down stay as they are
+        tvw.Selection.Clear()
+        tvw.Selection.Add(tvw.Nodes(1))
+        tvw.Selection.Add(tvw.Nodes(2))
+        dlg.GetType().GetMethod("MoveDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(dlg, Nothing)
+        Assert.Equal("Second,Third,First", fOrder())
+        dlg.Close()
+    End Sub
+
+    <Fact>
     Public Sub SelectLANLARELItem_PicksItemOfSecondLocalProject()
         Dim oDFM As GarviTo.DFM_Loose = NewLoose()
         For Each sProject As String In New String() {"1", "2"}
