@@ -37,6 +37,31 @@ Public Class GarraRioTests
     End Sub
 
     <Fact>
+    Public Sub Options_Ok_SavesShowAllDocumentsAndThumbnailSize()
+        Dim bOverride As Boolean = GarviTo.DFM_Settings.AllowServerOverride
+        Dim bShowAll As Boolean = GarviTo.DFM_Settings.ShowAllDocuments
+        Dim sThumbnail As String = GarviTo.DFM_Settings.ThumbnailSize
+        oWindow.Answers("dlgManageDefaults") = Sub(oForm)
+                                                   CType(Member(oForm, "chkAllowServerOverRide"), CheckBox).Checked = False
+                                                   CType(Member(oForm, "chkShowAllDocuments"), CheckBox).Checked = Not bShowAll
+                                                   CType(Member(oForm, "cboThumbnailSize"), ComboBox).SelectedItem = " 50%"
+                                                   Click(oForm, "btnOk")
+                                               End Sub
+        Try
+            oWindow.Run(Sub() Click(oWindow.Main, "mnuOptions"))
+
+            Assert.Equal(Not bShowAll, GarviTo.DFM_Settings.ShowAllDocuments)
+            Assert.Equal(" 50%", GarviTo.DFM_Settings.ThumbnailSize)
+        Finally
+            oWindow.Answers.Remove("dlgManageDefaults")
+            GarviTo.DFM_Settings.AllowServerOverride = False
+            GarviTo.DFM_Settings.ShowAllDocuments = bShowAll
+            GarviTo.DFM_Settings.ThumbnailSize = sThumbnail
+            GarviTo.DFM_Settings.AllowServerOverride = bOverride
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RightClickOnAnItem_SetsTheHitInfo_AndFitsTheMenu()
         Dim oForm As GarraRio.frmMain = oWindow.Main
         Dim tvwItems As DevExpress.XtraTreeList.TreeList = Tree(oForm, "tvwItems")
