@@ -84,6 +84,23 @@ Public Class MainWindowSyncRfiTests
     End Sub
 
     <Fact>
+    Public Sub CreateRFI_TwiceInAMinute_KeepsBothDrafts()
+        Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("A104.txt")
+        For Each sSubject As String In New String() {"Door width", "Door height"}
+            oMain.RightClick(oDrawing.ID)
+            oMain.Answers("dlgRequestForInformation") = Sub(f)
+                                                            CType(Member(f, "txtSubject"), TextBox).Text = sSubject
+                                                            Click(f, "btnOK")
+                                                        End Sub
+            oMain.CallHandler("cmnuCreateRFI_Click")
+        Next
+
+        Dim lstDrafts As List(Of String) = RFIDrafts().Select(AddressOf File.ReadAllText).ToList()
+        Assert.Contains(lstDrafts, Function(s) s.Contains("Door width"))
+        Assert.Contains(lstDrafts, Function(s) s.Contains("Door height"))
+    End Sub
+
+    <Fact>
     Public Sub SubmitRFI_OpensTheDraft_TakesTheNextProjectRFINumber_MakesTheRFIFolder_AndChecksTheRFIIn()
         ' a draft for a drawing of the project, saved by Create RFI
         Dim oDrawing As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = oMain.AddDocument("A103.txt")
