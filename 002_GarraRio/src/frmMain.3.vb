@@ -389,6 +389,7 @@ Partial Public Class frmMain
             If m_frmConnecting IsNot Nothing Then
                 m_frmConnecting.Hide()
                 m_frmConnecting.Dispose()
+                m_frmConnecting = Nothing
             End If
         End If 'Local/remote menu logic
 
