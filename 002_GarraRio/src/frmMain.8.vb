@@ -405,6 +405,7 @@ Partial Public Class frmMain
                 regKey = Nothing
             End If
         Catch ex1 As Exception
+            DFMcore.DFM_Core.Functions.ShowMessage("Server Error", "Cannot Add Markup", oDFM.DFMex.FormatMessage(ex1.Message), Now.ToString & vbCrLf & ex1.ToString, True, 0, True)
             Try
                 oDFM.Remote.CreateExceptionLogEntry(DFMcore.DFM_Core.Functions.BuildExceptionMessage(ex1, vbCrLf), ex1.ToString, "Unhandled exception in cmnuAddMarkup_Click", Application.ProductName, Application.ProductVersion, "", "")
             Catch externalEx As Exception
