@@ -718,7 +718,7 @@ Public Class dlgViewDataset
 
     End Sub
 
-    Private Function EscapeLikeValue(ByVal sValue As String) As String
+    Friend Shared Function EscapeLikeValue(ByVal sValue As String) As String
 
         Dim sb As New System.Text.StringBuilder()
 

@@ -174,17 +174,15 @@ Partial Public Class dlgViewDatasetExtended
             ' The column caption is used as the DataTable column name in the filter and sort
             ' below.
             strQuickSearchField = objHitInfo.Column.Caption
-            strQuickSearchValue = CStr(objHitInfo.Node.GetValue(strQuickSearchField))
+            strQuickSearchValue = Convert.ToString(objHitInfo.Node.GetValue(strQuickSearchField))
 
             ' A blank cell ends the handler without searching.
             If strQuickSearchValue.Trim = "" Then Exit Sub
 
             ' Doubling single quotes keeps the value inside the filter's quoted literal, e.g.
-            ' O'Neil becomes O''Neil.
-            strQuickSearchValue = strQuickSearchValue.Replace("'", "''")
-
+            ' O'Neil becomes O''Neil, and wildcards and brackets are bracketed to match literally.
             ' Contains match, e.g. [Message] like '*timeout*'.
-            strFilterExpression = "[" & strQuickSearchField & "] like '*" & strQuickSearchValue & "*'"
+            strFilterExpression = "[" & strQuickSearchField & "] like '*" & dlgViewDataset.EscapeLikeValue(strQuickSearchValue) & "*'"
 
             Try
 
@@ -277,9 +275,7 @@ Partial Public Class dlgViewDatasetExtended
             ' Cancel or a blank entry ends without searching.
             If strQuickSearchValue.Trim = "" Then Exit Sub
 
-            strQuickSearchValue = strQuickSearchValue.Replace("'", "''")
-
-            strFilterExpression = "[" & strQuickSearchField & "] like '*" & strQuickSearchValue & "*'"
+            strFilterExpression = "[" & strQuickSearchField & "] like '*" & strQuickSearchValue.Replace("'", "''") & "*'"
 
             If dsSourceDataset IsNot Nothing Then
 
