@@ -126,6 +126,8 @@ Public Class MainWindowDocumentTests
     Public Sub EditChangeSubmit_GivesVersion2()
         oWindow.Run(Sub()
                         Dim sEdited As String = EditAndChange("Beam.txt", "beam 1", "beam 2")
+                        ' the check-out told the user it was done
+                        Assert.Contains(oWindow.Dialogs, Function(s) s.StartsWith("frmShowAlert: Document Change") AndAlso s.Contains("The status for Beam.txt has been changed."))
                         Dim sOldID As String = Item("Beam.txt").ID
                         Click(oMain, "cmnuSubmit")
                         Click(oMain, "cmnuRefreshItems")
