@@ -305,14 +305,15 @@ Public Module MainWindowAccess
         End While
     End Sub
 
-    ''' <summary>A right click on a cell of the node, as the mouse gives it (the tree's MouseDown keeps the hit).</summary>
-    Public Sub RightClick(ByVal oTree As DevExpress.XtraTreeList.TreeList, ByVal oNode As DevExpress.XtraTreeList.Nodes.TreeListNode)
+    ''' <summary>A right click on a cell of the node (in the column with this caption, if given), as the mouse gives it
+    ''' (the tree's MouseDown keeps the hit).</summary>
+    Public Sub RightClick(ByVal oTree As DevExpress.XtraTreeList.TreeList, ByVal oNode As DevExpress.XtraTreeList.Nodes.TreeListNode, Optional ByVal sColumn As String = Nothing)
         oTree.FocusedNode = oNode
         Application.DoEvents()
         For iY As Integer = 0 To oTree.Height - 1 Step 2
             For iX As Integer = 0 To oTree.Width - 1 Step 8
                 Dim oHit As DevExpress.XtraTreeList.TreeListHitInfo = oTree.CalcHitInfo(New Point(iX, iY))
-                If oHit.HitInfoType = DevExpress.XtraTreeList.HitInfoType.Cell AndAlso oHit.Node Is oNode Then
+                If oHit.HitInfoType = DevExpress.XtraTreeList.HitInfoType.Cell AndAlso oHit.Node Is oNode AndAlso (sColumn Is Nothing OrElse oHit.Column.Caption = sColumn) Then
                     GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oTree, New Object() {New MouseEventArgs(MouseButtons.Right, 1, iX, iY, 0)})
                     Exit Sub
                 End If

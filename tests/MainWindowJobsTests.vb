@@ -251,8 +251,10 @@ Public Class MainWindowJobsTests
     Public Sub Logs_ShowTheGatewayLog_SearchCopySaveAndLoad()
         RightClickNewDocument("Rail.txt")
         Dim sFolder As String = oWindow.Server.NewFolder()
-        Dim iAll, iFound, iLoaded As Integer
+        Dim iAll, iFound, iLoaded, iFiltered As Integer
         Dim sCopied As String = "", sSaved As String = ""
+        ' a gateway error whose message holds brackets, as stack and message text often does
+        oWindow.Server.Client().Remote.CreateExceptionLogEntry("Timeout [30 s] for Rail.txt", "", "", "Tests", "1.0")
         oWindow.Answers("frmInputBox") = Sub(oForm) Answer(oForm, sCopied)
         oWindow.Answers("DialogForm") = Sub(oForm) Answer(oForm, If(sSaved = "", sFolder, sSaved))
         oWindow.Answers("dlgViewDataset") = Sub(oForm)
@@ -270,6 +272,12 @@ Public Class MainWindowJobsTests
                                                     sSaved = Path.Combine(sFolder, oForm.Text & ".xml")
                                                     Handler(oForm, "LoadToolStripMenuItem_Click")
                                                     iLoaded = tvwDataset.Nodes.Count
+                                                ElseIf oForm.Text.StartsWith("Gateway Error Log") Then
+                                                    ' filter by that message as selected
+                                                    Dim tvwDataset As DevExpress.XtraTreeList.TreeList = Tree(oForm, "tvwDataset")
+                                                    RightClick(tvwDataset, tvwDataset.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().First(Function(n) CStr(n.GetValue("Message")) = "Timeout [30 s] for Rail.txt"), "Message")
+                                                    Handler(oForm, "cmnuFilterBySelection_Click")
+                                                    iFiltered = tvwDataset.Nodes.Count
                                                 End If
                                                 oForm.DialogResult = DialogResult.Cancel
                                             End Sub
@@ -283,6 +291,7 @@ Public Class MainWindowJobsTests
         Assert.Equal(1, iFound)
         Assert.True(File.Exists(sSaved))
         Assert.Equal(iAll, iLoaded)
+        Assert.Equal(1, iFiltered)
         Assert.NotNull(Dialog("dlgViewDataset: Gateway Error Log: Stand-in"))
         Assert.NotNull(Dialog("dlgViewDataset: LANLAREL Error Log"))
     End Sub
