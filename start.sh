@@ -7,7 +7,7 @@ export MONO_IOMAP=all
 mono stubs/DocumentServer/bin/Release/DocumentServer.exe "${PORT:-8085}" "${DATA:-$HOME/.dfm-server-data}" &
 trap 'kill $!' EXIT
 if [ -n "${DISPLAY:-}" ]; then
-  mono 002_GarraRio/src/bin/Release/GarraRio.exe "$@"
+  mono GarraRio/bin/Release/GarraRio.exe "$@"
 else
-  xvfb-run -a -s "-screen 0 1280x1024x24" mono 002_GarraRio/src/bin/Release/GarraRio.exe "$@"
+  xvfb-run -a -s "-screen 0 1280x1024x24" mono GarraRio/bin/Release/GarraRio.exe "$@"
 fi

@@ -2,7 +2,7 @@ Imports System.IO
 Imports DFMcore
 Imports Xunit
 
-' Tests of 001 DFMcore: its design-index file and the alert dialog.
+' Tests of DFMcore: its design-index file and the alert dialog.
 Public Class DFMcoreTests
 
     ' Kept for an error path no main-window test reaches: a design index of another version is refused (DFM_071).

@@ -2,7 +2,7 @@ Imports System.Linq
 Imports System.Windows.Forms
 Imports Xunit
 
-' Tests of 002 GarraRio: the program's start and the frmMain events it joins (Load, Options, the
+' Tests of GarraRio: the program's start and the frmMain events it joins (Load, Options, the
 ' items list's right click).
 Public Class GarraRioTests
     Implements IClassFixture(Of MainWindowFixture)

@@ -3,7 +3,7 @@ Imports System.Threading
 Imports DevExpress.XtraTreeList
 Imports Xunit
 
-' Tests of 003 GarviTo: the local design files, the registry preferences, the licence tier and the
+' Tests of GarviTo: the local design files, the registry preferences, the licence tier and the
 ' local dialogs.
 Public Class GarviToTests
     Implements IClassFixture(Of DocumentServerFixture)

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-' Tests of what the program does not call: 004's settings, links and work folders, and 005.
+' Tests of what the program does not call: LANLARELUIToolsCommon's settings, links and work folders, and MELLETIASecurityCryptography.
 Public Class LibraryTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Test of 007: its two classes on the stand-in for the native library (stubs/pdftron).
+' Test of pdftron: its two classes on the stand-in for the native library (stubs/pdftron).
 Public Class PdftronTests
 
     <Fact>

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.IO.Compression
 Imports Xunit
 
-' Tests of 001's zip methods (DFM_Functions.ZipDirectory, ZipFiles, UnZip) on the Xceed stand-in (stubs/Xceed).
+' Tests of DFMcore's zip methods (DFM_Functions.ZipDirectory, ZipFiles, UnZip) on the Xceed stand-in (stubs/Xceed).
 Public Class ZipTests
     Implements IDisposable
 

@@ -1,5 +1,5 @@
 ' Stand-in for the DevExpress WinForms control library (XtraEditors part), written from the
-' callers in 001, 002 and 003. It is not the DevExpress library: only the members those callers
+' callers in DFMcore, GarraRio and GarviTo. It is not the DevExpress library: only the members those callers
 ' use, built on a plain Windows Forms ComboBox.
 
 Imports DevExpress.Utils

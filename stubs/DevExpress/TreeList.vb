@@ -1,5 +1,5 @@
 ' Stand-in for the DevExpress WinForms control library (the XtraTreeList control), written from
-' the callers in 001, 002 and 003. It is not the DevExpress library: a plain Windows Forms control
+' the callers in DFMcore, GarraRio and GarviTo. It is not the DevExpress library: a plain Windows Forms control
 ' with the members those callers use.
 
 Imports System.ComponentModel

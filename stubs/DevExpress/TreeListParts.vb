@@ -1,5 +1,5 @@
 ' Stand-in for the DevExpress WinForms control library (XtraTreeList nodes, columns, options and
-' event arguments), written from the callers in 001, 002 and 003. It is not the DevExpress
+' event arguments), written from the callers in DFMcore, GarraRio and GarviTo. It is not the DevExpress
 ' library: only the members those callers use.
 
 Imports DevExpress.Utils
@@ -15,7 +15,7 @@ Namespace DevExpress.XtraTreeList
     End Enum
 
     ''' <summary>
-    ''' The part of the tree list under a point. 001 compares with CType(12, ...) where it means
+    ''' The part of the tree list under a point. DFMcore compares with CType(12, ...) where it means
     ''' a cell and CType(15, ...) where it means the expand box, so Cell is 12 and Button is 15.
     ''' </summary>
     Public Enum HitInfoType

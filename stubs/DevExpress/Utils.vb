@@ -1,5 +1,5 @@
 ' Stand-in for the DevExpress WinForms control library (DevExpress.Utils part), written from the
-' callers in 001, 002 and 003. It is not the DevExpress library: only the members those callers
+' callers in DFMcore, GarraRio and GarviTo. It is not the DevExpress library: only the members those callers
 ' use, doing plain Windows Forms work.
 
 Imports System.Drawing.Drawing2D
@@ -33,8 +33,8 @@ Namespace DevExpress.Utils
     End Enum
 
     ''' <summary>
-    ''' Where a hint appears relative to the point passed to ShowHint. 001 passes CType(3, ...)
-    ''' and 002 passes BottomRight for the same kind of hint, so 3 is BottomRight.
+    ''' Where a hint appears relative to the point passed to ShowHint. DFMcore passes CType(3, ...)
+    ''' and GarraRio passes BottomRight for the same kind of hint, so 3 is BottomRight.
     ''' </summary>
     Public Enum ToolTipLocation
         [Default] = 0
