@@ -1,5 +1,5 @@
 ''' <summary>
-''' Values frmMain passes to DFMcore.DFM_TablesDocuments.GetDocumentList (frmMain.4.vb imports this
+''' Values frmMain passes to DFMcore.DFM_TablesDocuments.GetDocumentList (frmMain.Connection.vb imports this
 ''' module).
 ''' </summary>
 Public Module DFM_Globals
