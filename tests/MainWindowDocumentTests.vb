@@ -6,7 +6,7 @@ Imports DevExpress.XtraTreeList
 Imports DevExpress.XtraTreeList.Nodes
 Imports Xunit
 
-' Issue 9: the program's document jobs, each from its own handler in the main window against the
+' The program's document jobs, each from its own handler in the main window against the
 ' document-server stand-in, the dialogs answered as a user would.
 Public Class MainWindowDocumentTests
     Implements IClassFixture(Of MainWindowFixture)

@@ -5,7 +5,7 @@ Imports System.Threading
 Imports System.Windows.Forms
 Imports Xunit
 
-' Issue 12, part A: the main window's properties, transactions, URLs, logs, about, exit and command-line jobs, each
+' The main window's properties, transactions, URLs, logs, about, exit and command-line jobs, each
 ' through frmMain's own handler against the document-server stand-in. The licence stays refused (Logs is hidden
 ' without the middle tier): the tests call the handler the hidden menu item would call.
 Public Class MainWindowJobsTests

@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-' Issue 12, part B: the main window's RFI, synchronization, local-mode and search jobs, each through
+' The main window's RFI, synchronization, local-mode and search jobs, each through
 ' frmMain's own handler against the stand-in server. The server refuses the top licence tier, so
 ' these menus are hidden; the tests call the handler the menu item would call.
 Public Class MainWindowSyncRfiTests

@@ -2,7 +2,7 @@ Imports System.Linq
 Imports System.Reflection
 Imports Xunit
 
-' Issue 10: every form and dialog opens with the resx images, icons and embedded images it loads. The one test
+' Every form and dialog opens with the resx images, icons and embedded images it loads. The one test
 ' that the screens' resources load; what the screens do is tested through the main window's jobs.
 Public Class ScreensTests
 
