@@ -27,7 +27,7 @@ Partial Public NotInheritable Class DFM_Loose
     ''' and logged.
     ''' </summary>
     Public Function CheckOut(Optional ByVal LANLAREL_Item As PelnoRa.DORVODOR_LANLAREL_FolderItem3 = Nothing) As DFM_CheckOutResult
-        Dim Dirs As String()
+        Dim aFiles As String()
         Dim oCheckOutResult As DFM_CheckOutResult
         Dim oSourceDir As System.IO.DirectoryInfo
         Dim oSourceFile As System.IO.FileInfo
@@ -73,10 +73,10 @@ Partial Public NotInheritable Class DFM_Loose
             ' Unpacked into the folder holding the archive. The .DesignID files and the archive
             ' itself are then removed.
             Functions.UnZip(sTargetDir & "\" & oCheckOutResult.CachedFile, sTargetDir, "")
-            Dirs = System.IO.Directory.GetFiles(sTargetDir, "*.DesignID")
+            aFiles = System.IO.Directory.GetFiles(sTargetDir, "*.DesignID")
 
-            For Each foo As String In Dirs
-                DeleteROFile(foo)
+            For Each sFile As String In aFiles
+                DeleteROFile(sFile)
             Next
 
             DeleteROFile(sTargetDir & "\" & oCheckOutResult.CachedFile)
@@ -119,7 +119,7 @@ Partial Public NotInheritable Class DFM_Loose
     ''' </summary>
     Public Sub CleanUpDirectory(ByVal FullPath As String)
 
-        Dim Dirs As String()
+        Dim aFiles As String()
         Dim sBaseName As String
         Dim sFullFileName As String
 
@@ -132,21 +132,21 @@ Partial Public NotInheritable Class DFM_Loose
         If System.IO.File.Exists(sFullFileName) = True Then DeleteROFile(sFullFileName)
         sFullFileName = System.IO.Path.Combine(FullPath, "Manifest.OLD")
         If System.IO.File.Exists(sFullFileName) = True Then DeleteROFile(sFullFileName)
-        Dirs = System.IO.Directory.GetFiles(FullPath, "*.DesignID")
+        aFiles = System.IO.Directory.GetFiles(FullPath, "*.DesignID")
 
-        For Each foo As String In Dirs
-            DeleteROFile(foo)
+        For Each sFile As String In aFiles
+            DeleteROFile(sFile)
         Next
 
-        Dirs = System.IO.Directory.GetFiles(FullPath, "*.zip")
+        aFiles = System.IO.Directory.GetFiles(FullPath, "*.zip")
 
-        For Each foo As String In Dirs
-            sBaseName = System.IO.Path.GetFileName(foo)
+        For Each sFile As String In aFiles
+            sBaseName = System.IO.Path.GetFileName(sFile)
             ' Each count is the length lost by removing that character. Only .zip names with
             ' exactly four "-", one "_" and two "." are deleted, e.g. "1-2-3-4-5_6.7.zip"; other
             ' archives stay.
             If (sBaseName.Length - sBaseName.Replace("-", String.Empty).Length = 4) AndAlso (sBaseName.Length - sBaseName.Replace("_", String.Empty).Length = 1) AndAlso (sBaseName.Length - sBaseName.Replace(".", String.Empty).Length = 2) Then
-                DeleteROFile(foo)
+                DeleteROFile(sFile)
             End If
         Next
 
@@ -379,7 +379,7 @@ Partial Public NotInheritable Class DFM_Loose
         Dim oQueueFiles As PelnoRa.DORVODOR_LANLAREL_QueueFileCollection = Nothing
         Dim sArchiveList As String()
         Dim oFileInfo As FileInfo
-        Dim foo As PelnoRa.DORVODOR_LANLAREL_QueueFile
+        Dim oQueueFile As PelnoRa.DORVODOR_LANLAREL_QueueFile
         Dim i As Integer
         Dim sThisFilePath As String = ""
 
@@ -427,20 +427,20 @@ Partial Public NotInheritable Class DFM_Loose
         End Try
 
         If oQueueFiles IsNot Nothing Then
-            For Each foo In oQueueFiles
+            For Each oQueueFile In oQueueFiles
                 ' Returns False at the first name that resolves outside the design folder, before
                 ' anything is written for it.
-                If IsInsideFolder(Tables.Design.DesignPath, foo.OriginalFileName) = False Then Return False
-                oFileInfo = New FileInfo(Path.Combine(Tables.Design.DesignPath, foo.OriginalFileName))
+                If IsInsideFolder(Tables.Design.DesignPath, oQueueFile.OriginalFileName) = False Then Return False
+                oFileInfo = New FileInfo(Path.Combine(Tables.Design.DesignPath, oQueueFile.OriginalFileName))
                 ' A local file counts as current only when its hash equals the queue's hash. It is
                 ' then listed without downloading.
-                If oFileInfo.Exists = True AndAlso foo.FileHash = Functions.GetFileHash(oFileInfo.FullName) Then
-                    sFileNameList = sFileNameList & foo.OriginalFileName
-                    sFileHashList = sFileHashList & foo.FileHash
+                If oFileInfo.Exists = True AndAlso oQueueFile.FileHash = Functions.GetFileHash(oFileInfo.FullName) Then
+                    sFileNameList = sFileNameList & oQueueFile.OriginalFileName
+                    sFileHashList = sFileHashList & oQueueFile.FileHash
                     ' Row is 1-based, so Row(Count) is the last queued file. Matching its
                     ' VaultFileName is how the last entry is found and left without a trailing
                     ' "|".
-                    If foo.VaultFileName <> oQueueFiles.Row(oQueueFiles.Count).VaultFileName Then
+                    If oQueueFile.VaultFileName <> oQueueFiles.Row(oQueueFiles.Count).VaultFileName Then
                         sFileNameList = sFileNameList & "|"
                         sFileHashList = sFileHashList & "|"
                     End If
@@ -459,18 +459,18 @@ Partial Public NotInheritable Class DFM_Loose
                     ' drive named by the first letter of DesignPath. A size of 0 or less makes
                     ' FreeSpaceAvailable throw rather than return False.
                     If FreeSpaceAvailable(CType(oHeavyItem.Formats.Item(sFormatID).Components.Row(1).Attributes.Item("DFM_ATTR003").Value, Long), New DriveInfo(Tables.Design.DesignPath.Substring(0, 1))) = False Then Return False
-                    bolDownloadComplete = Remote.FileDownload(Path.Combine(Tables.Design.DesignPath, foo.OriginalFileName), sDownloadMessage, sDownloadMessage, True, Nothing, True, foo.VaultFileName)
+                    bolDownloadComplete = Remote.FileDownload(Path.Combine(Tables.Design.DesignPath, oQueueFile.OriginalFileName), sDownloadMessage, sDownloadMessage, True, Nothing, True, oQueueFile.VaultFileName)
                     If bolDownloadComplete = False Then Return False
                     LogLocal(sDownloadMessage & " [Download]")
                     ' Re-read after the download, because the earlier FileInfo may describe a file
                     ' that was moved to the backups.
-                    oFileInfo = New FileInfo(Path.Combine(Tables.Design.DesignPath, foo.OriginalFileName))
-                    sFileNameList = sFileNameList & foo.OriginalFileName
+                    oFileInfo = New FileInfo(Path.Combine(Tables.Design.DesignPath, oQueueFile.OriginalFileName))
+                    sFileNameList = sFileNameList & oQueueFile.OriginalFileName
                     ' This branch lists the queue's hash, not a hash of the downloaded file. The
                     ' archive branch below hashes the local file.
-                    sFileHashList = sFileHashList & foo.FileHash
+                    sFileHashList = sFileHashList & oQueueFile.FileHash
                     lDownloadSize = lDownloadSize + oFileInfo.Length
-                    If foo.VaultFileName <> oQueueFiles.Row(oQueueFiles.Count).VaultFileName Then
+                    If oQueueFile.VaultFileName <> oQueueFiles.Row(oQueueFiles.Count).VaultFileName Then
                         sFileNameList = sFileNameList & "|"
                         sFileHashList = sFileHashList & "|"
                     End If
@@ -479,8 +479,8 @@ Partial Public NotInheritable Class DFM_Loose
                     oFileInfo.Attributes = oFileInfo.Attributes Or IO.FileAttributes.ReadOnly
                     oFileInfo = Nothing
                 End If
-                sFileFullPathList = sFileFullPathList & Path.Combine(Tables.Design.DesignPath, foo.OriginalFileName)
-                If foo.VaultFileName <> oQueueFiles.Row(oQueueFiles.Count).VaultFileName Then
+                sFileFullPathList = sFileFullPathList & Path.Combine(Tables.Design.DesignPath, oQueueFile.OriginalFileName)
+                If oQueueFile.VaultFileName <> oQueueFiles.Row(oQueueFiles.Count).VaultFileName Then
                     sFileFullPathList = sFileFullPathList & "|"
                 End If
             Next
