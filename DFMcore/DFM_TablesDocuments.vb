@@ -152,19 +152,19 @@ Public Class DFM_TablesDocuments
     End Property
 
     Friend Sub UpdateRow(ByVal oRow As DFM_TablesDocumentsRow)
-        Dim asdf As DataRow
+        Dim oExistingRow As DataRow
 
-        asdf = ItemAsDataRow(oRow.Design_ID)
+        oExistingRow = ItemAsDataRow(oRow.Design_ID)
 
         ' A row whose Design_ID is not in the table is ignored, so updates from a detached row
         ' are silently dropped.
-        If asdf Is Nothing = False Then
+        If oExistingRow Is Nothing = False Then
             Dim iIndex As Integer
-            iIndex = dtDocuments.Rows.IndexOf(asdf)
+            iIndex = dtDocuments.Rows.IndexOf(oExistingRow)
             ' The old row is removed before the new one is inserted. Design_ID is the primary
             ' key, so two rows with the same ID cannot exist at once. Reinserting at the same
             ' index keeps the row's place in unsorted lists.
-            dtDocuments.Rows.Remove(asdf)
+            dtDocuments.Rows.Remove(oExistingRow)
             dtDocuments.Rows.InsertAt(GetDataRowFromClass(oRow), iIndex)
         End If
     End Sub
