@@ -302,7 +302,7 @@ Partial Public Class frmMain
     'If the Thumbnail button is pressed , do the work to actually load the values into the node
     If Not TypeOf (oNode.GetValue("Item_Object")) Is DORVODOR_LANLAREL_FolderItem3 Then Exit Sub
     Dim sDisplayName As String
-    Dim ImageNag As Bitmap
+    Dim bmpThumbnail As Bitmap
     Dim oItem As DORVODOR_LANLAREL_FolderItem3 = CType(oNode.GetValue("Item_Object"), DORVODOR_LANLAREL_FolderItem3)
     ' Links mark the item only when the server lacks Best_Functionality. Discussions and markup
     ' always mark it.
@@ -314,11 +314,11 @@ Partial Public Class frmMain
     ' With thumbnail view off, only HasIcon is set and the Document column keeps its value.
     If mnuThumbnailView.Checked Then
       If File.Exists(oDFM.FileOps.DesignSpacePath & DFM_Core.Functions.RelativeDesignPath(oItem.ID) & "\" & oDFM.Tables.DesignIndex.Documents.Item(oItem.ID).Thumbnail_FileName) Then
-        ImageNag = New Bitmap(oDFM.FileOps.DesignSpacePath & DFM_Core.Functions.RelativeDesignPath(oItem.ID) & "\" & oDFM.Tables.DesignIndex.Documents.Item(oItem.ID).Thumbnail_FileName)
+        bmpThumbnail = New Bitmap(oDFM.FileOps.DesignSpacePath & DFM_Core.Functions.RelativeDesignPath(oItem.ID) & "\" & oDFM.Tables.DesignIndex.Documents.Item(oItem.ID).Thumbnail_FileName)
         ' Draws a scaled copy so the file-backed bitmap can be disposed straight away. GDI+ keeps
         ' the source file locked until then.
-        oNode.SetValue("Thumbnail", New Bitmap(ImageNag, oThumbnailSize))
-        ImageNag.Dispose()
+        oNode.SetValue("Thumbnail", New Bitmap(bmpThumbnail, oThumbnailSize))
+        bmpThumbnail.Dispose()
       Else
         ' The same bitmap is shared by every node that lacks a thumbnail, so a node must not
         ' dispose it.
