@@ -21,20 +21,20 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub CleanUpAutoCADShare()
 
-        Dim sSetupFile As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, "dfmFSShare_Submit_Complete.txt", "", "", "", "", "", "")
+        Dim sSubmitCompleteFile As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, "dfmFSShare_Submit_Complete.txt", "", "", "", "", "", "")
 
-        If IO.File.Exists(sSetupFile) = True Then
+        If IO.File.Exists(sSubmitCompleteFile) = True Then
             ' This must be read before Previous_Version_ID is cleared below, because the old
             ' version is reloaded by this ID at the end. It needs the server to be reachable.
             Dim oItemOld As DORVODOR_LANLAREL_Item_Heavy = oDFM.Remote.GetItemDetails(oDFM.Tables.Design.Previous_Version_ID)
             ' Both this path and the new name drop the first 8 characters of Design_Name, which
             ' must be at least 8 characters long. Both are taken from the name before the rename.
-            Dim sDelPath As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, oDFM.Tables.Design.Design_Name.Substring(8), "", "", "", "", "", "")
+            Dim sDesignFormatPath As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, oDFM.Tables.Design.Design_Name.Substring(8), "", "", "", "", "", "")
             oDFM.Tables.Design.EditGUID = ""
             oDFM.Tables.Design.Previous_Version_ID = ""
             oDFM.Tables.Design.Design_Name = oDFM.Tables.Design.Design_Name.Substring(8)
-            oDFM.Tables.Design.DesignFormatFullPath = sDelPath
-            oDFM.Tables.Design.DesignFormatFullPathHASH = Functions.GetFileHash(sDelPath)
+            oDFM.Tables.Design.DesignFormatFullPath = sDesignFormatPath
+            oDFM.Tables.Design.DesignFormatFullPathHASH = Functions.GetFileHash(sDesignFormatPath)
             oDFM.Tables.Design.Design_Status = "Active"
             oDFM.FileOps.SaveDesignXML()
 
