@@ -21,7 +21,7 @@ Partial Public Class frmMain
         Dim oChildFolder As PelnoRa.DORVODOR_LANLAREL_Folder
         Dim oFolderContents As PelnoRa.DORVODOR_LANLAREL_FolderItemCollection3
         Dim oFolderContents2 As PelnoRa.DORVODOR_LANLAREL_FolderItemCollection2
-        Dim oFolderContents3 As PelnoRa.DORVODOR_LANLAREL_FolderItemCollection
+        Dim oFolderContents1 As PelnoRa.DORVODOR_LANLAREL_FolderItemCollection
         Dim oFolderItem As PelnoRa.DORVODOR_LANLAREL_FolderItem3
         Dim oLinkList As PelnoRa.DORVODOR_LANLAREL_LinkList
         Dim oLinkInfoRow As PelnoRa.DORVODOR_LANLAREL_LinkInfo
@@ -163,8 +163,8 @@ Partial Public Class frmMain
                                     oFolderContents2 = oDFM.Remote.GetFolderContents2(CType(e.Node.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder))
                                     oDFM.Remote.TransformFolderItemCollection2(oFolderContents2, oFolderContents)
                                 Else
-                                    oFolderContents3 = oDFM.Remote.GetFolderContents(CType(e.Node.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder))
-                                    oDFM.Remote.TransformFolderItemCollection1(oFolderContents3, oFolderContents)
+                                    oFolderContents1 = oDFM.Remote.GetFolderContents(CType(e.Node.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder))
+                                    oDFM.Remote.TransformFolderItemCollection1(oFolderContents1, oFolderContents)
                                 End If
                             End If
 
