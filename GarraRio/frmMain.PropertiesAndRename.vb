@@ -472,22 +472,22 @@ Partial Public Class frmMain
         Dim arrFiles(0) As String, oReg As RegistryKey, sLastPath As String = ""
         Dim sDefBy As String = ""
         Dim sDefVal As String = ""
-        Dim oFolder3 As DORVODOR_LANLAREL_FolderItem3
+        Dim oFolderItem3 As DORVODOR_LANLAREL_FolderItem3
 
         Try
-            oFolder3 = oHitInfoItem.Node.GetValue("Item_Object")
+            oFolderItem3 = oHitInfoItem.Node.GetValue("Item_Object")
             ' Pending and Edit documents cannot be revised, so they are refused before any server
             ' call.
-            If oFolder3.Status = "Pending" Then
+            If oFolderItem3.Status = "Pending" Then
                 Functions.ShowAlert("This document cannot be revised because it is pending." & ControlChars.NewLine & _
                             "Pending items are on the design server waiting to be processed into the LANLAREL system.", _
-                            "Cannot revise " & oFolder3.DisplayName, _
+                            "Cannot revise " & oFolderItem3.DisplayName, _
                             "OK", "", "")
                 Exit Sub
-            ElseIf oFolder3.Status = "Edit" Then
+            ElseIf oFolderItem3.Status = "Edit" Then
                 Functions.ShowAlert("This document cannot be revised because it is an Edit document." & ControlChars.NewLine & _
                             "Edit documents do not exist yet in the LANLAREL system.", _
-                            "Cannot revise " & oFolder3.DisplayName, _
+                            "Cannot revise " & oFolderItem3.DisplayName, _
                             "OK", "", "")
                 Exit Sub
             End If
@@ -495,7 +495,7 @@ Partial Public Class frmMain
             Try
                 ' The same administrator-default check as rename is applied, here with the
                 ' ALLOWITEMREVISE setting.
-                If Not oDFM.GetFileShareDefaultYesNo("ALLOWITEMREVISE", sDefBy, sDefVal, oFolder3.ParentInfo) Then
+                If Not oDFM.GetFileShareDefaultYesNo("ALLOWITEMREVISE", sDefBy, sDefVal, oFolderItem3.ParentInfo) Then
                     If sDefBy = "" AndAlso sDefVal = "" Then
                         Functions.ShowAlert("Revise has not been enabled by the LANLAREL Administrator.", _
                                     "Revise not allowed", _
@@ -538,13 +538,13 @@ Partial Public Class frmMain
 
             ' The picker starts in the last folder used. An empty result means no file was chosen,
             ' and nothing is pasted.
-            arrFiles(0) = Functions.GetFile(sLastPath, "Pick a file to replace " & oFolder3.DisplayName, "File (*.*)|*.*", False)
+            arrFiles(0) = Functions.GetFile(sLastPath, "Pick a file to replace " & oFolderItem3.DisplayName, "File (*.*)|*.*", False)
 
             ' The file is pasted only when the timer is Idle or already waiting. In any other
             ' state the chosen file is dropped, and its folder is not saved as the last location.
             If (TimerState = ProgramState.Idle Or TimerState = ProgramState.WaitingPendingToActive) AndAlso arrFiles(0) <> "" Then
 
-                PasteOrDrop(arrFiles, oFolder3)         'Do the paste
+                PasteOrDrop(arrFiles, oFolderItem3)         'Do the paste
 
                 ' This state is still accepted by the condition above, so another revise can be
                 ' made before the timer returns to Idle.
