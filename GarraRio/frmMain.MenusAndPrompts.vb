@@ -189,21 +189,21 @@ Partial Public Class frmMain
                 If oItemDetail.UnderChangeStatus = "UnderChangeUnavailable" Then
                     Dim sUnderChangeEntityName As String = "''"
                     Dim sNULL As String = ""
-                    Dim sUnderChange_Entity_ID As String = ""
+                    Dim sUserEntity_ID As String = ""
 
                     sUnderChangeEntityName = "'" & oItemDetail.UnderChangeEntityName & "'"
 
                     Try
                         ' Only the third output is used. It is compared with UnderChangeEntityId,
                         ' so a user can still get a document they made unavailable themselves.
-                        oDFM.Remote.GetLANLARELCreationInfo(sNULL, Nothing, sUnderChange_Entity_ID)
+                        oDFM.Remote.GetLANLARELCreationInfo(sNULL, Nothing, sUserEntity_ID)
                     Catch ex As Exception
                         DfmCore.DFM_Core.Functions.ShowMessage("Server Error", "Can not locate Username", oDFM.DFMex.FormatMessage(ex.Message), Now.ToString & ControlChars.NewLine & ex.ToString, True, 0, True)
                         Return False
                     End Try
 
                     If Not bAdministrator Then
-                        If oItemDetail.UnderChangeEntityId <> sUnderChange_Entity_ID Then
+                        If oItemDetail.UnderChangeEntityId <> sUserEntity_ID Then
                             DfmCore.DFM_Core.Functions.ShowAlert("Cannot get this document because it is under change by " & sUnderChangeEntityName & "." & ControlChars.NewLine & _
                                 sUnderChangeEntityName & " made the document unavailable while working on the change." & ControlChars.NewLine & ControlChars.NewLine & _
                                 oItemDetail.UnderChangeComment, "Cannot get " & oItemDetail.DisplayName, "OK", "", "", 1, 0, False)
