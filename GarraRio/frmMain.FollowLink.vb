@@ -14,7 +14,7 @@ Partial Public Class frmMain
 
 #Region " Private Functions/Subs "
 
-    Private Sub CommandDORVODOR_xyz(ByVal PercentOne As String, ByVal CommandMode As String, ByVal bForceProjectSwitch As Boolean)
+    Private Sub FollowCommandLine(ByVal PercentOne As String, ByVal CommandMode As String, ByVal bForceProjectSwitch As Boolean)
         Dim URL_Elements() As String
 
         Dim Current_LANLAREL_Name As String = ""

@@ -481,9 +481,9 @@ Partial Public Class frmMain
 
         Select Case sAction
             Case "DORVODOR_LANLAREL"
-                CommandDORVODOR_xyz(sParameter, sAction, bForceProjectSwitch)
+                FollowCommandLine(sParameter, sAction, bForceProjectSwitch)
             Case "DORVODOR_URL"
-                CommandDORVODOR_xyz(sParameter, sAction, bForceProjectSwitch)
+                FollowCommandLine(sParameter, sAction, bForceProjectSwitch)
             Case Else
                 'Use the last location
                 sCommandPortalID = GetSetting("Garvador DFM", "DFM_LooseFileClient", "LastPortalGUID", "")

@@ -7,7 +7,7 @@ Imports System.Text
 Namespace Cryptography
 
   ''' <summary>
-  ''' Decrypts the token= value of a dfm:// link (frmMain.CommandDORVODOR_xyz). The token is Base64 of
+  ''' Decrypts the token= value of a dfm:// link (frmMain.FollowCommandLine). The token is Base64 of
   ''' a 16 byte IV followed by AES-CBC (PKCS7) cipher text; the AES key is the SHA-256 hash of the
   ''' UTF-8 key string. The plain text is UTF-8.
   ''' </summary>
