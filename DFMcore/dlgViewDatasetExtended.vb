@@ -453,40 +453,40 @@ Partial Public Class dlgViewDatasetExtended
             ' match, e.g. [MachineName] like 'WS*' AND [UserName] like 'j*'.
             If txtFilter1.Text.Length > 0 Then
                 strQuickSearchField = lblFilter1.Text
-                strQuickSearchValue = txtFilter1.Text.Replace("'", "''")
+                strQuickSearchValue = txtFilter1.Text
                 If strFilterExpression.Length > 0 Then strFilterExpression &= " AND "
-                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue & "*'"
+                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue.Replace("'", "''") & "*'"
             End If
 
             If txtFilter2.Text.Length > 0 Then
                 strQuickSearchField = lblFilter2.Text
-                strQuickSearchValue = txtFilter2.Text.Replace("'", "''")
+                strQuickSearchValue = txtFilter2.Text
                 If strFilterExpression.Length > 0 Then strFilterExpression &= " AND "
-                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue & "*'"
+                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue.Replace("'", "''") & "*'"
             End If
 
 
             If txtFilter3.Text.Length > 0 Then
                 strQuickSearchField = lblFilter3.Text
-                strQuickSearchValue = txtFilter3.Text.Replace("'", "''")
+                strQuickSearchValue = txtFilter3.Text
                 If strFilterExpression.Length > 0 Then strFilterExpression &= " AND "
-                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue & "*'"
+                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue.Replace("'", "''") & "*'"
             End If
 
 
             If txtFilter4.Text.Length > 0 Then
                 strQuickSearchField = lblFilter4.Text
-                strQuickSearchValue = txtFilter4.Text.Replace("'", "''")
+                strQuickSearchValue = txtFilter4.Text
                 If strFilterExpression.Length > 0 Then strFilterExpression &= " AND "
-                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue & "*'"
+                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue.Replace("'", "''") & "*'"
             End If
 
 
             If txtFilter5.Text.Length > 0 Then
                 strQuickSearchField = lblFilter5.Text
-                strQuickSearchValue = txtFilter5.Text.Replace("'", "''")
+                strQuickSearchValue = txtFilter5.Text
                 If strFilterExpression.Length > 0 Then strFilterExpression &= " AND "
-                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue & "*'"
+                strFilterExpression &= "[" & strQuickSearchField & "] like '" & strQuickSearchValue.Replace("'", "''") & "*'"
             End If
 
             If dsSourceDataset IsNot Nothing Then
