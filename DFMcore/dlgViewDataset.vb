@@ -641,10 +641,11 @@ Public Class dlgViewDataset
 
     ''' <summary>
     ''' Adds one Message column and one root node, using parent -1, holding the notice. Existing
-    ''' columns are not removed first.
+    ''' columns are removed first.
     ''' </summary>
     Private Sub FormatUI_Not_Supported()
 
+        tvwDataset.Columns.Clear()
         Dim oColumn As DevExpress.XtraTreeList.Columns.TreeListColumn = Nothing
 
         oColumn = tvwDataset.Columns.Add()
