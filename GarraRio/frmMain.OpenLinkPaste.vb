@@ -406,6 +406,8 @@ Partial Public Class frmMain
                 Me.oDFM.Remote.CreateExceptionLogEntry(DFM_Core.Functions.BuildExceptionMessage(ex, vbCrLf), ex.ToString, "Unhandled exception in cmnuOpen_Click", Application.ProductName, Application.ProductVersion, "", "")
             Catch EX2 As Exception
             End Try
+        Finally
+            oProcess.Dispose()
         End Try
     End Sub
 
