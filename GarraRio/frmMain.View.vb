@@ -157,7 +157,7 @@ Partial Public Class frmMain
 
                 If Not sFullPath.Trim = "" Then
                     Try
-                        Dim oProcess As Process = New Process
+                        Using oProcess As Process = New Process
                         oProcess.StartInfo.FileName = sFullPath
 
                         'make sure process will throw an exception if it fails
@@ -173,6 +173,7 @@ Partial Public Class frmMain
                         ' extension.
                         oProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                         oProcess.Start()
+                        End Using
                     Catch ex As Exception
 
                     End Try
@@ -459,7 +460,7 @@ Partial Public Class frmMain
                     ' message, unlike the markup view.
                     If sFullPath <> "" Then
                         Try
-                            Dim oProcess As Process = New Process
+                            Using oProcess As Process = New Process
                             oProcess.StartInfo.FileName = sFullPath
 
                             'make sure process will throw an exception if it fails
@@ -469,6 +470,7 @@ Partial Public Class frmMain
 
                             oProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                             oProcess.Start()
+                            End Using
                         Catch ex As Exception
 
                         End Try
@@ -513,7 +515,7 @@ Partial Public Class frmMain
                 'open if the format exists 
                 If Not sFullPath.Trim = "" Then
                     Try
-                        Dim oProcess As Process = New Process
+                        Using oProcess As Process = New Process
                         oProcess.StartInfo.FileName = sFullPath
 
                         'make sure process will throw an exception if it fails
@@ -523,6 +525,7 @@ Partial Public Class frmMain
 
                         oProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                         oProcess.Start()
+                        End Using
                     Catch ex As Exception
 
                     End Try
@@ -593,7 +596,7 @@ Partial Public Class frmMain
 
                     If sFullPath <> "" Then
                         Try
-                            Dim oProcess As Process = New Process
+                            Using oProcess As Process = New Process
                             oProcess.StartInfo.FileName = sFullPath
 
                             'make sure process will throw an exception if it fails
@@ -603,6 +606,7 @@ Partial Public Class frmMain
 
                             oProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                             oProcess.Start()
+                            End Using
                         Catch ex As Exception
 
                         End Try
