@@ -149,6 +149,24 @@ Public Class DFM_Functions
         Return False
     End Function
 
+    ''' <summary>
+    ''' Returns the value ready for a LIKE literal: quotes are doubled and the characters
+    ''' [, ], * and % are bracketed so that they match literally.
+    ''' </summary>
+    Friend Shared Function EscapeLikeValue(ByVal sValue As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In sValue
+            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
+                sb.Append("[").Append(c).Append("]")
+            ElseIf c = "'"c Then
+                sb.Append("''")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString()
+    End Function
+
     Public Shared Function GetDirectory(Optional ByVal sDescription As String = "Select a Directory", Optional ByVal sDefaultSelectedPath As String = "", Optional ByVal bShowNewFolderButton As Boolean = True) As String
         Dim dlgDirectory As New FolderBrowserDialog
 

@@ -347,7 +347,7 @@ Public Class DFM_TablesDocuments
             End If
             ' A leading and trailing * turns LIKE into a substring match on either the name or
             ' the number.
-            filter = filter & "([Design_Name] LIKE '*" & EscapeLikeValue(sDocumentNameOrNumber) & "*' OR [Design_Number] LIKE '*" & EscapeLikeValue(sDocumentNameOrNumber) & "*')"
+            filter = filter & "([Design_Name] LIKE '*" & DFM_Functions.EscapeLikeValue(sDocumentNameOrNumber) & "*' OR [Design_Number] LIKE '*" & DFM_Functions.EscapeLikeValue(sDocumentNameOrNumber) & "*')"
         End If
 
 
@@ -373,24 +373,6 @@ Public Class DFM_TablesDocuments
 
         Return oDataRows
 
-    End Function
-
-    ''' <summary>
-    ''' Returns the value ready for a LIKE literal: quotes are doubled and the characters
-    ''' [, ], * and % are bracketed so that they match literally.
-    ''' </summary>
-    Private Function EscapeLikeValue(ByVal sValue As String) As String
-        Dim sb As New System.Text.StringBuilder
-        For Each c As Char In sValue
-            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
-                sb.Append("[").Append(c).Append("]")
-            ElseIf c = "'"c Then
-                sb.Append("''")
-            Else
-                sb.Append(c)
-            End If
-        Next
-        Return sb.ToString()
     End Function
 #End Region
 

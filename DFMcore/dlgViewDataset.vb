@@ -218,12 +218,10 @@ Public Class dlgViewDataset
             '  '"Tom's Disk"', which is invalid, and would cause the Tom's Disk record not to be 
             '  returned.  By passing '"Tom''s Disk"' DataTable.Select will return the correct record
             '  for a value of "Tom's Disk".
-            sSearch = EscapeLikeValue(sSearchValue)
-
             ' Builds a contains match for DataTable.Select. The brackets allow column names with
             ' spaces, and the asterisks match any text on both sides. For example, Message and
             ' Tom's give "[Message] like '*Tom''s*'".
-            sSearch = "[" & sSearchField & "] like '*" & sSearch & "*'"
+            sSearch = "[" & sSearchField & "] like '*" & DFM_Functions.EscapeLikeValue(sSearchValue) & "*'"
 
             If oSourceDataset IsNot Nothing Then
 
@@ -309,11 +307,9 @@ Public Class dlgViewDataset
             '  '"Tom's Disk"', which is invalid, and would cause the Tom's Disk record not to be 
             '  returned.  By passing '"Tom''s Disk"' DataTable.Select will return the correct record
             '  for a value of "Tom's Disk".
-            sSearch = sSearchValue.Replace("'", "''")
-
             ' Same contains expression as Filter by Selection, built from the typed value instead
             ' of the cell value.
-            sSearch = "[" & sSearchField & "] like '*" & sSearch & "*'"
+            sSearch = "[" & sSearchField & "] like '*" & sSearchValue.Replace("'", "''") & "*'"
 
             If oSourceDataset IsNot Nothing Then
 
@@ -718,25 +714,6 @@ Public Class dlgViewDataset
         End Try
 
     End Sub
-
-    Friend Shared Function EscapeLikeValue(ByVal sValue As String) As String
-
-        Dim sb As New System.Text.StringBuilder()
-
-        For Each c As Char In sValue
-            Select Case c
-                Case "*"c, "%"c, "["c, "]"c
-                    sb.Append("["c).Append(c).Append("]"c)
-                Case "'"c
-                    sb.Append("''")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-
-        Return sb.ToString()
-
-    End Function
 
     Private Sub tvwDataset_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvwDataset.MouseDown
 

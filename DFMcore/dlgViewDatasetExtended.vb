@@ -182,7 +182,7 @@ Partial Public Class dlgViewDatasetExtended
             ' Doubling single quotes keeps the value inside the filter's quoted literal, e.g.
             ' O'Neil becomes O''Neil, and wildcards and brackets are bracketed to match literally.
             ' Contains match, e.g. [Message] like '*timeout*'.
-            strFilterExpression = "[" & strQuickSearchField & "] like '*" & dlgViewDataset.EscapeLikeValue(strQuickSearchValue) & "*'"
+            strFilterExpression = "[" & strQuickSearchField & "] like '*" & DFM_Functions.EscapeLikeValue(strQuickSearchValue) & "*'"
 
             Try
 
