@@ -95,9 +95,10 @@ Debug.IndentLevel = 1
 			If .DesignFormatZip <> "" Then
 				'check for file revisions, if cached ZIP doesn't match format revision then do not want to use cached ZIP
 				LastGrabbed = Split(.DesignFormatZip, "|")
-				If File.Exists(String.Concat(Tables.Design.DesignPath, "\", LastGrabbed(0).Trim)) Then
+				Dim sCachedZip As String = String.Concat(Tables.Design.DesignPath, "\", LastGrabbed(0).Trim)
+				If File.Exists(sCachedZip) Then
 					Dim tmpHash() As String = Split(.DesignFormatZipHASH, "|")
-					If DFMcore.DFM_Core.Functions.GetFileHash(String.Concat(Tables.Design.DesignPath, "\", LastGrabbed(0).Trim)) = tmpHash(0) Then
+					If DFMcore.DFM_Core.Functions.GetFileHash(sCachedZip) = tmpHash(0) Then
 					Else
 						.DesignFormatZip = ""
 						.DesignFormatZipHASH = ""
