@@ -398,10 +398,9 @@ Friend Class frmCheckOut
             DFM_Core.Functions.ShowMessage("Document Change Error", "Could not complete Document Change", "Contact your administrator." & vbNewLine & vbNewLine & DFMex.FormatMessage(ex.Message), ex.ToString, True, 0, False)
             ' Any failure is reported and then handled as a cancel.
             If bMarkedUnderChange Then
-                bMarkedUnderChange = False
                 Try
                     'Set the item back to not under change
-                    sReturnMessage = ParentClass.UpdateItemUnderChange(oFolderItem.ID, False, True, "", False, "DFM Document Change Cancelled")
+                    ParentClass.UpdateItemUnderChange(oFolderItem.ID, False, True, "", False, "DFM Document Change Cancelled")
                 Catch
                 End Try
             End If
