@@ -173,9 +173,7 @@ Public Class dlgRequestForInformationDetails
         If Not System.IO.Directory.Exists(m_RFI.DFM.DFMStoragePath() & "\RFI") Then
             System.IO.Directory.CreateDirectory(m_RFI.DFM.DFMStoragePath() & "\RFI")
         End If
-        Dim sDraftName As String = m_RFI.AuthorRFINumber
-        Call DFM_Core.Functions.RemoveIllegalCharacters(sDraftName)
-        m_RFI.SaveRFIXML(m_RFI.DFM.DFMStoragePath() & "\RFI\" & sDraftName & ".xml")
+        m_RFI.SaveRFIXML(DraftFilePath())
     End Sub
 
     Private Sub btnSubmit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
@@ -430,14 +428,12 @@ Public Class dlgRequestForInformationDetails
                     m_RFI.DFM.DeleteROFile(m_RFI.DFM.DFMStoragePath & "\" & "RFI " & sRFI_Document_Name & ".tif")
                 End If
 
-                ' Drafts are saved under AuthorRFINumber with the "RFI " prefix added by Save. A
-                ' draft name is built here the same way Save builds it, so this path matches the
-                ' file it came from.
-                Dim sDraftName As String = m_RFI.AuthorRFINumber
-                Call DFM_Core.Functions.RemoveIllegalCharacters(sDraftName)
-                If Not sDraftName.StartsWith("RFI ") Then sDraftName = "RFI " & sDraftName
-                If System.IO.File.Exists(m_RFI.DFM.DFMStoragePath & "\RFI\" & sDraftName & ".xml") Then
-                    m_RFI.DFM.DeleteROFile(m_RFI.DFM.DFMStoragePath & "\RFI\" & sDraftName & ".xml")
+                ' Drafts are saved under AuthorRFINumber with the "RFI " prefix added by Save. The
+                ' draft path comes from the same function Save uses, so it matches the file it came
+                ' from.
+                Dim sDraftFile As String = DraftFilePath()
+                If System.IO.File.Exists(sDraftFile) Then
+                    m_RFI.DFM.DeleteROFile(sDraftFile)
                 End If
 
             ElseIf m_Mode = FormMode.Close Then
@@ -768,6 +764,17 @@ Public Class dlgRequestForInformationDetails
         oLink = Nothing
         DisplayLinks()
     End Sub
+
+    ''' <summary>
+    ''' The draft file of the RFI number in the RFI folder: the number less the characters a file
+    ''' name cannot hold, with the "RFI " prefix.
+    ''' </summary>
+    Private Function DraftFilePath() As String
+        Dim sDraftName As String = m_RFI.AuthorRFINumber
+        Call DFM_Core.Functions.RemoveIllegalCharacters(sDraftName)
+        If Not sDraftName.StartsWith("RFI ") Then sDraftName = "RFI " & sDraftName
+        Return m_RFI.DFM.DFMStoragePath & "\RFI\" & sDraftName & ".xml"
+    End Function
 
     ''' <summary>
     ''' Rebuilds the list from m_RFI.Links, which is indexed from 1. The hidden LinkIndex column
