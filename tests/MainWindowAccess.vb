@@ -21,6 +21,9 @@ Public Class DocumentServerFixture
     Private ReadOnly oServer As Process
 
     Public Sub New()
+        ' Mono keeps a 100-second timer for each idle connection; with thousands pending, its timer thread is
+        ' often sorting them, and when the runner unloads the tests then, the thread's abort ends in a hang
+        ServicePointManager.MaxServicePointIdleTime = 1000
         Dim oPort As New TcpListener(IPAddress.Loopback, 0)
         oPort.Start()
         Dim iPort As Integer = CType(oPort.LocalEndpoint, IPEndPoint).Port
@@ -57,6 +60,8 @@ Public Class DocumentServerFixture
         If Not oServer.HasExited Then oServer.Kill()
         oServer.WaitForExit()
         If Directory.Exists(sRoot) Then Directory.Delete(sRoot, True)
+        ' the idle connections' timers run out before the runner may unload the tests
+        Thread.Sleep(2000)
     End Sub
 End Class
 
