@@ -123,9 +123,9 @@ Partial Public Class frmMain
         ' index where the caller's HTML begins.
         Dim nStartFragment As Integer = nHeaderLength + ("<HTML><HEAD></HEAD><BODY>" + StartFragmentTag).Length
 
-        ' Offsets are String.Length counts of the text built below, so they match the header only
-        ' while header and body are built exactly as appended here.
-        nEndFragment = nStartFragment + HTML.Length
+        ' Offsets count the UTF-8 bytes of the text built below, as the HTML clipboard format does,
+        ' so they match the header only while header and body are built exactly as appended here.
+        nEndFragment = nStartFragment + Encoding.UTF8.GetByteCount(HTML)
         nEndHTML = nEndFragment + (EndFragmentTag + "</BODY></HTML>").Length
 
         Dim StrBuilder As New StringBuilder("Version:1.0" + vbNewLine)

@@ -197,6 +197,17 @@ Public Class MainWindowJobsTests
 
         Assert.Equal("DFM://" & oWindow.Server.URL.Substring(7) & "/" & DocumentServerFixture.LANLAREL_ID & "?PortalID=POR-0001?ProjectID=PRJ-0001?DORVODOR_Name=Stand-in?FolderID=FLD-0002?ItemID=" & oItem.ID, sLink)
         Assert.Contains(oWindow.Dialogs, Function(s) s.Contains("Shortcut for 'Pier.txt' was copied to the clipboard."))
+        ' The HTML copy's offsets count UTF-8 bytes, so its fragment holds the whole link of a name with an accent.
+        RightClickNewDocument("Pi" & ChrW(&HE8) & "ce.txt")
+        Dim aHtml() As Byte = {}
+        oWindow.Run(Sub()
+                        Handler(oWindow.Main, "cmnuURLDFM_Click", Member(oWindow.Main, "cmnuURLDFMItem"))
+                        aHtml = Text.Encoding.UTF8.GetBytes(CStr(Clipboard.GetData(DataFormats.Html)))
+                    End Sub)
+        Dim sHeader As String = Text.Encoding.ASCII.GetString(aHtml, 0, 105)
+        Dim iStart As Integer = CInt(sHeader.Substring(sHeader.IndexOf("StartFragment:") + 14, 10))
+        Dim iEnd As Integer = CInt(sHeader.Substring(sHeader.IndexOf("EndFragment:") + 12, 10))
+        Assert.EndsWith("Pi" & ChrW(&HE8) & "ce.txt</a>", Text.Encoding.UTF8.GetString(aHtml, iStart, iEnd - iStart))
     End Sub
 
     <Fact>
