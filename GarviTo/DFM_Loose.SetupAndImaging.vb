@@ -257,8 +257,8 @@ skip_permissions:
     ''' exactly 0.5 is written in neither mode.
     ''' </summary>
     Public Sub ConvertToG4Tiff(ByRef BitmapIn As Bitmap, ByRef BitmapOut As Bitmap, ByVal PaintBlackOnWhite As Boolean, Optional ByVal x As Integer = 0, Optional ByVal y As Integer = 0)
-        Dim bitmap_data0 As New BitmapData
-        Dim bitmap_data1 As New BitmapData
+        Dim bitmap_data0 As BitmapData = Nothing
+        Dim bitmap_data1 As BitmapData = Nothing
 
         Try
 
@@ -483,9 +483,12 @@ skip_permissions:
                 Next
             Next
         Catch ex As Exception
+            Throw
         Finally
-            BitmapOut.UnlockBits(bitmap_data1)
-            BitmapIn.UnlockBits(bitmap_data0)
+            ' Only what was locked is unlocked, so a failed lock or a format error reaches the
+            ' caller unmasked.
+            If Not bitmap_data1 Is Nothing Then BitmapOut.UnlockBits(bitmap_data1)
+            If Not bitmap_data0 Is Nothing Then BitmapIn.UnlockBits(bitmap_data0)
         End Try
     End Sub
     ''' <summary>

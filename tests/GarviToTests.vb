@@ -163,6 +163,11 @@ Public Class GarviToTests
             Assert.Equal(Color.Black.ToArgb(), oTiff.GetPixel(40, 15).ToArgb())
             Assert.Equal(Color.White.ToArgb(), oTiff.GetPixel(40, 45).ToArgb())
         End Using
+        ' An output that is not 1-bit is refused with the format error.
+        Using oWrongOutput As New Bitmap(10, 10)
+            Dim oOutput As Bitmap = oWrongOutput
+            Assert.Contains("Invalid output", Assert.ThrowsAny(Of Exception)(Sub() oDFM.ConvertToG4Tiff(oWrongOutput, oOutput, False)).Message)
+        End Using
     End Sub
 
     <Fact>
