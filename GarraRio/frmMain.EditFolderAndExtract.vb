@@ -17,26 +17,30 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Runs only when the submit-complete marker file exists in the design folder; otherwise
     ''' nothing changes. The marker is deleted only after both XML files are saved, so a failure
-    ''' part way leaves it in place and the cleanup runs again next time.
+    ''' part way leaves it in place and the cleanup runs again next time. A run after the design
+    ''' save finds Previous_Version_ID already cleared and does not repeat that part.
     ''' </summary>
     Private Sub CleanUpAutoCADShare()
 
         Dim sSubmitCompleteFile As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, "dfmFSShare_Submit_Complete.txt", "", "", "", "", "", "")
 
         If IO.File.Exists(sSubmitCompleteFile) = True Then
-            ' This must be read before Previous_Version_ID is cleared below, because the old
-            ' version is reloaded by this ID at the end. It needs the server to be reachable.
-            Dim oItemOld As DORVODOR_LANLAREL_Item_Heavy = oDFM.Remote.GetItemDetails(oDFM.Tables.Design.Previous_Version_ID)
-            ' Both this path and the new name drop the first 8 characters of Design_Name, which
-            ' must be at least 8 characters long. Both are taken from the name before the rename.
-            Dim sDesignFormatPath As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, oDFM.Tables.Design.Design_Name.Substring(8), "", "", "", "", "", "")
-            oDFM.Tables.Design.EditGUID = ""
-            oDFM.Tables.Design.Previous_Version_ID = ""
-            oDFM.Tables.Design.Design_Name = oDFM.Tables.Design.Design_Name.Substring(8)
-            oDFM.Tables.Design.DesignFormatFullPath = sDesignFormatPath
-            oDFM.Tables.Design.DesignFormatFullPathHASH = Functions.GetFileHash(sDesignFormatPath)
-            oDFM.Tables.Design.Design_Status = "Active"
-            oDFM.FileOps.SaveDesignXML()
+            Dim oItemOld As DORVODOR_LANLAREL_Item_Heavy = Nothing
+            If oDFM.Tables.Design.Previous_Version_ID <> "" Then
+                ' This must be read before Previous_Version_ID is cleared below, because the old
+                ' version is reloaded by this ID at the end. It needs the server to be reachable.
+                oItemOld = oDFM.Remote.GetItemDetails(oDFM.Tables.Design.Previous_Version_ID)
+                ' Both this path and the new name drop the first 8 characters of Design_Name, which
+                ' must be at least 8 characters long. Both are taken from the name before the rename.
+                Dim sDesignFormatPath As String = Functions.CombinePath(oDFM.Tables.Design.DesignPath, oDFM.Tables.Design.Design_Name.Substring(8), "", "", "", "", "", "")
+                oDFM.Tables.Design.EditGUID = ""
+                oDFM.Tables.Design.Previous_Version_ID = ""
+                oDFM.Tables.Design.Design_Name = oDFM.Tables.Design.Design_Name.Substring(8)
+                oDFM.Tables.Design.DesignFormatFullPath = sDesignFormatPath
+                oDFM.Tables.Design.DesignFormatFullPathHASH = Functions.GetFileHash(sDesignFormatPath)
+                oDFM.Tables.Design.Design_Status = "Active"
+                oDFM.FileOps.SaveDesignXML()
+            End If
 
             Dim sResult As String = oDFM.LoadDesignIndexHelper()
             ' "Cancel" ends the whole application at once with End, leaving the marker file in
@@ -61,11 +65,13 @@ Partial Public Class frmMain
             End If
 
             ' From here on oDFM.Tables.Design holds the previous version, not the one just cleaned
-            ' up. Its edit lock and forward link are cleared.
-            oDFM.FileOps.LoadDesignXML(oItemOld.ID)
-            oDFM.Tables.Design.EditGUID = ""
-            oDFM.Tables.Design.Next_Version_ID = ""
-            oDFM.FileOps.SaveDesignXML()
+            ' up. Its edit lock and forward link are cleared, when this run read it.
+            If Not oItemOld Is Nothing Then
+                oDFM.FileOps.LoadDesignXML(oItemOld.ID)
+                oDFM.Tables.Design.EditGUID = ""
+                oDFM.Tables.Design.Next_Version_ID = ""
+                oDFM.FileOps.SaveDesignXML()
+            End If
 
         End If
 

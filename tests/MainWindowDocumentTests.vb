@@ -139,6 +139,35 @@ Public Class MainWindowDocumentTests
     End Sub
 
     <Fact>
+    Public Sub SharedDwgCleanUp_AfterARunThatStoppedPastTheDesignSave_FinishesWithoutStrippingTheNameAgain()
+        oWindow.Run(Sub()
+                        EditAndChange("Girder.txt", "girder", "girder 2")
+                        Dim sID As String = ""
+                        For Each oRow As DFMcore.DFM_TablesDocumentsRow In oWindow.DFM.Tables.DesignIndex.Documents.GetDocumentList(1024, 0)
+                            If oRow.Design_Name.EndsWith("Girder.txt") Then sID = oRow.Design_ID
+                        Next
+                        ' the edit as a shared DWG whose clean-up saved the design and then stopped
+                        Dim oDesign As GarviTo.DFM_FileSharingDesignRow = oWindow.DFM.Tables.Design
+                        oWindow.DFM.FileOps.LoadDesignXML(sID)
+                        oDesign.Design_Source = "Share DWG"
+                        oDesign.Previous_Version_ID = ""
+                        oDesign.Design_Name = "Girder.txt"
+                        oDesign.Design_Status = "Active"
+                        oWindow.DFM.FileOps.SaveDesignXML()
+                        Dim sMarker As String = Path.Combine(oDesign.DesignPath, "dfmFSShare_Submit_Complete.txt")
+                        File.WriteAllText(sMarker, "")
+                        ' opening the folder again finishes the clean-up
+                        Tree(oMain, "tvwFolders").FocusedNode = Tree(oMain, "tvwFolders").Nodes(0)
+                        oWindow.WaitIdle()
+                        Tree(oMain, "tvwFolders").FocusedNode = Tree(oMain, "tvwFolders").FindNodeByKeyID("FLD-0002")
+                        oWindow.WaitIdle()
+                        Assert.False(File.Exists(sMarker))
+                        oWindow.DFM.FileOps.LoadDesignXML(sID)
+                        Assert.Equal("Girder.txt", oWindow.DFM.Tables.Design.Design_Name)
+                    End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UndoCheckOut_WithDelete_EndsTheChange_AndRemovesTheEditFolder()
         oWindow.Run(Sub()
                         Dim sEdited As String = EditAndChange("Column.txt", "column", "column 2")
