@@ -225,16 +225,23 @@ Friend Class dlgLocalSelectByType
                 Close()
             End If
         Else
-            ' Only a node whose Folder_Object is an DORVODOR_LANLAREL_Folder can be returned; any other
-            ' value gets the same non-root alert. A folder with an empty ParentFolderId is a root
-            ' and is refused.
-            If TypeOf tvwFolders.FocusedNode.GetValue("Folder_Object") Is PelnoRa.DORVODOR_LANLAREL_Folder Then
-                If CType(tvwFolders.FocusedNode.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).ParentFolderId = "" Then
+            ' Only a node whose Folder_Object is a folder-tree row can be returned; any other value
+            ' gets the same non-root alert. A row with an empty ParentFolderID is a root and is
+            ' refused.
+            If TypeOf tvwFolders.FocusedNode.GetValue("Folder_Object") Is DFMcore.DFM_TablesFolderTreeRow Then
+                If CType(tvwFolders.FocusedNode.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ParentFolderID = "" Then
                     sDummy = DFMcore.DFM_Core.Functions.ShowAlert("Invalid selection." + ControlChars.NewLine + "You must select a non-root folder.", "Invalid Selection", "OK", "", "", 1, 0, False)
                 Else
-                    oSelectedFolder = CType(tvwFolders.FocusedNode.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder)
-                    ' Clear the chain before rebuilding it, so pressing Select again on the same
-                    ' folder does not add a second copy of the chain.
+                    ' The returned folder is built from the focused node's folder-tree row.
+                    Dim oFocusedRow As DFMcore.DFM_TablesFolderTreeRow = CType(tvwFolders.FocusedNode.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow)
+                    oSelectedFolder = New PelnoRa.DORVODOR_LANLAREL_Folder
+                    oSelectedFolder.DisplayName = oFocusedRow.ChildFolderDisplayName
+                    oSelectedFolder.ExpireDate = oFocusedRow.ChildFolderExpireDate
+                    oSelectedFolder.ID = oFocusedRow.ChildFolderID
+                    oSelectedFolder.ReleaseDate = oFocusedRow.ChildFolderReleaseDate
+                    oSelectedFolder.Status = oFocusedRow.ChildFolderStatus
+                    oSelectedFolder.ParentFolderId = oFocusedRow.ParentFolderID
+                    ' The chain is built afresh on each Select.
                     oSelectedFolder.ParentFolders.ClearAll()
 
                     Dim oCurrentFolder As DevExpress.XtraTreeList.Nodes.TreeListNode = tvwFolders.FocusedNode
@@ -244,23 +251,23 @@ Friend Class dlgLocalSelectByType
                     ' Walk up from the focused node, adding one row per level, nearest first. For
                     ' Root > A > B with B selected, the rows are B (parent A), then A (child B,
                     ' parent Root), then Root (child A). The walk stops at the top or at the first
-                    ' ancestor that is not an DORVODOR_LANLAREL_Folder.
-                    Do Until IsNothing(oCurrentFolder) OrElse Not TypeOf oCurrentFolder.GetValue("Folder_Object") Is PelnoRa.DORVODOR_LANLAREL_Folder
+                    ' ancestor that holds no folder-tree row.
+                    Do Until IsNothing(oCurrentFolder) OrElse Not TypeOf oCurrentFolder.GetValue("Folder_Object") Is DFMcore.DFM_TablesFolderTreeRow
                         oPopulatingFolder = New PelnoRa.DORVODOR_FolderStructure_Row
-                        oPopulatingFolder.FolderDisplayName = CType(oCurrentFolder.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).DisplayName
-                        oPopulatingFolder.FolderID = CType(oCurrentFolder.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).ID
+                        oPopulatingFolder.FolderDisplayName = CType(oCurrentFolder.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ChildFolderDisplayName
+                        oPopulatingFolder.FolderID = CType(oCurrentFolder.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ChildFolderID
 
                         ' The first row is the selected folder itself, so it has no child fields.
                         If Not IsNothing(oPrevFolder) Then
-                            oPopulatingFolder.ChildFolderDisplayName = CType(oPrevFolder.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).DisplayName
-                            oPopulatingFolder.ChildFolderID = CType(oPrevFolder.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).ID
+                            oPopulatingFolder.ChildFolderDisplayName = CType(oPrevFolder.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ChildFolderDisplayName
+                            oPopulatingFolder.ChildFolderID = CType(oPrevFolder.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ChildFolderID
                         End If
 
-                        ' Parent fields are filled only when the parent node also holds a folder
-                        ' object, so the last row has none.
-                        If Not IsNothing(oCurrentFolder.ParentNode) AndAlso TypeOf oCurrentFolder.ParentNode.GetValue("Folder_Object") Is PelnoRa.DORVODOR_LANLAREL_Folder Then
-                            oPopulatingFolder.ParentFolderDisplayName = CType(oCurrentFolder.ParentNode.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).DisplayName
-                            oPopulatingFolder.ParentFolderId = CType(oCurrentFolder.ParentNode.GetValue("Folder_Object"), PelnoRa.DORVODOR_LANLAREL_Folder).ID
+                        ' Parent fields are filled only when the parent node also holds a folder-tree
+                        ' row, so the last row has none.
+                        If Not IsNothing(oCurrentFolder.ParentNode) AndAlso TypeOf oCurrentFolder.ParentNode.GetValue("Folder_Object") Is DFMcore.DFM_TablesFolderTreeRow Then
+                            oPopulatingFolder.ParentFolderDisplayName = CType(oCurrentFolder.ParentNode.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ChildFolderDisplayName
+                            oPopulatingFolder.ParentFolderId = CType(oCurrentFolder.ParentNode.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ChildFolderID
                         End If
 
                         oSelectedFolder.ParentFolders.Add(oPopulatingFolder)
