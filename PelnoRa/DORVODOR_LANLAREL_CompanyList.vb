@@ -26,24 +26,24 @@ Public Class DORVODOR_LANLAREL_CompanyList
   ''' Row is 1-based, so Row(1) is the first entry, while Remove(iIndex) passes its index to
   ''' RemoveAt unchanged, so it is zero-based.
   ''' </summary>
-  Default Public ReadOnly Property Row(ByVal iIndex As Integer) As DORVODOR_LANLAREL_ProductInfo
+  Default Public ReadOnly Property Row(ByVal iIndex As Integer) As DORVODOR_LANLAREL_CompanyInfo
     Get
-      Return CType(MyBase.InnerList.Item(iIndex - 1), DORVODOR_LANLAREL_ProductInfo)
+      Return CType(MyBase.InnerList.Item(iIndex - 1), DORVODOR_LANLAREL_CompanyInfo)
     End Get
   End Property
 
   ''' <summary>
-  ''' Case-insensitive match on Id. No match returns a new empty object, never Nothing.
+  ''' Case-insensitive match on ID. No match returns a new empty object, never Nothing.
   ''' </summary>
-  Public ReadOnly Property Item(ByVal sProductID As String) As DORVODOR_LANLAREL_ProductInfo
+  Public ReadOnly Property Item(ByVal sCompanyID As String) As DORVODOR_LANLAREL_CompanyInfo
     Get
-      Dim oProductInfo As DORVODOR_LANLAREL_ProductInfo
-      For Each oProductInfo In MyBase.InnerList
-        If oProductInfo.Id.ToUpper = sProductID.ToUpper Then
-          Return oProductInfo
+      Dim oCompanyInfo As DORVODOR_LANLAREL_CompanyInfo
+      For Each oCompanyInfo In MyBase.InnerList
+        If oCompanyInfo.ID.ToUpper = sCompanyID.ToUpper Then
+          Return oCompanyInfo
         End If
-      Next oProductInfo
-      Return New DORVODOR_LANLAREL_ProductInfo
+      Next oCompanyInfo
+      Return New DORVODOR_LANLAREL_CompanyInfo
     End Get
   End Property
 

@@ -103,6 +103,8 @@ Public Class GarviToTests
         Assert.True(oTypesBack.Item("TYPE-1").Attributes.Item("SYS_ATTR187").Required)
         Assert.True(oTypesBack.LookupLists.Item("LIST-1").Item("High").DefaultItem)
         Assert.Equal("Acme", CType(Assert.Single(oOther.FileOps.LoadCompanyList("LIB-1")), PelnoRa.DORVODOR_LANLAREL_CompanyInfo).DisplayName)
+        Dim oCompaniesBack As PelnoRa.DORVODOR_LANLAREL_CompanyList = oOther.FileOps.LoadCompanyList("LIB-1")
+        Assert.Same(oCompaniesBack.Row(1), oCompaniesBack.Item("comp-1"))
         Assert.Equal("Smith", oOther.FileOps.LoadOwnerList("LIB-1").Item("OWN-1").LastName)
         Assert.Equal("OWN-1", oOther.FileOps.LoadProductList("LIB-1").Row(1).ParentInfo.Owner_ID)
         Assert.Equal("http://127.0.0.1/lib", oOther.LibraryCache.Item("LIB-1").WebAppPath)
