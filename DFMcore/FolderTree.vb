@@ -373,6 +373,20 @@ Public Class DFM_TablesFolderTreeRow
 		Return sChildFolderDisplayName
 	End Function
 
+	''' <summary>
+	''' A new folder with this row's name, ID, dates, status and parent folder ID. Its ParentInfo
+	''' is left for the caller.
+	''' </summary>
+	Public Function ToFolder() As PelnoRa.DORVODOR_LANLAREL_Folder
+		ToFolder = New PelnoRa.DORVODOR_LANLAREL_Folder
+		ToFolder.DisplayName = sChildFolderDisplayName
+		ToFolder.ExpireDate = sChildFolderExpireDate
+		ToFolder.ID = sChildFolderID
+		ToFolder.ReleaseDate = sChildFolderReleaseDate
+		ToFolder.Status = sChildFolderStatus
+		ToFolder.ParentFolderId = sParentFolderID
+	End Function
+
 #Region "Management Functions"
 	Private Sub UpdateParentCollection()
 		If Not oParentCollection Is Nothing Then

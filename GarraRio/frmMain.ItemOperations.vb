@@ -278,15 +278,7 @@ Partial Public Class frmMain
 
             ' The target folder is built only from the tree row and the matched product's
             ' ParentInfo.
-            fFolder = New PelnoRa.DORVODOR_LANLAREL_Folder
-
-            fFolder.DisplayName = fFDT.ChildFolderDisplayName
-            fFolder.ExpireDate = fFDT.ChildFolderExpireDate
-            fFolder.ID = fFDT.ChildFolderID
-            fFolder.ReleaseDate = fFDT.ChildFolderReleaseDate
-            fFolder.Status = fFDT.ChildFolderStatus
-
-            fFolder.ParentFolderId = fFDT.ParentFolderID
+            fFolder = fFDT.ToFolder()
 
             fFolder.ParentInfo = cpProject.ParentInfo
             fFolder.ParentInfo.Folder_ID = fFDT.ChildFolderID

@@ -233,14 +233,7 @@ Friend Class dlgLocalSelectByType
                     sDummy = DFMcore.DFM_Core.Functions.ShowAlert("Invalid selection." + ControlChars.NewLine + "You must select a non-root folder.", "Invalid Selection", "OK", "", "", 1, 0, False)
                 Else
                     ' The returned folder is built from the focused node's folder-tree row.
-                    Dim oFocusedRow As DFMcore.DFM_TablesFolderTreeRow = CType(tvwFolders.FocusedNode.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow)
-                    oSelectedFolder = New PelnoRa.DORVODOR_LANLAREL_Folder
-                    oSelectedFolder.DisplayName = oFocusedRow.ChildFolderDisplayName
-                    oSelectedFolder.ExpireDate = oFocusedRow.ChildFolderExpireDate
-                    oSelectedFolder.ID = oFocusedRow.ChildFolderID
-                    oSelectedFolder.ReleaseDate = oFocusedRow.ChildFolderReleaseDate
-                    oSelectedFolder.Status = oFocusedRow.ChildFolderStatus
-                    oSelectedFolder.ParentFolderId = oFocusedRow.ParentFolderID
+                    oSelectedFolder = CType(tvwFolders.FocusedNode.GetValue("Folder_Object"), DFMcore.DFM_TablesFolderTreeRow).ToFolder()
                     ' The chain is built afresh on each Select.
                     oSelectedFolder.ParentFolders.ClearAll()
 
